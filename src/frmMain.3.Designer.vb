@@ -1,0 +1,49 @@
+Partial Class frmMain
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents tbFileOpen As System.Windows.Forms.ToolStripSplitButton
+    Friend WithEvents tbFileSave As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tbFileSaveAs As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tbEdit As System.Windows.Forms.ToolStrip
+    Friend WithEvents tbEditUndo As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tbEditRedo As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator20 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tbEditCopy As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tbEditDelete As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator21 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tbEditSelectAll As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tbView As System.Windows.Forms.ToolStrip
+    Friend WithEvents tbViewZoomWindow As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tbViewZoomExtents As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tbViewZoomSelected As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tbViewZoomIn As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tbViewZoomOut As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tbViewPan As System.Windows.Forms.ToolStripButton
+    Friend WithEvents sBar As System.Windows.Forms.StatusStrip
+    Friend WithEvents sbarEdit As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents sbarPos As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents sbarGSnap As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents sbarGridStatus As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents stMessage As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents mnuFonts As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuManageFonts As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuBgnd As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuBgndFlipHorizontal As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuBgndFlipVertical As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuBgndShift As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuBgndScaleMMtoInch As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuBgndScaleInchToMM As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuBgndDelete As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tmrAction As System.Windows.Forms.Timer
+    Friend WithEvents tmrServerPing As System.Windows.Forms.Timer
+    Friend WithEvents tmrForceShutdown As System.Windows.Forms.Timer
+    Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer
+    Friend WithEvents txtString As System.Windows.Forms.TextBox
+    Friend WithEvents Pic1 As System.Windows.Forms.PictureBox
+    Friend WithEvents tbEditInsert As System.Windows.Forms.ToolStripButton
+    Friend WithEvents mnuBgndImportDXF As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuBgndImportNC As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents ToolStripSeparator3 As ToolStripSeparator
+End Class
