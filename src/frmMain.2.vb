@@ -117,7 +117,7 @@ Partial Public Class frmMain
             End If
         End If
 
-        Return True
+        Return QuietConvert
 
 ErrorHandler:
         Return False

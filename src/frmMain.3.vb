@@ -620,7 +620,7 @@ Partial Public Class frmMain
         '-------------------------------------------------------------------------
         '   If the undo stack is empty, then exit
 
-        If Not CanUndo() Then Return
+        If CanUndo() < 0 Then Return
 
         '-------------------------------------------------------------------------
         '   Recall last saved state from the undo stack
@@ -659,7 +659,7 @@ Partial Public Class frmMain
         '-------------------------------------------------------------------------
         '   If the redo stack is empty, then exit
 
-        If Not CanRedo() Then Return
+        If CanRedo() < 0 Then Return
 
         '-------------------------------------------------------------------------
         '   Recall last saved state from the redo stack

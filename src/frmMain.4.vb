@@ -364,7 +364,7 @@ ErrHandler:
         sBar.Refresh()
     End Sub
 
-    Private Sub Sensor_Input()
+    Private Sub Sensor_Input() Handles Sensor.SensorInput
         SensorCheck()
         DrawViewport(VP, Pic1, Nothing)
     End Sub

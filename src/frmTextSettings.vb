@@ -21,7 +21,7 @@ Public Class FrmTextSettings
 
         ' An empty selection is compared as "default", so a font named that is picked when nothing
         ' was selected before.
-        currentFont = cmbFonts.GetItemText(cmbFonts.SelectedItem)
+        currentFont = Convert.ToString(cmbFonts.SelectedItem)
         idx = 0
 
         If currentFont = "" Then currentFont = "default"
@@ -51,7 +51,7 @@ Public Class FrmTextSettings
 
         UpdateInhibit = True
 
-        cLayer = cmbLayer.GetItemText(cmbLayer.SelectedItem)
+        cLayer = Convert.ToString(cmbLayer.SelectedItem)
 
         cmbLayer.Items.Clear()
 
@@ -238,7 +238,7 @@ Public Class FrmTextSettings
         ' With several objects selected, only ApplyMultipleSettings runs here, whereas the text
         ' and slider handlers also call ConvertString afterwards.
         If GetSelectionCount() > 1 Then
-            ApplyMultipleSettings("Font", cmbFonts.GetItemText(cmbFonts.SelectedItem))
+            ApplyMultipleSettings("Font", Convert.ToString(cmbFonts.SelectedItem))
         Else
             ConvertString()
         End If
@@ -658,7 +658,7 @@ Public Class FrmTextSettings
         End If
         ' Every property of the current object is rewritten from the form controls. Any control
         ' that was not loaded from this object would overwrite its value.
-        [cObj].FontName = cmbFonts.GetItemText(cmbFonts.SelectedItem)
+        [cObj].FontName = Convert.ToString(cmbFonts.SelectedItem)
         [cObj].Layer = cmbLayer.SelectedIndex
         [cObj].Text = frmMain.txtString.Text
         [cObj].Height = Val(txtHeight.Text)

@@ -951,4 +951,24 @@ Got_Var2:
         Return strN
     End Function
 
+    ''' <summary>
+    ''' Returns the literal at Lp as GetValue scans it, sign and "#" included, and leaves Lp after it.
+    ''' </summary>
+    Private Function GetValueAsString(ByVal InpStr As String, ByRef Lp As Integer) As String
+        Dim sLp As Integer = Lp, FC As String, IsDec As Boolean = False
+        If Lp <= Len(InpStr) AndAlso InStr(1, "+-", Mid(InpStr, Lp, 1)) > 0 Then Lp += 1
+        If Lp <= Len(InpStr) AndAlso Mid(InpStr, Lp, 1) = "#" Then Lp += 1
+        Do While Lp <= Len(InpStr)
+            FC = Mid(InpStr, Lp, 1)
+            If InStr(1, "." & dpChar, FC) > 0 Then
+                If IsDec Then Exit Do
+                IsDec = True
+            ElseIf InStr(1, "0123456789", FC) = 0 Then
+                Exit Do
+            End If
+            Lp += 1
+        Loop
+        Return Mid(InpStr, sLp, Lp - sLp)
+    End Function
+
 End Module

@@ -51,7 +51,7 @@ Module modLicenseSecurity
 
 		' Loop through for each drive letter:
 		For Each strDrive As String In sDriveLetters
-			strPath = "Win32_LogicalDisk='" & strDrive.Substring(0, 2) & "'"
+			strPath = "Win32_LogicalDisk='" & Left(strDrive, 2) & "'"
 			mObj = New ManagementObject(strPath)
 
 			Dim PropEnum = mObj.Properties.GetEnumerator()
@@ -513,7 +513,7 @@ ErrorSub:
 	Public Function GenerateSerial() As String
 		Dim returnString As String = ""
 		Select Case PCode
-			Case modLicense.prodCode.EvnoLio
+			Case modLicense.prodCode.NCPlot
 				returnString = "04"
 			Case modLicense.prodCode.StickFont
 				returnString = "05"

@@ -629,7 +629,7 @@ ExitDraw:
                 Exit Sub
         End Select
         ' The direction is in degrees, as RotatePoint is given degrees here.
-        vAngle = GetAngle(CSng(X - rx1), CSng(Y - ry1)) / DToR                       'get angle in degrees
+        vAngle = GetAngle(CSng(X - rx1), CSng(Y - ry1)) / RadCnvt                       'get angle in degrees
         gPt.X = X
         gPt.Y = Y
         ' The arrowhead leg ends sit ePSize pixels back and to each side of the midpoint. They are
@@ -724,7 +724,7 @@ ExitDraw:
         sArc = CSng(Math.Abs(2 * ArcCosine((rSD - VP.PixelScale * 0.5) / rSD)))     'angle of 1 pixel rotation
         ' A zero step would never advance tArc, so the loop would not end. This happens when the
         ' radius is so large that the ratio rounds to 1, and one degree is used instead.
-        If sArc = 0 Then sArc = DToR                                                '1 degree when pixel angle is <= 0 value
+        If sArc = 0 Then sArc = RadCnvt                                                '1 degree when pixel angle is <= 0 value
 
         ' While panning, steps are 1.5 times longer and RoughDraw is set. Every arc drawn rewrites
         ' RoughDraw, so the flag reflects the last arc.
@@ -799,7 +799,7 @@ ExitDraw:
         End If
         ' Fixed 5-degree steps give 72 segments for a full circle whatever the zoom, unlike the
         ' pixel-based step in GrDrawArc.
-        sArc = 5 * DToR                                                             '5 degree increments for smooth printed plot
+        sArc = 5 * RadCnvt                                                             '5 degree increments for smooth printed plot
 
         RoughDraw = False                                                           'clear gross accuracy flag
         If gObj.Type = entType.CWArc Then                                           'CW arcs are drawn with negtive angles
@@ -850,7 +850,7 @@ ExitDraw:
         gRadius = CSng(dRadius)                                                     'get smaller radius for sine
         sRadius = CSng(dRadius * rRatio)                                            'get larger radius for cosine
 
-        rStep = DToR * 3                                                            'draw in 3 degree increments
+        rStep = RadCnvt * 3                                                            'draw in 3 degree increments
         GrTranslate(VP, gObj.StartPt, vx1, vy1)                                     'plot starting point
         If gObj.Type = entType.CWArc Then
             ' A CW arc whose start angle is not above its end angle crosses 0. It steps down to 0,

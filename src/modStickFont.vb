@@ -81,8 +81,8 @@ Private CharNextX As Double
                     ' Each line is moved from Location by its index × Height × (vSpacing / 50 +
                     ' 0.5), toward Angle + 270, which is straight down when Angle is 0. Example:
                     ' Height 10 with vSpacing 25 gives 10 per line; vSpacing 50 gives 15.
-                    X = tObject.Location.X + (Math.Cos((tObject.Angle + 270) * dToR) * ((ll) * ((tObject.Height * ((tObject.vSpacing / 50) + 0.5)))))
-                    Y = tObject.Location.Y + (Math.Sin((tObject.Angle + 270) * dToR) * ((ll) * ((tObject.Height * ((tObject.vSpacing / 50) + 0.5)))))
+                    X = tObject.Location.X + (Math.Cos((tObject.Angle + 270) * RadCnvt) * ((ll) * ((tObject.Height * ((tObject.vSpacing / 50) + 0.5)))))
+                    Y = tObject.Location.Y + (Math.Sin((tObject.Angle + 270) * RadCnvt) * ((ll) * ((tObject.Height * ((tObject.vSpacing / 50) + 0.5)))))
                 End If
             Next mLine
             ' Mirror 2 is applied again to the merged block about Location.Y, after the per-line
@@ -202,28 +202,28 @@ Private CharNextX As Double
                     If CancelOperation = True Then Exit For
                     mExt = mCharAngle - 90
                     eFile = CharToGeometry(Mid(tObj.Text, mNdx, 1), tObj.Height)
-                    ePoint.X = (Math.Cos((mCharAngle) * dToR) * mArad)
-                    ePoint.Y = (Math.Sin((mCharAngle) * dToR) * mArad)
+                    ePoint.X = (Math.Cos((mCharAngle) * RadCnvt) * mArad)
+                    ePoint.Y = (Math.Sin((mCharAngle) * RadCnvt) * mArad)
                     ' Stepping back half the width along the tangent centres the glyph on the ray
                     ' at mCharAngle.
-                    ePoint.X -= (Math.Cos((mExt) * dToR) * (charWidth / 2))
-                    ePoint.Y -= (Math.Sin((mExt) * dToR) * (charWidth / 2))
+                    ePoint.X -= (Math.Cos((mExt) * RadCnvt) * (charWidth / 2))
+                    ePoint.Y -= (Math.Sin((mExt) * RadCnvt) * (charWidth / 2))
                     TranslateChar(eFile, ePoint, mExt)
                     CopyGeometry(eFile, nFile)
                     ' The next angle starts from this glyph's left end, less the angle for the
                     ' advance charWidth × offSet. That angle comes from a triangle with two sides
                     ' of mArad and the advance as the third.
-                    mCharAngle = (GetAngle(ePoint.X, ePoint.Y) / dToR)
-                    mCharAngle -= (GetInsideAngle(mArad, mArad, (charWidth * offSet)) / dToR)
+                    mCharAngle = (GetAngle(ePoint.X, ePoint.Y) / RadCnvt)
+                    mCharAngle -= (GetInsideAngle(mArad, mArad, (charWidth * offSet)) / RadCnvt)
                     ' lineLen collects the swept angle in degrees, counting advances from the
                     ' second character on.
-                    If mNdx > 1 Then lineLen += GetInsideAngle(mArad, mArad, (charWidth * offSet)) / dToR
+                    If mNdx > 1 Then lineLen += GetInsideAngle(mArad, mArad, (charWidth * offSet)) / RadCnvt
                     If mNdx < Len(tObj.Text) Then
                         ' This load matters only for its side effect on charWidth. The next
                         ' character's half width is subtracted now, and its geometry is rebuilt at
                         ' the top of the next pass.
                         eFile = CharToGeometry(Mid(tObj.Text, (mNdx + 1), 1), tObj.Height)
-                        mCharAngle -= (GetInsideAngle(mArad, mArad, (charWidth * 0.5)) / dToR)
+                        mCharAngle -= (GetInsideAngle(mArad, mArad, (charWidth * 0.5)) / RadCnvt)
                     End If
                 Next
                 ' A single character sweeps no angle, so alignment does not turn it.
@@ -270,18 +270,18 @@ Private CharNextX As Double
                     ' Only the first character is loaded here. Later ones come from the look-ahead
                     ' load at the end of each pass, which also sets charWidth.
                     If mNdx = 1 Then eFile = CharToGeometry(Mid(tObj.Text, mNdx, 1), tObj.Height)
-                    mVector.Pt.X = (Math.Cos((mCharAngle) * dToR) * mArad)
-                    mVector.Pt.Y = (Math.Sin((mCharAngle) * dToR) * mArad)
-                    ePoint.X = mVector.Pt.X + (Math.Cos((mExt - 180) * dToR) * (charWidth / 2))
-                    ePoint.Y = mVector.Pt.Y + (Math.Sin((mExt - 180) * dToR) * (charWidth / 2))
+                    mVector.Pt.X = (Math.Cos((mCharAngle) * RadCnvt) * mArad)
+                    mVector.Pt.Y = (Math.Sin((mCharAngle) * RadCnvt) * mArad)
+                    ePoint.X = mVector.Pt.X + (Math.Cos((mExt - 180) * RadCnvt) * (charWidth / 2))
+                    ePoint.Y = mVector.Pt.Y + (Math.Sin((mExt - 180) * RadCnvt) * (charWidth / 2))
                     TranslateChar(eFile, ePoint, mExt)
                     CopyGeometry(eFile, nFile)
-                    mCharAngle = (GetAngle(ePoint.X, ePoint.Y) / dToR)
-                    mCharAngle += (GetInsideAngle(mArad, mArad, (charWidth * offSet)) / dToR)
-                    If mNdx > 1 Then lineLen += GetInsideAngle(mArad, mArad, (charWidth * offSet)) / dToR
+                    mCharAngle = (GetAngle(ePoint.X, ePoint.Y) / RadCnvt)
+                    mCharAngle += (GetInsideAngle(mArad, mArad, (charWidth * offSet)) / RadCnvt)
+                    If mNdx > 1 Then lineLen += GetInsideAngle(mArad, mArad, (charWidth * offSet)) / RadCnvt
                     If mNdx < Len(tObj.Text) Then
                         eFile = CharToGeometry(Mid(tObj.Text, (mNdx + 1), 1), tObj.Height)
-                        mCharAngle += (GetInsideAngle(mArad, mArad, (charWidth * 0.5)) / dToR)
+                        mCharAngle += (GetInsideAngle(mArad, mArad, (charWidth * 0.5)) / RadCnvt)
                     End If
                 Next
                 Select Case tObj.Alignment
@@ -488,7 +488,7 @@ bye:
                 .Center.X += iVector.Pt.X - midWidth : .Center.Y += iVector.Pt.Y
             End With
         Next
-        tAngle = (iVector.dDir / dToR) - 90
+        tAngle = (iVector.dDir / RadCnvt) - 90
         For mNdx = 1 To UBound(iFile)
             iFile(mNdx).StartPt = RotatePoint(iVector.Pt, iFile(mNdx).StartPt, tAngle)
             iFile(mNdx).EndPt = RotatePoint(iVector.Pt, iFile(mNdx).EndPt, tAngle)
