@@ -45,7 +45,7 @@ Partial Public Class FrmFontManager
         ' FontFolders is 1-based: ReDim (1) gives slots 0 and 1, and only slot 1 is filled.
         If IsNothing(CurCFG.FontFolders) Then
             ReDim CurCFG.FontFolders(1)
-            CurCFG.FontFolders(1) = myDataFolder & "\Fonts"
+            CurCFG.FontFolders(1) = IO.Path.Combine(myDataFolder, "Fonts")
             GetFontList()
         End If
 
@@ -181,7 +181,7 @@ Partial Public Class FrmFontManager
             CurCFG.FontFolders(UBound(CurCFG.FontFolders)) = sPath
         End If
         ' The path is quoted so folders with spaces reach the converter as one argument.
-        ShellFile(AppPath & "\ttf_to_chr.exe", "-PATH=""" & sPath & """")
+        ShellFile(IO.Path.Combine(AppPath, "ttf_to_chr.exe"), "-PATH=""" & sPath & """")
     End Sub
 
     Private Sub MnuFileExit_Click(sender As Object, e As EventArgs) Handles mnuFileExit.Click

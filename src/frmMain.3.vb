@@ -403,10 +403,10 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub MnuHelpShowHelp()
-        ShellFile(AppPath & "\Manuals\StickFont Help.chm", "")
+        ShellFile(IO.Path.Combine(AppPath, "Manuals", "StickFont Help.chm"), "")
     End Sub
     Private Sub MnuHelpShowReleaseNotes()
-        ShellFile(AppPath & "\Manuals\Release Notes.txt", "")
+        ShellFile(IO.Path.Combine(AppPath, "Manuals", "Release Notes.txt"), "")
     End Sub
 
 

@@ -135,7 +135,7 @@ ErrHandler:
 
         MyDialog.Filter = Filter
         MyDialog.Title = "Open A Font File"
-        MyDialog.InitialDirectory = AppPath & "\Fonts"
+        MyDialog.InitialDirectory = IO.Path.Combine(AppPath, "Fonts")
 
         ' On cancel nothing is assigned and the result is Nothing; only the error path returns an
         ' empty string.

@@ -115,7 +115,7 @@ Module modConfiguration
             ' layout a list has after it is loaded.
             ReDim .FontFolders(1)
             ' A reset replaces any loaded folder list with this single default folder.
-            .FontFolders(1) = myDataFolder & "\Fonts"
+            .FontFolders(1) = IO.Path.Combine(myDataFolder, "Fonts")
 
             With .defText
                 .Layer = 0

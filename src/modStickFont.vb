@@ -25,7 +25,7 @@ Private CharNextX As Double
         ReDim FontFiles(0)
         If UBound(CurCFG.FontFolders) = 0 Then
             ReDim CurCFG.FontFolders(1)
-            CurCFG.FontFolders(1) = myDataFolder & "\Fonts"
+            CurCFG.FontFolders(1) = IO.Path.Combine(myDataFolder, "Fonts")
         End If
         CheckFontFolders()
         For Each Folder In CurCFG.FontFolders
@@ -615,12 +615,12 @@ bye:
             FN = GetFName(strFontPath).ToLower
             FN = Replace(FN, ".chr", "")
             For Each sFolder As String In CurCFG.FontFolders
-                sChar = sFolder & "\" & FN & ".chr"
+                sChar = sFolder & IO.Path.DirectorySeparatorChar & FN & ".chr"
                 If Not System.IO.File.Exists(sChar) Then Continue For
                 lPath = sChar
                 Exit For
             Next
-            If lPath = "" Then lPath = AppPath & "\Fonts\default.chr"
+            If lPath = "" Then lPath = IO.Path.Combine(AppPath, "Fonts", "default.chr")
         Else
             lPath = strFontPath
         End If
