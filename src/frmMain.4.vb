@@ -560,6 +560,7 @@ ErrHandler:
             PanStart.Y = e.Y
             PanCorner.X = VP.Left
             PanCorner.Y = VP.Top
+            savedVP = VP
             Exit Sub
 
         ElseIf (bM = True) And (ZoomActive = False) Then
