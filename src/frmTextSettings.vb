@@ -660,7 +660,7 @@ Public Class FrmTextSettings
         ' that was not loaded from this object would overwrite its value.
         [cObj].FontName = Convert.ToString(cmbFonts.SelectedItem)
         [cObj].Layer = cmbLayer.SelectedIndex
-        [cObj].Text = frmMain.txtString.Text
+        [cObj].Text = Join(frmMain.txtString.Lines, vbNewLine)
         [cObj].Height = Val(txtHeight.Text)
         [cObj].Location.X = Val(txtXLoc.Text)
         [cObj].Location.Y = Val(txtYloc.Text)

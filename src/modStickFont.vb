@@ -63,11 +63,12 @@ Private CharNextX As Double
             For Each mLine In LineText
                 Application.DoEvents()
                 If CancelOperation = True Then Exit For
-                ' TextObject is a structure, so this is a copy. Changing its Text and Location
+                ' TextObject is a structure, so this is a copy. Changing its Text, Location and Radius
                 ' leaves tObject alone, though gFile still refers to the same array.
                 Dim lineObj As TextObject = tObject
                 lineObj.Text = Replace(mLine, vbLf, "")
                 lineObj.Location = ToPoint(X, Y)
+                lineObj.Radius = r
                 mFile = StringToGeometry(lineObj)
                 CopyGeometry(mFile, eFile)
                 ll += 1
@@ -85,9 +86,6 @@ Private CharNextX As Double
                     Y = tObject.Location.Y + (Math.Sin((tObject.Angle + 270) * RadCnvt) * ((ll) * ((tObject.Height * ((tObject.vSpacing / 50) + 0.5)))))
                 End If
             Next mLine
-            ' Mirror 2 is applied again to the merged block about Location.Y, after the per-line
-            ' mirroring.
-            If tObject.Mirror = 2 Then MirrorGeometryY(eFile, tObject.Location.Y)
             If tObject.OnArc = False Then
                 ' The merged block is realigned from its extents. Codes 2 and 8 centre it
                 ' vertically on Location, 5 centres it both ways, and 3, 6 and 9 put mP.Y on

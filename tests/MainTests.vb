@@ -1,3 +1,44 @@
+' The program's modules share globals, so the tests run one at a time
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Sets up the globals as Main() does, with a font folder of its own holding a small test font:
+''' "A" in the token form (a vertical stroke and a top bar), "B" in the plain form and "C" an arc.
+''' </summary>
+Friend Module TestSetup
+    Public ReadOnly Folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "StickFontTests")
+
+    Public Sub InitProject()
+        IO.Directory.CreateDirectory(IO.Path.Combine(Folder, "Fonts"))
+        IO.File.WriteAllLines(IO.Path.Combine(Folder, "Fonts", "default.chr"), {
+            "NCHR_20 10;",
+            "NCHR_41 10; S0,0 L0,21 L10,21",
+            "CHR_42 10 0,0,0,21,10,21;5,0,5,10",
+            "NCHR_43 10; S0,0 AC10,0 5,0"})
+        AppPath = Folder
+        myDataFolder = Folder
+        QuietConvert = True
+        CancelOperation = False
+        GetDefaultSettings()
+        ReDim TObjects(0)
+        ReDim TObjects(0).gFile(0)
+        ReDim gFile(0)
+        ReDim DXFBlocks(0)
+        ReDim DXFBlocks(0).BFile(0)
+        InitializeLayers()
+        GetFontList()
+        CharSetName = ""
+    End Sub
+
+    Public Function NewText(ByVal Text As String) As TextObject
+        Dim t As TextObject = CurCFG.defText
+        t.Text = Text
+        t.FontName = "default"
+        TextObjectToGeometry(t)
+        Return t
+    End Function
+End Module
+
 Public Class MainTests
 
     <Fact>
@@ -12,6 +53,156 @@ Public Class MainTests
         Assert.Equal(3.0, GetValue(s, i))
         Assert.Equal(0.0, GetValue(s, i))
         Assert.True(i > Len(s))
+    End Sub
+
+    <Fact>
+    Public Sub RegionalFormatWritesAPointInAnyCulture()
+        Dim Saved As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            Assert.Equal("1.5", RegionalFormat(1.5, "#####0.0###"))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Saved
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FontReaderReadsBothForms()
+        InitProject()
+        LoadCharacters("default")
+        ' Token form: pen moves with S, lines with L, at 21 units to the text height
+        Dim a() As GeometryEntity = CharToGeometry("A", 21)
+        Assert.Equal(2, UBound(a))
+        Assert.Equal(entType.Feed, a(2).Type)
+        Assert.Equal(New dPoint(0, 21), a(2).StartPt)
+        Assert.Equal(New dPoint(10, 21), a(2).EndPt)
+        ' Plain form: a stroke reads start and end, then chains; ";" starts a new stroke
+        Dim b() As GeometryEntity = CharToGeometry("B", 42)
+        Assert.Equal(3, UBound(b))
+        Assert.Equal(New dPoint(0, 42), b(2).StartPt)
+        Assert.Equal(New dPoint(20, 42), b(2).EndPt)
+        Assert.Equal(New dPoint(10, 0), b(3).StartPt)
+        Assert.Equal(New dPoint(10, 20), b(3).EndPt)
+        ' Arcs: end point, then centre
+        Dim c() As GeometryEntity = CharToGeometry("C", 21)
+        Assert.Equal(entType.CWArc, c(1).Type)
+        Assert.Equal(New dPoint(5, 0), c(1).Center)
+    End Sub
+
+    <Fact>
+    Public Sub InsertedTextIsDrawnAndSaved()
+        InitProject()
+        ' Edit > Insert New Text: one object with the default settings and its geometry
+        ReDim Preserve TObjects(1)
+        TObjects(1) = NewText("AB")
+        Assert.Equal(5, UBound(TObjects(1).gFile))
+        Dim Path As String = IO.Path.Combine(Folder, "text.stk")
+        WriteStickFontProjectFile(Path, False)
+        ReDim TObjects(0)
+        ReadStickFontProjectFile(Path)
+        Assert.Equal(1, UBound(TObjects))
+        Assert.Equal("AB", TObjects(1).Text)
+    End Sub
+
+    <Fact>
+    Public Sub LinesOfTextOnAnArcLieOnTheirOwnCircles()
+        InitProject()
+        Dim t As TextObject = CurCFG.defText
+        t.Text = "A" & vbCrLf & "A"
+        t.FontName = "default"
+        t.OnArc = True
+        t.Radius = 10
+        TextObjectToGeometry(t)
+        Dim r() As Double = t.gFile.Skip(1).Select(Function(e) Math.Sqrt(e.StartPt.X ^ 2 + e.StartPt.Y ^ 2)).ToArray()
+        ' Line 1 stands on radius 10, line 2 one line pitch (1.5 x height) inside it
+        Assert.Equal(10.0, r.Take(2).Min(), 1)
+        Assert.Equal(8.5, r.Skip(2).Min(), 1)
+    End Sub
+
+    <Fact>
+    Public Sub MirrorYTurnsEveryLineUpsideDown()
+        InitProject()
+        Dim One As TextObject = CurCFG.defText, Two As TextObject
+        One.Mirror = 2
+        One.Text = "A"
+        One.FontName = "default"
+        Two = One
+        Two.Text = "A" & vbCrLf & "A"
+        TextObjectToGeometry(One)
+        TextObjectToGeometry(Two)
+        ' Mirrored, the bar of "A" lies at the foot of its stroke, as in one-line text
+        For Each g() As GeometryEntity In {One.gFile, Two.gFile}
+            For k As Integer = 1 To UBound(g) Step 2
+                Assert.Equal(Math.Min(g(k).StartPt.Y, g(k).EndPt.Y), g(k + 1).StartPt.Y, 6)
+            Next
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub UndoStackKeepsStatesAfterEachCommand()
+        InitProject()
+        UndoStackDepth = 3
+        ClearUndoStack()
+        PushToUndoStack(cmdType.CMD_NONE)
+        Assert.Equal(-1, CanUndo())
+
+        ReDim Preserve TObjects(1)
+        TObjects(1) = NewText("A")
+        Assert.True(ProjectChanged())
+        PushToUndoStack(cmdType.CMD_NEW_TEXT)
+        ' Selection is not an edit, a change inside the geometry is
+        TObjects(1).Selected = True
+        Assert.False(ProjectChanged())
+        TObjects(1).gFile(1).StartPt.X += 1
+        Assert.True(ProjectChanged())
+        TObjects(1).gFile(1).StartPt.X -= 1
+
+        TObjects(1).Height = 2
+        PushToUndoStack(cmdType.CMD_HEIGHT_CHANGED)
+        Assert.Equal(cmdType.CMD_HEIGHT_CHANGED, CType(CanUndo(), cmdType))
+        DoUndo()
+        Assert.Equal(1.0, TObjects(1).Height)
+        Assert.Equal(cmdType.CMD_HEIGHT_CHANGED, CType(CanRedo(), cmdType))
+        DoRedo()
+        Assert.Equal(2.0, TObjects(1).Height)
+
+        ' A new command drops the redo entries
+        DoUndo()
+        ReDim gFile(1)
+        PushToUndoStack(cmdType.CMD_BGND_DRAWING_SHIFT)
+        Assert.Equal(-1, CanRedo())
+
+        ' Only UndoStackDepth states are kept
+        ReDim gFile(2)
+        PushToUndoStack(cmdType.CMD_BGND_DRAWING_SHIFT)
+        DoUndo()
+        DoUndo()
+        Assert.Equal(-1, CanUndo())
+        Assert.Equal(1, UBound(TObjects))
+    End Sub
+
+    <Fact>
+    Public Sub QuietConvertWritesGCodeAndEnds()
+        InitProject()
+        ReDim Preserve TObjects(1)
+        TObjects(1) = NewText("AB")
+        Dim Project As String = IO.Path.Combine(Folder, "quiet.stk")
+        Dim Output As String = IO.Path.Combine(Folder, "quiet out.nc")
+        WriteStickFontProjectFile(Project, False)
+        If IO.File.Exists(Output) Then IO.File.Delete(Output)
+
+        ' The program as a user runs it, with a home of its own
+        Dim Home As String = IO.Path.Combine(Folder, "home")
+        If IO.Directory.Exists(Home) Then IO.Directory.Delete(Home, True)
+        Dim Exe As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "StickFont.exe")
+        Dim psi As New ProcessStartInfo("mono", """" & Exe & """ -QUIETCONVERT """ & Project & """ """ & Output & """") With {.UseShellExecute = False}
+        psi.EnvironmentVariables("HOME") = Home
+        Using p As Process = Process.Start(psi)
+            Assert.True(p.WaitForExit(90000))
+        End Using
+        Dim GCode As String = IO.File.ReadAllText(Output)
+        Assert.Contains("G01 Z0.0 F5.0", GCode)
+        Assert.Contains("F25.0", GCode)
     End Sub
 
 End Class
