@@ -345,7 +345,12 @@ Friend Module modMain
             Exit Sub
         End If
         Try
-            Process.Start(New ProcessStartInfo(fPath, Args) With {.UseShellExecute = True})
+            If Environment.OSVersion.Platform = PlatformID.Unix AndAlso GetFExt(fPath).ToLower <> "exe" Then
+                ' Mono's shell does not open documents, so xdg-open opens them with their program
+                Process.Start(New ProcessStartInfo("xdg-open", """" & fPath & """") With {.UseShellExecute = False})
+            Else
+                Process.Start(New ProcessStartInfo(fPath, Args) With {.UseShellExecute = True})
+            End If
         Catch ex As Exception
             MsgM = "Could not open the file:" & vbCrLf & fPath & vbCrLf & vbCrLf & ex.Message
             MsgR = MsgBox(MsgM, MsgBoxStyle.Exclamation, "StickFont")
