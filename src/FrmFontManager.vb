@@ -75,7 +75,7 @@ Partial Public Class FrmFontManager
                 lvFonts.Items.Add(itmX)
                 For Each file As String In IO.Directory.GetFiles(SingleFolder, "*.chr")
                     s = ProperCase(GetFName(file))
-                    itmX = New ListViewItem() With {.Text = s}
+                    itmX = New ListViewItem() With {.Text = s, .Tag = file}
                     If IsDuplicate(s, AllFonts) Then
                         itmX.BackColor = Color.LightGray
                     End If
@@ -204,12 +204,12 @@ Partial Public Class FrmFontManager
         Dim spath As String = ""
         For i = 0 To lvFonts.Items.Count - 1
             ' Folder header rows are found only by their yellow back colour, which must match the
-            ' colour DisplaySettings gives them. Each font row is deleted from the folder of the
-            ' nearest header above it, and a selected header is never deleted.
+            ' colour DisplaySettings gives them. Each font row deletes the file DisplaySettings
+            ' stored in its Tag, and a selected header is never deleted.
             If lvFonts.Items(i).BackColor = Color.Yellow Then ' Header path
                 spath = lvFonts.Items(i).Text
             ElseIf lvFonts.Items(i).Selected = True Then
-                Dim sFileToDelete As String = spath & "\" & lvFonts.Items(i).Text
+                Dim sFileToDelete As String = lvFonts.Items(i).Tag
                 If IO.File.Exists(sFileToDelete) Then
                     IO.File.Delete(sFileToDelete)
                 End If
