@@ -50,8 +50,6 @@ Public Class FrmPrintPreview
         pVP = Nothing
         pVP = VP
         SetScale(pVP, picPreview)
-
-        DrawViewport(pVP, picPreview, Nothing)
     End Sub
 
     Private Sub FrmPrintPreview_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
@@ -265,7 +263,7 @@ Err_Handler:
         dlgOutput.Title = "Save As"
         If dlgOutput.ShowDialog = Windows.Forms.DialogResult.OK Then
             strSaveFileName = dlgOutput.FileName
-            picPreview.Image.Save(strSaveFileName)
+            picPreview.Image.Save(strSaveFileName, Imaging.ImageFormat.Bmp)
         End If
 
         Exit Sub
