@@ -28,6 +28,7 @@ Public Class FrmColorPicker
         lblColor.BackColor = modColors.LongToColor(PickedColor)
         ' Negative n means palette entry |n|-1; zero or positive is a raw colour value.
         selColor = PickedColor
+        modMain.PickedColor = -1000 ' only Ok picks, so the close box cancels like Cancel
 
         picColors.Image = bm
         picColors.Refresh()

@@ -292,6 +292,7 @@ Public Class frmLayers
         UnSelectAll()
         SelectLayer(ActiveLayer)
         DeleteSelected()
+        FrmTextSettings.DisableSettings()
 
         ' At least one layer always remains. The only layer is reset to "Default" and enabled
         ' instead of being removed.

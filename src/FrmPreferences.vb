@@ -74,6 +74,7 @@ Public Class FrmPreferences
     End Sub
 
     Private Sub SldPointMarkerSize_ValueChanged(sender As Object, e As EventArgs) Handles sldPointMarkerSize.ValueChanged
+        If Not IsHandleCreated Then Exit Sub ' Mono raises this from the designer's Minimum, before Load
         PREFS.PointMarkerSize = sldPointMarkerSize.Value
         ' Shows the value on a second line, for example "= 5".
         lblPointMarkerSize.Text = "Size of point marker" & vbCrLf & "= " & PREFS.PointMarkerSize
@@ -83,6 +84,7 @@ Public Class FrmPreferences
     End Sub
 
     Private Sub SldPickDistance_ValueChanged(sender As Object, e As EventArgs) Handles sldPickDistance.ValueChanged
+        If Not IsHandleCreated Then Exit Sub
         PREFS.PickDistance = sldPickDistance.Value
         lblPickDistance.Text = "Picking distance" & vbCrLf & "= " & PREFS.PickDistance
     End Sub
