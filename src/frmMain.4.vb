@@ -223,7 +223,7 @@ ErrHandler:
 
             Case "SNC"
                 If Not bInsert Then
-                    ReDim gFile(0)
+                    ClearDrawing(VP, Pic1)
                     ZoomWindowExtents(VP, Pic1, False)
                     stMessage.Text = ""
                     Me.Refresh()
@@ -241,7 +241,7 @@ ErrHandler:
 
             Case "NC"
                 If Not bInsert Then
-                    ReDim gFile(0)
+                    ClearDrawing(VP, Pic1)
                     ZoomWindowExtents(VP, Pic1, False)
                     stMessage.Text = ""
                     Me.Refresh()

@@ -278,6 +278,7 @@ Re_Fire:
         GrCode230 = 0
         cColor = 0
         gGroup = 0
+        DXFEntType = ""
         gCount = 0                      'done Before for BlocksOnly, reset it now for when loading a new DXF file
         bCode = True                    'start with Group code (False is a Group data line)
 
@@ -690,7 +691,19 @@ Re_Fire:
                             End Select
 
                         Case "TEXT"
-
+                            Select Case GrCode
+                                Case 1
+                                    tObj.Text = rLine
+                                Case 10
+                                    tObj.Location.X = Val(GrData)
+                                Case 20
+                                    tObj.Location.Y = Val(GrData)
+                                Case 40
+                                    tObj.Height = Val(GrData)
+                                Case 50
+                                    tObj.Angle = Val(GrData)
+                                Case Else
+                            End Select
 
                         Case "INSERT"
                             Select Case GrCode
@@ -891,7 +904,7 @@ ErrOut:
                 ReDim Knots(cv + degree)
 
                 '--------------build knots array
-                SplineKnots(Knots, cv, degree)
+                SplineKnots(Knots, cv - 1, degree)
 
                 ReDim Outp(Sres)
 
@@ -1014,15 +1027,15 @@ ErrOut:
 
             Case "TEXT"
                 tObj.FontName = AppPath & "\default.chr"
-                tObj.gFile = gFile
-
-                ReDim Preserve TObjects(UBound(TObjects) + 1)
-                TObjects(UBound(TObjects)) = tObj
-
                 tObj.Alignment = TextAlign.TopLeft
                 tObj.Scaling = 50
                 tObj.Spacing = 50
                 tObj.vSpacing = 50
+                TextObjectToGeometry(tObj)
+
+                ReDim Preserve TObjects(UBound(TObjects) + 1)
+                TObjects(UBound(TObjects)) = tObj
+                tObj = Nothing
 
         End Select
 

@@ -264,8 +264,10 @@ DoErr:
                     tVal = GetDistance(eObj.StartPt, eObj.Center)
                     ' The radius is capped at 5000 before the centre is recomputed from it.
                     If tVal > 5000 Then tVal = 5000
+                    ' A negative radius keeps the centre that I and J give for an arc over 180 degrees.
+                    If GetSweepAngle(eObj) > Math.PI Then tVal = -tVal
                     'I have a false arc ?
-                    GetArcCenterP(eObj, tVal)
+                    If GetDistance(eObj.StartPt, eObj.EndPt) > 0 Then GetArcCenterP(eObj, tVal)
                 End If
                 LastPoint = eObj.EndPt
             Else 'Must be a move Or line / close (G00,01)

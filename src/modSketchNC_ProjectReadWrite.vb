@@ -370,7 +370,7 @@ Public Sub WriteSketchNCProjectFile(ByVal fPath As String, Optional ByVal bSelec
             gE = modStickFont.TObjects(i).gFile(j)
             ' bSelectedOnly filters only text-object entities. Background entities in the loop
             ' below are always written.
-            If bSelectedOnly And gE.Selected = False Then Continue For
+            If bSelectedOnly And modStickFont.TObjects(i).Selected = False Then Continue For
             Select Case gE.Type
                 ' Rapid moves are written as *LINE, which the reader loads back as Feed.
                 Case entType.Feed, entType.Rapid

@@ -36,7 +36,7 @@ Module modSpline
         ' the sum would be zero, so the endpoint is set directly.
         Outp(Res - 1) = Inp(n)
     End Sub
-    Private Sub SplinePoint(u As Double(), n As Integer, t As Integer, v As Single, Control() As modGeometry.dPoint, output As modGeometry.dPoint)
+    Private Sub SplinePoint(u As Double(), n As Integer, t As Integer, v As Single, Control() As modGeometry.dPoint, ByRef output As modGeometry.dPoint)
         Dim k As Integer
         Dim b As Single
         output.X = 0

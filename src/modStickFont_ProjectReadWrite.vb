@@ -526,7 +526,8 @@ ReadProjectFile_Error:
         FileClose(FNum)
 
         ' Reached only when every write succeeded. On an error the function returns False and the
-        ' edit flag, project name and recent-file list stay unchanged.
+        ' edit flag, project name and recent-file list stay unchanged, as after a selection-only save.
+        If bSelectedOnly Then Return True
         frmMain.SetEditFlag(False)
 
         ProjectName = fPath

@@ -1,0 +1,179 @@
+' Project files, export and import through the program's own readers and writers.
+Public Class FileTests
+    Implements IDisposable
+
+    Private ReadOnly Dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "FileTests" & Guid.NewGuid().ToString("N"))
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If IO.Directory.Exists(Dir) Then IO.Directory.Delete(Dir, True)
+    End Sub
+
+    ' An empty project set up as Main() does, with the fonts that are copied beside the tests
+    Private Sub NewProject()
+        AppPath = AppDomain.CurrentDomain.BaseDirectory
+        myDataFolder = AppPath
+        QuietConvert = True
+        IO.Directory.CreateDirectory(Dir)
+        GetDefaultSettings()
+        ReDim TObjects(0) : ReDim TObjects(0).gFile(0)
+        ReDim gFile(0)
+        ReDim DXFBlocks(0) : ReDim DXFBlocks(0).BFile(0)
+        InitializeLayers()
+        GetFontList()
+    End Sub
+
+    ' "AB" on layer Default, "OC" selected on layer Engrave, and a background line and arc
+    Private Sub MakeProject()
+        NewProject()
+        ReDim Preserve DXFLayers(1)
+        DXFLayers(1) = DXFLayers(0) : DXFLayers(1).Name = "Engrave"
+        For Each s In {"AB", "OC"}
+            ReDim Preserve TObjects(UBound(TObjects) + 1)
+            TObjects(UBound(TObjects)) = CurCFG.defText
+            With TObjects(UBound(TObjects))
+                .Text = s : .FontName = "default" : .Height = 10 : .Selected = (s = "OC")
+                .Layer = UBound(TObjects) - 1 : .Location = ToPoint(0, 20 * UBound(TObjects))
+            End With
+            TextObjectToGeometry(TObjects(UBound(TObjects)))
+        Next
+        gFile = {Nothing, New GeometryEntity(entType.Feed, ToPoint(0, 0), ToPoint(10, 0)),
+                 New GeometryEntity(entType.CCWArc, ToPoint(10, 0), ToPoint(0, 10), ToPoint(0, 0))}
+    End Sub
+
+    Private Function F(name As String) As String
+        Return IO.Path.Combine(Dir, name)
+    End Function
+
+    <Fact>
+    Public Sub ProjectWriteReadAndSaveSelected()
+        MakeProject()
+        Dim nOC As Integer = UBound(TObjects(2).gFile)
+        ProjectName = F("old.stk")
+        Assert.True(WriteStickFontProjectFile(F("sel.stk"), True))
+        ' Saving the selection must not make that file the project
+        Assert.Equal(F("old.stk"), ProjectName)
+        ' All selected: the writer as a full save uses it, without the main window's title and list
+        TObjects(1).Selected = True
+        Assert.True(WriteStickFontProjectFile(F("all.stk"), True))
+        NewProject()
+        ReadStickFontProjectFile(F("all.stk"))
+        Assert.Equal(2, UBound(TObjects))
+        Assert.Equal("OC", TObjects(2).Text)
+        Assert.Equal("Engrave", DXFLayers(TObjects(2).Layer).Name)
+        Assert.Equal(nOC, UBound(TObjects(2).gFile))
+        Assert.Equal(2, UBound(gFile))
+        Assert.Equal(entType.CCWArc, gFile(2).Type)
+        ReadStickFontProjectFile(F("sel.stk"))
+        Assert.Equal(1, UBound(TObjects))
+        Assert.Equal("OC", TObjects(1).Text)
+    End Sub
+
+    <Fact>
+    Public Sub DXFExportImport()
+        MakeProject()
+        Dim n As Integer = UBound(TObjects(1).gFile) + UBound(TObjects(2).gFile) + UBound(gFile)
+        SaveDXFFile(F("all.dxf"))
+        SaveDXFFile(F("sel.dxf"), True)
+        Assert.True(LoadDXFLayer(F("all.dxf"), "", True))
+        Assert.Equal(n, UBound(gFile))
+        ' A second file read gets nothing left over from the first
+        Assert.True(LoadDXFLayer(F("sel.dxf"), "", True))
+        Assert.Equal(UBound(TObjects(2).gFile) + 2, UBound(gFile))
+        Assert.Equal(10.0, gFile(UBound(gFile)).EndPt.Y, 9)
+    End Sub
+
+    <Fact>
+    Public Sub GCodeMultipleZPassesReadBack()
+        MakeProject()
+        With DXFLayers(1).GSettings
+            .EnableZStep = True : .ZTop = 0 : .ZStep = 0.1 : .ZDepth = -0.25
+        End With
+        DXFLayers(0).Enable = False
+        SaveProjectAsGCode(F("oc.nc"))
+        Dim t As String = IO.File.ReadAllText(F("oc.nc"))
+        Assert.Contains("( OC )", t)
+        Assert.DoesNotContain("( AB )", t)
+        Dim n As Integer = Split(t, "Z-0.1 F").Length - 1   ' one plunge per chain and pass
+        Assert.True(n > 0)
+        Assert.Equal(n, Split(t, "Z-0.2 F").Length - 1) : Assert.Equal(n, Split(t, "Z-0.25 F").Length - 1)
+        Dim g(0) As GeometryEntity
+        GCodeToGeometry(g, F("oc.nc"))
+        ' At each depth every cut of the text comes back on the text's own points
+        For Each z In {-0.1, -0.2, -0.25}
+            Dim cuts = g.Where(Function(e) e.StartPt.Z = z And e.EndPt.Z = z).ToList()
+            cuts.Insert(0, Nothing)
+            Assert.Equal(UBound(TObjects(2).gFile), cuts.Count - 1)
+            Dim x = TObjects(2).Extents(), y = GetExtents(cuts.ToArray())
+            Assert.Equal(x.mP.X, y.mP.X, 3) : Assert.Equal(x.pP.Y, y.pP.Y, 3)
+        Next
+        ' Arcs by I and J keep their centres: a 270 degree arc and a full circle
+        IO.File.WriteAllText(F("arcs.nc"), "G00X10Y0" & vbCrLf & "G02X0Y10I-10J0" & vbCrLf & "G03X0Y10I0J-5" & vbCrLf)
+        ReDim g(0)
+        GCodeToGeometry(g, F("arcs.nc"))
+        Assert.True(GetDistance(g(1).Center, ToPoint(0, 0)) < 0.000001)
+        Assert.Equal(ToPoint(0, 5), g(2).Center)
+    End Sub
+
+    <Fact>
+    Public Sub SketchNCWriteReadAndExportSelected()
+        MakeProject()
+        Dim nOC As Integer = UBound(TObjects(2).gFile)
+        WriteSketchNCProjectFile(F("all.snc"))
+        WriteSketchNCProjectFile(F("sel.snc"), True)
+        ReDim gFile(0)
+        ReadSketchNCProjectFile(F("all.snc"))
+        Assert.Equal(UBound(TObjects(1).gFile) + nOC + 2, UBound(gFile))
+        ReDim gFile(0)
+        ReadSketchNCProjectFile(F("sel.snc"))
+        Assert.Equal(nOC + 2, UBound(gFile))
+        Assert.Equal(entType.CCWArc, gFile(nOC + 2).Type)
+    End Sub
+
+    <Fact>
+    Public Sub DXFImportSplineAndText()
+        NewProject()
+        IO.File.WriteAllLines(F("st.dxf"), Split(
+            "0|SECTION|2|ENTITIES|0|SPLINE|8|0|70|8|71|3|72|8|73|4|10|0|20|0|10|10|20|20|10|20|20|20|10|30|20|0|" &
+            "0|TEXT|8|0|10|5|20|40|40|10|50|90|1|Hi 2|0|TEXT|8|0|10|50|20|0|40|5|1|lo|0|ENDSEC|0|EOF", "|"))
+        Assert.True(LoadDXFLayer(F("st.dxf"), "", True))
+        ' 25 points per control point, from the first to the last in short steps
+        Assert.Equal(99, UBound(gFile))
+        Assert.Equal(ToPoint(0, 0), gFile(1).StartPt)
+        Assert.Equal(ToPoint(30, 0), gFile(99).EndPt)
+        For i = 1 To 99
+            Assert.InRange(GetDistance(gFile(i).StartPt, gFile(i).EndPt), 0.1, 1)
+        Next
+        Assert.InRange(GetExtents(gFile).pP.Y, 19, 20)
+        Assert.Equal(2, UBound(TObjects))
+        Assert.Equal("Hi 2", TObjects(1).Text)
+        Assert.Equal(90.0, TObjects(1).Angle)
+        Assert.Equal(0.0, TObjects(2).Angle)
+        ' The text's own geometry, not the background's
+        Dim t = TObjects(1).Extents()
+        ' Top left at (5, 40), turned 90 degrees: it runs up from there, 10 wide
+        Assert.InRange(t.mP.X, 4.99, 6) : Assert.InRange(t.pP.X, 14, 15.01) : Assert.InRange(t.mP.Y, 39.99, 41)
+        Assert.True(t.pP.Y > 60)
+        SaveProjectAsGCode(F("t.nc"))
+        Assert.Contains("( Hi 2 )", IO.File.ReadAllText(F("t.nc")))
+    End Sub
+
+    <Fact>
+    Public Sub BackgroundFlipShiftScale()
+        NewProject()
+        gFile = {Nothing, New GeometryEntity(entType.CCWArc, ToPoint(25.4, 0), ToPoint(0, 25.4), ToPoint(0, 0))}
+        ' The mirror lines and factors of the Background menu's commands
+        MirrorGeometry(gFile, New GeometryEntity(entType.Feed, ToPoint(0, 0), ToPoint(0, 100), Nothing))
+        Assert.Equal(-25.4, gFile(1).StartPt.X, 9) : Assert.Equal(0.0, gFile(1).StartPt.Y, 9)
+        Assert.Equal(entType.CWArc, gFile(1).Type)
+        MirrorGeometry(gFile, New GeometryEntity(entType.Feed, ToPoint(0, 0), ToPoint(100, 0), Nothing))
+        Assert.Equal(0.0, gFile(1).EndPt.X, 9) : Assert.Equal(-25.4, gFile(1).EndPt.Y, 9)
+        Assert.Equal(entType.CCWArc, gFile(1).Type)
+        ShiftGeometry(gFile, ToPoint(25.4, 25.4))
+        ScaleGeometry(gFile, ZeroPt, 1 / 25.4, 1 / 25.4)
+        Assert.Equal(0.0, gFile(1).StartPt.X, 9) : Assert.Equal(1.0, gFile(1).StartPt.Y, 9)
+        Assert.Equal(1.0, gFile(1).Center.X, 9) : Assert.Equal(0.0, gFile(1).EndPt.Y, 9)
+        ScaleGeometry(gFile, ZeroPt, 25.4, 25.4)
+        Assert.Equal(25.4, gFile(1).Center.X, 9)
+    End Sub
+
+End Class
