@@ -524,6 +524,7 @@ ErrHandler:
                     CurCFG.GridON = True
                 End If
                 SetGridStatus(CurCFG.GridON)
+                DrawViewport(VP, Pic1)
         End Select
     End Sub
 

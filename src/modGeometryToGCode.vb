@@ -8,6 +8,9 @@ Module modGeometryToGCode
     Public defLayer As LayerData
     Public BlockNumber As Integer
     Private dProgressVal As Single = 0
+    ' The tool position incremental output has told the machine, carried from one chain and text
+    ' object to the next. Each export starts it at 0,0,0.
+    Private ToolPos As dPoint
 
     Public Sub SaveProjectAsGCode(fPath As String, Optional bSelectedOnly As Boolean = False)
         If fPath = "" Then Exit Sub
@@ -25,6 +28,7 @@ Module modGeometryToGCode
         ' The block counter is pre-incremented, so it starts one increment early. With first block
         ' 1 and increment 1 it starts at 0, and the first number written is N1.
         BlockNumber = PosT.NumFirstBlock - PosT.NumBlockInc
+        ToolPos = Nothing
         PrintLine(fnum, NumberBlocks(PosT.GHeader))
         ' Each pass of this loop writes only the objects on one layer, so the file is ordered by
         ' layer from 0 to UBound(DXFLayers).
@@ -92,9 +96,7 @@ Module modGeometryToGCode
         StartPt.X = -999999
         StartPt.Y = -999999
         StartPt.Z = -999999
-        EndPt2.X = 0
-        EndPt2.Y = 0
-        EndPt2.Z = 0
+        EndPt2 = ToolPos
         DecimalPathY = ""
         DecimalPathX = ""
         ' With Decimals 4 the format becomes "#####0.0###": at least one and at most four decimal
@@ -289,10 +291,12 @@ Module modGeometryToGCode
             If PosT.IncrementalOutput = True Then
                 aStr1 = RegionalFormat(GLayer.ZRetract - EndPt2.Z, vF)
                 PrintLine(fnum, BlockNum() & "G00Z" & aStr1)
+                EndPt2.Z = EndPt2.Z + Val(aStr1)
             Else
                 PrintLine(fnum, BlockNum() & "G00Z" & RegionalFormat(GLayer.ZRetract, vF))
             End If
         End If
+        ToolPos = EndPt2
         FileClose(fnum)
         EndString = File.ReadAllText(fPath)
         Return EndString
@@ -350,13 +354,11 @@ lError:
     ''' </summary>
     Public Function GeometryToGCodeMultipleZStep(pFile() As GeometryEntity) As String
         On Error GoTo lError
-        ' StartPt here is the tool position the machine has been told, starting at 0,0,0.
-        ' Incremental deltas are measured from it.
+        ' StartPt here is the tool position the machine has been told, starting where the chain
+        ' before left it (ToolPos). Incremental deltas are measured from it.
         Dim i As Integer, StartPt As dPoint, FeedRate As Single
         Dim TFeedR As LayerData, e As GeometryEntity, c As dPoint, EndPt2 As dPoint, CurrentGCode As Single = 0
-        StartPt.X = 0
-        StartPt.Y = 0
-        StartPt.Z = 0
+        StartPt = ToolPos
         Dim DecimalPathX As String, DecimalPathY As String, workString As String
         Dim EndString As String = "", tString As String = ""
         vF = "#####0.0"
@@ -534,6 +536,7 @@ lError:
         Else
             PrintLine(fnum, BlockNum() & "G00Z" & RegionalFormat(TFeedR.ZRetract, vF))
         End If
+        ToolPos = StartPt
         FileClose(fnum)
         EndString = File.ReadAllText(fPath)
         Return EndString

@@ -115,6 +115,27 @@ Public Class FileTests
     End Sub
 
     <Fact>
+    Public Sub IncrementalGCodeReadsBackLikeAbsolute()
+        MakeProject()
+        With DXFLayers(1).GSettings
+            .EnableZStep = True : .ZTop = 0 : .ZStep = 0.1 : .ZDepth = -0.25
+        End With
+        SaveProjectAsGCode(F("abs.nc"))
+        PosT.IncrementalOutput = True : PosT.GHeader = "G91"
+        SaveProjectAsGCode(F("inc.nc"))
+        Dim a(0) As GeometryEntity, b(0) As GeometryEntity
+        GCodeToGeometry(a, F("abs.nc"))
+        GCodeToGeometry(b, F("inc.nc"))
+        ' Every move of both texts, on one and on several passes, ends where the absolute one does
+        Assert.Equal(UBound(a), UBound(b))
+        For i = 1 To UBound(a)
+            Assert.InRange(b(i).EndPt.X - a(i).EndPt.X, -0.001, 0.001)
+            Assert.InRange(b(i).EndPt.Y - a(i).EndPt.Y, -0.001, 0.001)
+            Assert.InRange(b(i).EndPt.Z - a(i).EndPt.Z, -0.001, 0.001)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub SketchNCWriteReadAndExportSelected()
         MakeProject()
         Dim nOC As Integer = UBound(TObjects(2).gFile)
