@@ -239,7 +239,7 @@ ErrHandler:
                 End If
                 LoadDXFFile(fPath, bInsert)
 
-            Case "NC"
+            Case "NC", PosT.NCFileExtension.ToUpper
                 If Not bInsert Then
                     ClearDrawing(VP, Pic1)
                     ZoomWindowExtents(VP, Pic1, False)
