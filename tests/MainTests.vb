@@ -105,6 +105,31 @@ Public Class MainTests
     End Sub
 
     <Fact>
+    Public Sub EditMenuDuplicatesInvertsDeletesAndSelectsAll()
+        InitProject()
+        ReDim Preserve TObjects(2)
+        TObjects(1) = NewText("A")
+        TObjects(2) = NewText("B")
+        TObjects(1).Selected = True
+        Dim f As New frmMain()
+        ' The text settings panel's lists, as FrmMain_Shown and the layers panel fill them
+        Global.StickFont.My.MyProject.Forms.FrmTextSettings.UpdateFontList()
+        Global.StickFont.My.MyProject.Forms.FrmTextSettings.UpdateLayerList()
+        ' The copy takes over the selection
+        f.mnuEditDuplicateSelected.PerformClick()
+        Assert.Equal(3, UBound(TObjects))
+        Assert.Equal("A", TObjects(3).Text)
+        Assert.Equal({False, False, True}, TObjects.Skip(1).Select(Function(t) t.Selected))
+        f.mnuEditInvertSelection.PerformClick()
+        Assert.Equal({True, True, False}, TObjects.Skip(1).Select(Function(t) t.Selected))
+        f.mnuEditDelete.PerformClick()
+        Assert.Equal(1, UBound(TObjects))
+        Assert.False(TObjects(1).Selected)
+        f.mnuEditSelectAll.PerformClick()
+        Assert.True(TObjects(1).Selected)
+    End Sub
+
+    <Fact>
     Public Sub LinesOfTextOnAnArcLieOnTheirOwnCircles()
         InitProject()
         Dim t As TextObject = CurCFG.defText
