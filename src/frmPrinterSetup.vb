@@ -91,7 +91,7 @@ Public Class frmPrinterSetup
     End Sub
 
     Private Sub BtnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
-        CancelOperation = True
+        ' FormClosing sets CancelOperation, as for every close but OK
         Close()
     End Sub
 

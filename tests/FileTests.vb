@@ -10,16 +10,8 @@ Public Class FileTests
 
     ' An empty project set up as Main() does, with the fonts that are copied beside the tests
     Private Sub NewProject()
-        AppPath = AppDomain.CurrentDomain.BaseDirectory
-        myDataFolder = AppPath
-        QuietConvert = True
         IO.Directory.CreateDirectory(Dir)
-        GetDefaultSettings()
-        ReDim TObjects(0) : ReDim TObjects(0).gFile(0)
-        ReDim gFile(0)
-        ReDim DXFBlocks(0) : ReDim DXFBlocks(0).BFile(0)
-        InitializeLayers()
-        GetFontList()
+        EmptyProject(AppDomain.CurrentDomain.BaseDirectory)
     End Sub
 
     ' "AB" on layer Default, "OC" selected on layer Engrave, and a background line and arc

@@ -1,3 +1,5 @@
+Imports System.Windows.Forms
+
 ' The program's modules share globals, so the tests run one at a time
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
@@ -15,8 +17,14 @@ Friend Module TestSetup
             "NCHR_41 10; S0,0 L0,21 L10,21",
             "CHR_42 10 0,0,0,21,10,21;5,0,5,10",
             "NCHR_43 10; S0,0 AC10,0 5,0"})
-        AppPath = Folder
-        myDataFolder = Folder
+        EmptyProject(Folder)
+        CharSetName = ""
+    End Sub
+
+    ' An empty project as Main() makes it, with the fonts of FontHome\Fonts
+    Public Sub EmptyProject(ByVal FontHome As String)
+        AppPath = FontHome
+        myDataFolder = FontHome
         QuietConvert = True
         CancelOperation = False
         GetDefaultSettings()
@@ -27,8 +35,33 @@ Friend Module TestSetup
         ReDim DXFBlocks(0).BFile(0)
         InitializeLayers()
         GetFontList()
-        CharSetName = ""
     End Sub
+
+    ' Once a modal dialog opened over the form of type T runs its message loop, this types fileName
+    ' into its name box (a file dialog) and clicks its button of that text
+    Public Function ClickLater(Of T As Form)(buttonText As String, Optional fileName As String = "") As Timer
+        Dim tmr As New Timer With {.Interval = 300}
+        AddHandler tmr.Tick, Sub(s, e)
+                                 For Each frm As Form In Application.OpenForms.OfType(Of Form)().ToList()
+                                     If Not frm.Visible OrElse frm.GetType() = GetType(T) Then Continue For
+                                     Dim all As New List(Of Control)
+                                     Dim todo As New Queue(Of Control)({frm})
+                                     Do While todo.Count > 0
+                                         Dim c As Control = todo.Dequeue()
+                                         all.Add(c)
+                                         For Each k As Control In c.Controls : todo.Enqueue(k) : Next
+                                     Loop
+                                     For Each cb As ComboBox In all.OfType(Of ComboBox)()
+                                         If fileName <> "" And cb.DropDownStyle = ComboBoxStyle.DropDown Then cb.Text = fileName
+                                     Next
+                                     For Each b As Button In all.OfType(Of Button)()
+                                         If b.Text.Replace("&", "") = buttonText Then tmr.Stop() : b.PerformClick() : Exit Sub
+                                     Next
+                                 Next
+                             End Sub
+        tmr.Start()
+        Return tmr
+    End Function
 
     Public Function NewText(ByVal Text As String) As TextObject
         Dim t As TextObject = CurCFG.defText

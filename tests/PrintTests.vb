@@ -29,13 +29,7 @@ Public Class PrintTests
 
         ' Setup, then Cancel in the printer dialog: the settings and the page box stay. The
         ' timer clicks Cancel once the dialog's own message loop runs.
-        Dim tmrCancel As New Timer With {.Interval = 300}
-        AddHandler tmrCancel.Tick, Sub(s, e)
-                                       For Each frm As frmPrinterSetup In Application.OpenForms.OfType(Of frmPrinterSetup)().ToList()
-                                           If frm.Visible Then tmrCancel.Stop() : frm.btnCancel.PerformClick()
-                                       Next
-                                   End Sub
-        tmrCancel.Start()
+        Dim tmrCancel As Timer = ClickLater(Of FrmPrintPreview)("Cancel")
         f.btnPrinterSetup.PerformClick()
         tmrCancel.Dispose()
         Assert.True(CancelOperation)

@@ -18,32 +18,6 @@ Public Class ViewportTests
         Return t
     End Function
 
-    ' Once a modal dialog opened over the form of type T runs its message loop, this types fileName
-    ' into its name box (a file dialog) and clicks its button of that text
-    Private Shared Function ClickLater(Of T As Form)(buttonText As String, Optional fileName As String = "") As Timer
-        Dim tmr As New Timer With {.Interval = 300}
-        AddHandler tmr.Tick, Sub(s, e)
-                                 For Each frm As Form In Application.OpenForms.OfType(Of Form)().ToList()
-                                     If Not frm.Visible OrElse frm.GetType() = GetType(T) Then Continue For
-                                     Dim all As New List(Of Control)
-                                     Dim todo As New Queue(Of Control)({frm})
-                                     Do While todo.Count > 0
-                                         Dim c As Control = todo.Dequeue()
-                                         all.Add(c)
-                                         For Each k As Control In c.Controls : todo.Enqueue(k) : Next
-                                     Loop
-                                     For Each cb As ComboBox In all.OfType(Of ComboBox)()
-                                         If fileName <> "" And cb.DropDownStyle = ComboBoxStyle.DropDown Then cb.Text = fileName
-                                     Next
-                                     For Each b As Button In all.OfType(Of Button)()
-                                         If b.Text.Replace("&", "") = buttonText Then tmr.Stop() : b.PerformClick() : Exit Sub
-                                     Next
-                                 Next
-                             End Sub
-        tmr.Start()
-        Return tmr
-    End Function
-
     <Fact>
     Public Sub ZoomWindowAndZoomInOutKeepTheirPoints()
         Dim pic As New PictureBox With {.Size = New Size(800, 600)}
