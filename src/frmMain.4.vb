@@ -397,10 +397,10 @@ ErrHandler:
 
         ' The viewport from before this input is kept in savedVP.
         savedVP = VP
-        ' A tenth of the gap between VP.CP and the scaled sensor offset is passed on. For example,
-        ' CP.X 10 and dX 2 give 0.8.
-        dChangeX = (VP.CP.X - dX) * 0.1
-        dChangeY = (VP.CP.Y - dY) * 0.1
+        ' A tenth of the scaled sensor offset is passed on as a drag of that many pixels. For
+        ' example, dX 20 moves the view as a 2 px drag to the right.
+        dChangeX = dX * 0.1
+        dChangeY = dY * 0.1
         VP = MoveViewport(VP, dChangeX, dChangeY)
 
         ' Zoom in/out

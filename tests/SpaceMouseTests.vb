@@ -2,9 +2,10 @@ Imports System.Reflection
 
 Public Class SpaceMouseTests
 
-    ' A 100 x 100 view centred on 0,0 at one pixel a unit, 800 x 600 pixels
+    ' A 100 x 100 view centred on 100,50 at one pixel a unit, 800 x 600 pixels
     Private Shared Sub SetTestViewport()
-        VP = New dViewport With {.Left = -50, .Top = -50, .Width = 100, .Height = 100, .Right = 50, .Bottom = 50,
+        VP = New dViewport With {.Left = 50, .Top = 0, .Width = 100, .Height = 100, .Right = 150, .Bottom = 100,
+                                 .CP = New sPoint With {.X = 100, .Y = 50},
                                  .Scale = 1, .PixelScale = 1, .pxWidth = 800, .pxHeight = 600}
         gExtents = New dExtents
     End Sub
@@ -27,23 +28,31 @@ Public Class SpaceMouseTests
         Assert.Equal(14.0, GetSensorValue.Invoke(f, New Object() {0, True}))
 
         ' Pan LR on translation X at speed 50: 100 * 50 / 250000 * 800 = 16 px, a tenth of it
-        ' passed on; pan UD on translation Y reversed: -(-40 * 50 / 250000 * 600) = 4.8 px; zoom on
-        ' translation Z at speed 100: factor 1 + 50 * 100 / 500000 = 1.01
+        ' passed on as a drag to the right, wherever the view is; pan UD on translation Y reversed:
+        ' -(-40 * 50 / 250000 * 600) = 4.8 px; zoom on translation Z at speed 100: factor
+        ' 1 + 50 * 100 / 500000 = 1.01
         SPNConfig(1) = New SpaceNavigatorType With {.Axis = 3, .Speed = 50, .Reversed = False}
         SPNConfig(2) = New SpaceNavigatorType With {.Axis = 4, .Speed = 50, .Reversed = True}
         SPNConfig(5) = New SpaceNavigatorType With {.Axis = 5, .Speed = 100, .Reversed = False}
         SetTestViewport()
         f.SensorCheck()
-        Assert.Equal(1.6, VP.CP.X, 3)
-        Assert.Equal(-0.48, VP.CP.Y, 3)
+        Assert.Equal(100 - 1.6, VP.CP.X, 3)
+        Assert.Equal(50 + 0.48, VP.CP.Y, 3)
         Assert.Equal(100 / 1.01, VP.Width, 3)
+
+        ' A push left pans the other way; no push on Y, no pan on Y
+        s.Translation.X = -100 : s.Translation.Y = 0
+        SetTestViewport()
+        f.SensorCheck()
+        Assert.Equal(100 + 1.6, VP.CP.X, 3)
+        Assert.Equal(50.0, VP.CP.Y, 3)
 
         ' Pan LR moved to rotation X (7) and reversed: -(7 * 50 / 250000 * 800) = -1.12 px
         SPNConfig(1) = New SpaceNavigatorType With {.Axis = 0, .Speed = 50, .Reversed = True}
         SPNConfig(5).Reversed = True
         SetTestViewport()
         f.SensorCheck()
-        Assert.Equal(-0.112, VP.CP.X, 3)
+        Assert.Equal(100 + 0.112, VP.CP.X, 3)
         Assert.Equal(100 / 0.99, VP.Width, 3)
     End Sub
 
