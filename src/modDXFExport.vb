@@ -138,9 +138,9 @@ Module modDXFExport
                             PrintLine(fNum, " 5")
                             PrintLine(fNum, Hex(DXFHandle))
                             PrintLine(fNum, " 10")
-                            PrintLine(fNum, RegionalFormat(tFile.Center.X, vF))
+                            PrintLine(fNum, RegionalFormat(tFile.Center.X, mFormat))
                             PrintLine(fNum, " 20")
-                            PrintLine(fNum, RegionalFormat(tFile.Center.Y, vF))
+                            PrintLine(fNum, RegionalFormat(tFile.Center.Y, mFormat))
                             PrintLine(fNum, " 30")
                             PrintLine(fNum, "0.0")
                             PrintLine(fNum, " 40")
@@ -157,9 +157,9 @@ Module modDXFExport
                             sa = GetAngle(tFile.Center, tFile.StartPt) / 0.0174532925199433
                             ea = GetAngle(tFile.Center, tFile.EndPt) / 0.0174532925199433
                             PrintLine(fNum, " 10")
-                            PrintLine(fNum, RegionalFormat(tFile.Center.X, vF))
+                            PrintLine(fNum, RegionalFormat(tFile.Center.X, mFormat))
                             PrintLine(fNum, " 20")
-                            PrintLine(fNum, RegionalFormat(tFile.Center.Y, vF))
+                            PrintLine(fNum, RegionalFormat(tFile.Center.Y, mFormat))
                             PrintLine(fNum, " 30")
                             PrintLine(fNum, "0.0")
                             PrintLine(fNum, " 40")

@@ -72,6 +72,18 @@ Public Class FileTests
         Assert.True(LoadDXFLayer(F("sel.dxf"), "", True))
         Assert.Equal(UBound(TObjects(2).gFile) + 2, UBound(gFile))
         Assert.Equal(10.0, gFile(UBound(gFile)).EndPt.Y, 9)
+        ' Arc and circle centres keep all their decimals, also after a G-code export with 3
+        Dim c As dPoint = ToPoint(40.123456789, 10.987654321)
+        gFile = {Nothing, New GeometryEntity(entType.CCWArc, ToPoint(c.X + 5, c.Y), ToPoint(c.X - 5, c.Y), c),
+                 New GeometryEntity(entType.CWArc, ToPoint(c.X + 5, c.Y), ToPoint(c.X + 5, c.Y), c)}
+        PosT.Decimals = 3
+        SaveProjectAsGCode(F("d3.nc"))
+        SaveDXFFile(F("arcs.dxf"))
+        Assert.True(LoadDXFLayer(F("arcs.dxf"), "", True))
+        For Each e In {gFile(UBound(gFile) - 1), gFile(UBound(gFile))}
+            Assert.Equal(c.X, e.Center.X, 9) : Assert.Equal(c.Y, e.Center.Y, 9)
+        Next
+        Assert.Equal(c.X - 5, gFile(UBound(gFile) - 1).EndPt.X, 9)
     End Sub
 
     <Fact>
