@@ -14,6 +14,12 @@ Module modGeometryToGCode
 
     Public Sub SaveProjectAsGCode(fPath As String, Optional bSelectedOnly As Boolean = False)
         If fPath = "" Then Exit Sub
+        ' Every layer with text to export must pass ValidateGCodeSettings, or no file is written.
+        For i As Integer = 1 To UBound(TObjects)
+            If DXFLayers(TObjects(i).Layer).Enable And (bSelectedOnly = False Or TObjects(i).Selected) Then
+                If Not ValidateGCodeSettings(TObjects(i).Layer) Then Exit Sub
+            End If
+        Next
         If QuietConvert = False Then
             frmProgress.Message = "Saving ... %"
             frmProgress.Show()
@@ -523,8 +529,8 @@ lError:
                 tString = ""
             Next i
             ' The loop ends only after a pass at the final depth. It relies on ZStep being above
-            ' zero, which ValidateGCodeSettings checks; with a zero step the pass depth never
-            ' reaches ZDepth.
+            ' zero, which SaveProjectAsGCode has ValidateGCodeSettings check for three-axis
+            ' output; with a zero step the pass depth never reaches ZDepth.
             If TFeedR.ZDepth <= GLayer.ZDepth Then Exit Do
             TFeedR.ZDepth = TFeedR.ZDepth - GLayer.ZStep
             If TFeedR.ZDepth < GLayer.ZDepth Then TFeedR.ZDepth = GLayer.ZDepth
@@ -591,9 +597,10 @@ lError:
 
     ''' <summary>
     ''' In three-axis mode the order must be ZDepth ≤ ZApproach ≤ ZRetract. With step-down enabled,
-    ''' ZTop must also be at or below both. Only the first rule broken is reported.
+    ''' ZTop must also be at or below both. Only the first rule broken is reported (not in quiet
+    ''' mode), and the answer is then False.
     ''' </summary>
-    Public Sub ValidateGCodeSettings(iLayer As Integer)
+    Public Function ValidateGCodeSettings(iLayer As Integer) As Boolean
         Dim gList As LayerData = DXFLayers(iLayer).GSettings
         If PosT.ThreeAxisOutput = True Then
             If gList.ZDepth > gList.ZApproach Then GoTo Err1
@@ -601,27 +608,28 @@ lError:
             If gList.ZApproach > gList.ZRetract Then GoTo Err1
             If gList.EnableZStep = True Then
                 If gList.ZStep <= 0 Then
-                    MsgBox("Z Step value must be greater than zero", MsgBoxStyle.Exclamation, "StickFont")
-                    Exit Sub
+                    If QuietConvert = False Then MsgBox("Z Step value must be greater than zero", MsgBoxStyle.Exclamation, "StickFont")
+                    Return False
                 End If
                 If gList.ZTop > gList.ZApproach Then GoTo Err1
                 If gList.ZTop > gList.ZRetract Then GoTo Err1
             End If
             If gList.PlungeR <= 0 Then
-                MsgBox("The plunge rate must be greater than zero", MsgBoxStyle.Exclamation, "StickFont")
-                Exit Sub
+                If QuietConvert = False Then MsgBox("The plunge rate must be greater than zero", MsgBoxStyle.Exclamation, "StickFont")
+                Return False
             End If
         End If
         ' Feed rate is checked in every mode, while plunge rate is checked only for three-axis
         ' output.
         If gList.FeedR <= 0 Then
-            MsgBox("The feedrate must be greater than zero", MsgBoxStyle.Exclamation, "StickFont")
-            Exit Sub
+            If QuietConvert = False Then MsgBox("The feedrate must be greater than zero", MsgBoxStyle.Exclamation, "StickFont")
+            Return False
         End If
-        Exit Sub
+        Return True
 Err1:
-        MsgBox("The Z axis settings are out of order", MsgBoxStyle.Exclamation, "StickFont")
-    End Sub
+        If QuietConvert = False Then MsgBox("The Z axis settings are out of order", MsgBoxStyle.Exclamation, "StickFont")
+        Return False
+    End Function
 
     Public Function AddSpaces(ast As String) As String
         Dim s1() As String : s1 = Split(ast, vbCrLf)

@@ -116,6 +116,13 @@ Public Class FileTests
         GCodeToGeometry(g, F("arcs.nc"))
         Assert.True(GetDistance(g(1).Center, ToPoint(0, 0)) < 0.000001)
         Assert.Equal(ToPoint(0, 5), g(2).Center)
+        ' Multiple Z passes with a Z step of 0 stop the export before it writes anything (on a
+        ' thread of its own, so an export that never ends fails rather than hangs)
+        DXFLayers(1).GSettings.ZStep = 0
+        Dim t0 As New Threading.Thread(Sub() SaveProjectAsGCode(F("z0.nc"))) With {.IsBackground = True}
+        t0.Start()
+        Assert.True(t0.Join(10000))
+        Assert.False(IO.File.Exists(F("z0.nc")))
     End Sub
 
     <Fact>
