@@ -597,7 +597,6 @@ Re_Fire:
                             End Select
 
                         Case "SPLINE"
-                            Dim degree As Integer
 
                             Select Case GrCode
                                 Case 1070
@@ -805,6 +804,7 @@ ErrOut:
     Private KnotScale As Double
     Private KnotCount As Integer
     Private KnotNum As Integer
+    Private degree As Integer      ' group 71; SplineKnots and SplineCurve take the order, degree + 1
     Private Sres As Integer        ' number of points to create
 
     ''' <summary>
@@ -866,7 +866,6 @@ ErrOut:
     End Sub
 
     Private Sub ProcessEntity()
-        Dim degree As Integer
 
         ' Called whenever a new entity starts or a section ends. Entities gather their values over
         ' many group pairs and are only turned into geometry here.
@@ -904,11 +903,11 @@ ErrOut:
                 ReDim Knots(cv + degree)
 
                 '--------------build knots array
-                SplineKnots(Knots, cv - 1, degree)
+                SplineKnots(Knots, cv - 1, degree + 1)
 
                 ReDim Outp(Sres)
 
-                SplineCurve(DXFSpline, cv - 1, Knots, degree, Outp, Sres)
+                SplineCurve(DXFSpline, cv - 1, Knots, degree + 1, Outp, Sres)
 
                 For SResIdx As Integer = 1 To Sres - 1                 'create gObj as sres-many lines (no Spline GeometryEntity() 
 

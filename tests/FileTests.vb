@@ -165,17 +165,19 @@ Public Class FileTests
     Public Sub DXFImportSplineAndText()
         NewProject()
         IO.File.WriteAllLines(F("st.dxf"), Split(
-            "0|SECTION|2|ENTITIES|0|SPLINE|8|0|70|8|71|3|72|8|73|4|10|0|20|0|10|10|20|20|10|20|20|20|10|30|20|0|" &
+            "0|SECTION|2|ENTITIES|0|SPLINE|8|0|70|8|71|3|72|8|73|4|10|0|20|0|10|10|20|20|10|20|20|-5|10|30|20|10|" &
             "0|TEXT|8|0|10|5|20|40|40|10|50|90|1|Hi 2|0|TEXT|8|0|10|50|20|0|40|5|1|lo|0|ENDSEC|0|EOF", "|"))
         Assert.True(LoadDXFLayer(F("st.dxf"), "", True))
         ' 25 points per control point, from the first to the last in short steps
         Assert.Equal(99, UBound(gFile))
         Assert.Equal(ToPoint(0, 0), gFile(1).StartPt)
-        Assert.Equal(ToPoint(30, 0), gFile(99).EndPt)
+        Assert.Equal(ToPoint(30, 10), gFile(99).EndPt)
         For i = 1 To 99
             Assert.InRange(GetDistance(gFile(i).StartPt, gFile(i).EndPt), 0.1, 1)
         Next
-        Assert.InRange(GetExtents(gFile).pP.Y, 19, 20)
+        ' Cubic and clamped, it is the Bezier curve of its points: (15, 6.875) at the middle
+        Dim m = gFile(50)
+        Assert.InRange(GetDistance(ToPoint((m.StartPt.X + m.EndPt.X) / 2, (m.StartPt.Y + m.EndPt.Y) / 2), ToPoint(15, 6.875)), 0, 0.01)
         Assert.Equal(2, UBound(TObjects))
         Assert.Equal("Hi 2", TObjects(1).Text)
         Assert.Equal(90.0, TObjects(1).Angle)
