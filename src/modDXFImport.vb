@@ -279,7 +279,7 @@ Re_Fire:
         cColor = 0
         gGroup = 0
         DXFEntType = ""
-        gCount = 0                      'done Before for BlocksOnly, reset it now for when loading a new DXF file
+        gCount = UBound(gFile)          'after what gFile holds: LoadDXFLayer empties it first when opening, not when inserting
         bCode = True                    'start with Group code (False is a Group data line)
 
         ReDim DXFSpline(0)
@@ -738,7 +738,7 @@ Re_Fire:
         Next rLine
 
         ' This trims the spare capacity left by the 1000-entry growth, so UBound(gFile) equals the
-        ' number of objects loaded.
+        ' number of objects it holds.
         ReDim Preserve gFile(gCount)
 
         myReturnVal = True

@@ -72,6 +72,12 @@ Public Class FileTests
         Assert.True(LoadDXFLayer(F("sel.dxf"), "", True))
         Assert.Equal(UBound(TObjects(2).gFile) + 2, UBound(gFile))
         Assert.Equal(10.0, gFile(UBound(gFile)).EndPt.Y, 9)
+        ' Background › Import DXF File keeps the drawing there and adds the file's entities after it
+        Dim was = gFile.Clone()
+        Assert.True(Global.StickFont.My.MyProject.Forms.frmMain.LoadDXFFile(F("sel.dxf"), True))
+        Assert.Equal(2 * UBound(was), UBound(gFile))
+        Assert.Equal(was(1).StartPt, gFile(1).StartPt)
+        Assert.Equal(was(UBound(was)).EndPt, gFile(UBound(gFile)).EndPt)
         ' Arc and circle centres keep all their decimals, also after a G-code export with 3
         Dim c As dPoint = ToPoint(40.123456789, 10.987654321)
         gFile = {Nothing, New GeometryEntity(entType.CCWArc, ToPoint(c.X + 5, c.Y), ToPoint(c.X - 5, c.Y), c),
