@@ -543,7 +543,7 @@ Module modGeometry
     ''' Scales every entity about sPoint and writes a new array back into iFile. Lines keep their
     ''' Type, and so do arcs when xScale = yScale. An arc under unequal factors has no circular
     ''' image, so it is first broken into Feed segments within ROUND of the arc and those are
-    ''' scaled. Entities of any other Type, Point included, are not copied into the result. Example:
+    ''' scaled. Points are scaled as lines are; other Types are not copied into the result. Example:
     ''' xScale 2 and yScale 1 about (0,0) send (1,1) to (2,1).
     ''' </summary>
     Public Sub ScaleGeometry(ByRef iFile() As GeometryEntity, ByVal sPoint As dPoint, ByVal xScale As Double, ByVal yScale As Double)
@@ -558,7 +558,7 @@ Module modGeometry
         For i = 1 To UBound(iFile)
             gObj = iFile(i)
             Select Case gObj.Type
-                Case entType.Rapid, entType.Feed
+                Case entType.Rapid, entType.Feed, entType.Point
                     gObj.StartPt.X = sPoint.X + (gObj.StartPt.X - sPoint.X) * xScale
                     gObj.StartPt.Y = sPoint.Y + (gObj.StartPt.Y - sPoint.Y) * yScale
                     gObj.EndPt.X = sPoint.X + (gObj.EndPt.X - sPoint.X) * xScale

@@ -214,6 +214,11 @@ Public Class FileTests
         Assert.Equal(1.0, gFile(1).Center.X, 9) : Assert.Equal(0.0, gFile(1).EndPt.Y, 9)
         ScaleGeometry(gFile, ZeroPt, 25.4, 25.4)
         Assert.Equal(25.4, gFile(1).Center.X, 9)
+        ' Points are scaled with the rest
+        gFile = {Nothing, New GeometryEntity(entType.Point, ToPoint(25.4, 50.8))}
+        ScaleGeometry(gFile, ZeroPt, 1 / 25.4, 1 / 25.4)
+        Assert.Equal(1, UBound(gFile))
+        Assert.Equal(1.0, gFile(1).StartPt.X, 9) : Assert.Equal(2.0, gFile(1).StartPt.Y, 9)
     End Sub
 
 End Class
