@@ -70,7 +70,7 @@ Module modGeometryToGCode
                         PrintLine(fnum, "( " & ao & " )")
                         If PosT.NumComments = True Then Print(fnum, BlockNum)
                         PrintLine(fnum, "( " & StrDup(ao.Length, "*") & " )")
-                        If GLayer.EnableZStep = True Then
+                        If GLayer.EnableZStep = True And PosT.ThreeAxisOutput = True Then
                             sCode = GeometryToGCodeZStep(TObjects(u).gFile)
                         Else
                             sCode = GeometryToGCode(TObjects(u).gFile)

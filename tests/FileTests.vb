@@ -129,6 +129,12 @@ Public Class FileTests
         t0.Start()
         Assert.True(t0.Join(10000))
         Assert.False(IO.File.Exists(F("z0.nc")))
+        ' Two-axis output makes no Z passes and no Z moves: the layer panel greys the box there
+        PosT.ThreeAxisOutput = False
+        t0 = New Threading.Thread(Sub() SaveProjectAsGCode(F("z2.nc"))) With {.IsBackground = True}
+        t0.Start()
+        Assert.True(t0.Join(10000))
+        Assert.DoesNotContain("Z", IO.File.ReadAllText(F("z2.nc")))
     End Sub
 
     <Fact>
