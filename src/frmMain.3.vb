@@ -198,9 +198,15 @@ Partial Public Class frmMain
 
         ' TObjects is 1-based with slot 0 unused, so UBound 0 means no objects and the loop does
         ' not run.
+        cObject = 0
         For i = 1 To UBound(TObjects)
             TObjects(i).Selected = Not TObjects(i).Selected
+            If TObjects(i).Selected Then cObject = i
         Next i
+
+        ' As in CMDSelectAll, the last selected object becomes the current one for the settings
+        ' form; with nothing selected the form is disabled.
+        If cObject > 0 Then FrmTextSettings.EnableSettings() Else FrmTextSettings.DisableSettings()
 
         DrawViewport(VP, Pic1)
 
@@ -487,9 +493,13 @@ Partial Public Class frmMain
                 TObjects(UBound(TObjects)).Selected = True
                 ' Selection moves from each original to its copy.
                 TObjects(i).Selected = False
+                ' The copy of the current object becomes the current one for the settings form.
+                If i = cObject Then cObject = UBound(TObjects)
                 m += 1
             End If
         Next
+
+        DrawViewport(VP, Pic1)
 
         If m = 1 Then
             MsgM = "Created 1 new object"

@@ -162,6 +162,53 @@ Public Class MainTests
         Assert.True(TObjects(1).Selected)
     End Sub
 
+    ' Two texts AB and CD, CD selected and current, the settings panel shown on CD
+    Private Function PanelOnSecondOf(ByVal One As String, ByVal Two As String) As frmMain
+        InitProject()
+        ReDim Preserve TObjects(2)
+        TObjects(1) = NewText(One)
+        TObjects(2) = NewText(Two)
+        TObjects(2).Selected = True
+        cObject = 2
+        Dim f As New frmMain()
+        With Global.StickFont.My.MyProject.Forms.FrmTextSettings
+            .UpdateFontList()
+            .UpdateLayerList()
+            .Show()
+            .EnableSettings()
+        End With
+        StartupCompl = True
+        Return f
+    End Function
+
+    <Fact>
+    Public Sub AfterInvertSelectionThePanelEditsTheSelection()
+        Dim f As frmMain = PanelOnSecondOf("AB", "CD")
+        Dim p As FrmTextSettings = Global.StickFont.My.MyProject.Forms.FrmTextSettings
+        f.mnuEditInvertSelection.PerformClick()
+        p.txtHeight.Text = "2"
+        Assert.Equal(2.0, TObjects(1).Height)
+        Assert.Equal(1.0, TObjects(2).Height)
+        ' With nothing left selected the panel is disabled
+        f.mnuEditSelectAll.PerformClick()
+        f.mnuEditInvertSelection.PerformClick()
+        Assert.False(p.gbTextSettings.Enabled)
+        StartupCompl = False
+        p.Hide()
+    End Sub
+
+    <Fact>
+    Public Sub AfterDuplicateThePanelEditsTheCopy()
+        Dim f As frmMain = PanelOnSecondOf("AB", "CD")
+        Dim p As FrmTextSettings = Global.StickFont.My.MyProject.Forms.FrmTextSettings
+        f.mnuEditDuplicateSelected.PerformClick()
+        p.txtYloc.Text = "6"
+        Assert.Equal(0.0, TObjects(2).Location.Y)
+        Assert.Equal(6.0, TObjects(3).Location.Y)
+        StartupCompl = False
+        p.Hide()
+    End Sub
+
     <Fact>
     Public Sub LinesOfTextOnAnArcLieOnTheirOwnCircles()
         InitProject()
