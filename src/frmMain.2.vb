@@ -451,9 +451,8 @@ ErrorHandler:
         DrawViewport(VP, Pic1, Nothing)
         FrmTextSettings.DisableSettings()
 
-        ' The edit flag is always set here, even when nothing was removed, and no undo entry is
-        ' pushed.
-        SetEditFlag(True)
+        ' The edit flag is set only when an empty text was removed, and no undo entry is pushed.
+        If NewCtr - 1 < UB Then SetEditFlag(True)
     End Sub
     Private Sub UpdateInhibit(newValue As Boolean)
         ' Both flags are kept in step so neither this form nor the text settings form reacts to

@@ -210,6 +210,29 @@ Public Class MainTests
     End Sub
 
     <Fact>
+    Public Sub ClickOnEmptySpaceMarksTheProjectChangedOnlyWhenItRemovesEmptyText()
+        InitProject()
+        Dim Path As String = IO.Path.Combine(Folder, "empty.stk")
+        WriteStickFontProjectFile(Path, False)
+        Dim f As New frmMain()
+        f.SetEditFlag(False)
+        Dim tmr As Timer = ClickLater(Of frmMain)("Open", Path)
+        f.mnuFileOpenProject.PerformClick()
+        tmr.Dispose()
+        Assert.Equal(Path, ProjectName)
+        ' A left click on empty viewport space
+        Dim MouseUp As Reflection.MethodInfo = GetType(Control).GetMethod("OnMouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        MouseUp.Invoke(f.Pic1, {New MouseEventArgs(MouseButtons.Left, 1, 10, 10, 0)})
+        Assert.False(ProjectEditFlag)
+        ' An empty text is removed by the click, and that is an edit
+        ReDim Preserve TObjects(1)
+        TObjects(1) = NewText("")
+        MouseUp.Invoke(f.Pic1, {New MouseEventArgs(MouseButtons.Left, 1, 10, 10, 0)})
+        Assert.Equal(0, UBound(TObjects))
+        Assert.True(ProjectEditFlag)
+    End Sub
+
+    <Fact>
     Public Sub LinesOfTextOnAnArcLieOnTheirOwnCircles()
         InitProject()
         Dim t As TextObject = CurCFG.defText
