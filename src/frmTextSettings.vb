@@ -21,7 +21,9 @@ Public Class FrmTextSettings
 
         ' An empty selection is compared as "default", so a font named that is picked when nothing
         ' was selected before.
-        currentFont = Convert.ToString(cmbFonts.SelectedItem)
+        ' The box's text is read, as in ConvertString, since a key pressed in it clears
+        ' SelectedItem under Mono.
+        currentFont = cmbFonts.Text
         idx = 0
 
         If currentFont = "" Then currentFont = "default"
@@ -51,7 +53,8 @@ Public Class FrmTextSettings
 
         UpdateInhibit = True
 
-        cLayer = Convert.ToString(cmbLayer.SelectedItem)
+        ' The box's text is read, as in ConvertString.
+        cLayer = cmbLayer.Text
 
         cmbLayer.Items.Clear()
 
@@ -658,8 +661,10 @@ Public Class FrmTextSettings
         End If
         ' Every property of the current object is rewritten from the form controls. Any control
         ' that was not loaded from this object would overwrite its value.
-        [cObj].FontName = Convert.ToString(cmbFonts.SelectedItem)
-        [cObj].Layer = cmbLayer.SelectedIndex
+        ' The font and layer are read from the text each box shows: under Mono a key pressed in
+        ' the box (Enter after a pick with the arrow keys) clears SelectedIndex but not the text.
+        [cObj].FontName = cmbFonts.Text
+        [cObj].Layer = cmbLayer.FindStringExact(cmbLayer.Text)
         [cObj].Text = Join(frmMain.txtString.Lines, vbNewLine)
         [cObj].Height = Val(txtHeight.Text)
         [cObj].Location.X = Val(txtXLoc.Text)
