@@ -733,7 +733,7 @@ Partial Class frmMain
         Me.tbView.Dock = System.Windows.Forms.DockStyle.None
         Me.tbView.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tbViewZoomWindow, Me.tbViewZoomExtents, Me.tbViewZoomSelected, Me.tbViewZoomIn, Me.tbViewZoomOut, Me.tbViewPan})
         Me.tbView.LayoutStyle = System.Windows.Forms.ToolStripLayoutStyle.HorizontalStackWithOverflow
-        Me.tbView.Location = New System.Drawing.Point(3, 0)
+        Me.tbView.Location = New System.Drawing.Point(331, 0)
         Me.tbView.Name = "tbView"
         Me.tbView.Size = New System.Drawing.Size(180, 31)
         Me.tbView.TabIndex = 10
@@ -809,7 +809,7 @@ Partial Class frmMain
         '
         Me.tbEdit.Dock = System.Windows.Forms.DockStyle.None
         Me.tbEdit.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tbEditUndo, Me.tbEditRedo, Me.ToolStripSeparator20, Me.tbEditInsert, Me.tbEditCopy, Me.tbEditDelete, Me.ToolStripSeparator21, Me.tbEditSelectAll})
-        Me.tbEdit.Location = New System.Drawing.Point(3, 31)
+        Me.tbEdit.Location = New System.Drawing.Point(139, 0)
         Me.tbEdit.Name = "tbEdit"
         Me.tbEdit.Size = New System.Drawing.Size(192, 31)
         Me.tbEdit.TabIndex = 9
@@ -895,7 +895,7 @@ Partial Class frmMain
         Me.tbFile.Dock = System.Windows.Forms.DockStyle.None
         Me.tbFile.ImageScalingSize = New System.Drawing.Size(24, 24)
         Me.tbFile.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tbFileNew, Me.tbFileOpen, Me.tbFileSave, Me.tbFileSaveAs})
-        Me.tbFile.Location = New System.Drawing.Point(3, 62)
+        Me.tbFile.Location = New System.Drawing.Point(3, 0)
         Me.tbFile.Name = "tbFile"
         Me.tbFile.Size = New System.Drawing.Size(136, 31)
         Me.tbFile.TabIndex = 8
