@@ -75,6 +75,8 @@ Partial Public Class frmMain
             ' 60 by 30.
             gcTemp.DrawRectangle(pn, xLeft, yTop, Math.Abs(X - ZoomCorner.X), Math.Abs(Y - ZoomCorner.Y))
 
+            ' The outline shown by the last move is a clone of its own; it is released here.
+            If Pic1.Image IsNot savedBMP And Pic1.Image IsNot ViewBMP Then Pic1.Image.Dispose()
             Pic1.Image = tmpBMP
             Pic1.Refresh()
 
@@ -109,6 +111,7 @@ Partial Public Class frmMain
                 End If
                 gcTemp.DrawRectangle(pn, xLeft, yTop, Math.Abs(X - selCorner.X), Math.Abs(Y - selCorner.Y))
 
+                If Pic1.Image IsNot savedBMP And Pic1.Image IsNot ViewBMP Then Pic1.Image.Dispose()
                 Pic1.Image = tmpBMP
                 Pic1.Refresh()
 
@@ -122,6 +125,9 @@ Partial Public Class frmMain
                     ' The offset is always taken from PanStart, the point where the drag began.
                     VP = MoveViewport(VP, CSng(X - PanStart.X), CSng(Y - PanStart.Y))
                     DrawViewport(VP, Pic1)
+                    gcTemp.Dispose()
+                    pn.Dispose()
+                    tmpBMP.Dispose()
                     tmpBMP = Nothing
                     Exit Sub
                 End If
@@ -145,11 +151,14 @@ Partial Public Class frmMain
 
                     DrawViewport(VP, Pic1)
                     SetEditFlag(True)
+                    tmpBMP.Dispose()
+                    tmpBMP = Nothing
                 Else
 
                     'must be a standard click operation, perform the mouse click action
                     SnapToGrid(eX, eY)
 
+                    If Pic1.Image IsNot savedBMP And Pic1.Image IsNot ViewBMP Then Pic1.Image.Dispose()
                     Pic1.Image = tmpBMP
                     Pic1.Refresh()
 
@@ -157,6 +166,8 @@ Partial Public Class frmMain
                 End If
             End If
         End If
+        gcTemp.Dispose()
+        pn.Dispose()
 
     End Sub
 

@@ -333,4 +333,19 @@ Public Class MainTests
         Assert.Contains("F25.0", GCode)
     End Sub
 
+    <Fact>
+    Public Sub ZoomWindowOutlineReleasesTheOneItReplaces()
+        InitProject()
+        Dim f As New frmMain()
+        ResetViewport(VP, f.Pic1)
+        savedBMP = ViewBMP
+        StartZoom = True
+        f.DrawCommandPreview(10, 10, 1, 0)
+        Dim First As Drawing.Image = f.Pic1.Image
+        ' The next move's outline replaces it, and the first image is released
+        f.DrawCommandPreview(20, 20, 1, 0)
+        StartZoom = False
+        Assert.Throws(Of ArgumentException)(Function() First.Width)
+    End Sub
+
 End Class
