@@ -501,6 +501,12 @@ Partial Public Class frmMain
 
         DrawViewport(VP, Pic1)
 
+        ' The copies are an edit, undone as new text.
+        If ProjectChanged() Then
+            PushToUndoStack(cmdType.CMD_NEW_TEXT)
+            SetEditFlag(True)
+        End If
+
         If m = 1 Then
             MsgM = "Created 1 new object"
         Else

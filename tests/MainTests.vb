@@ -148,11 +148,17 @@ Public Class MainTests
         ' The text settings panel's lists, as FrmMain_Shown and the layers panel fill them
         Global.StickFont.My.MyProject.Forms.FrmTextSettings.UpdateFontList()
         Global.StickFont.My.MyProject.Forms.FrmTextSettings.UpdateLayerList()
-        ' The copy takes over the selection
+        UndoStackDepth = 21
+        ClearUndoStack()
+        PushToUndoStack(cmdType.CMD_NONE)
+        f.SetEditFlag(False)
+        ' The copy takes over the selection, is an edit and can be undone
         f.mnuEditDuplicateSelected.PerformClick()
         Assert.Equal(3, UBound(TObjects))
         Assert.Equal("A", TObjects(3).Text)
         Assert.Equal({False, False, True}, TObjects.Skip(1).Select(Function(t) t.Selected))
+        Assert.True(ProjectEditFlag)
+        Assert.Equal(cmdType.CMD_NEW_TEXT, CType(CanUndo(), cmdType))
         f.mnuEditInvertSelection.PerformClick()
         Assert.Equal({True, True, False}, TObjects.Skip(1).Select(Function(t) t.Selected))
         f.mnuEditDelete.PerformClick()
