@@ -93,18 +93,21 @@ ErrHandler:
         Dim fExt As String
         On Error GoTo ErrHandler
         ' The writer is chosen from the typed file name's extension, not from the dialog filter.
-        ' An extension that matches no case writes nothing.
+        ' An extension that matches no case writes nothing and returns False, as does a project
+        ' file that could not be written.
         fExt = GetFExt(fPath).ToUpper
         Select Case fExt
             Case "STK"
                 ' STK and SNC paths go through ChangeFExt; DXF and G-code paths are used as given.
-                WriteStickFontProjectFile(ChangeFExt(fPath, "stk"), bSelectedOnly)
+                If Not WriteStickFontProjectFile(ChangeFExt(fPath, "stk"), bSelectedOnly) Then Return False
             Case "SNC"
                 WriteSketchNCProjectFile(ChangeFExt(fPath, "snc"), bSelectedOnly)
             Case "DXF"
                 SaveDXFFile(fPath, bSelectedOnly)
             Case PosT.NCFileExtension.ToUpper
                 SaveProjectAsGCode(fPath, bSelectedOnly)
+            Case Else
+                Return False
 
         End Select
         ' Only a full STK save makes this file the current project and resets undo to a single

@@ -354,4 +354,19 @@ Public Class MainTests
         Assert.Throws(Of ArgumentException)(Function() First.Width)
     End Sub
 
+    <Fact>
+    Public Sub SaveAsWithANameNoWriterTakesIsNotReportedSaved()
+        InitProject()
+        Dim Path As String = IO.Path.Combine(Folder, "notes.txt")
+        If IO.File.Exists(Path) Then IO.File.Delete(Path)
+        Dim f As New frmMain()
+        Dim tmr As Timer = ClickLater(Of frmMain)("Save", Path)
+        Dim tmrOk As Timer = ClickLater(Of frmMain)("OK")
+        f.mnuFileSaveProjectAs.PerformClick()
+        tmr.Dispose()
+        tmrOk.Dispose()
+        Assert.False(IO.File.Exists(Path))
+        Assert.NotEqual("Project was saved", f.stMessage.Text)
+    End Sub
+
 End Class
