@@ -292,6 +292,7 @@ Private CharNextX As Double
                 End Select
                 ePoint.X = 0 : ePoint.Y = 0
                 RotateGeometry(nFile, ePoint, lineAng)
+                ScaleGeometry(nFile, ZeroPt, txtScale, txtScale)
                 Select Case tObj.Mirror
                 Case 1
                     MirrorGeometryX(nFile)

@@ -251,6 +251,13 @@ Public Class MainTests
         ' Line 1 stands on radius 10, line 2 one line pitch (1.5 x height) inside it
         Assert.Equal(10.0, r.Take(2).Min(), 1)
         Assert.Equal(8.5, r.Skip(2).Min(), 1)
+        ' Width scaling 100 doubles counter-clockwise text about the centre, as it does clockwise
+        t.Text = "A" : t.CCWArc = True
+        TextObjectToGeometry(t)
+        Dim r50 As Double = t.gFile.Skip(1).Max(Function(e) e.StartPt.X ^ 2 + e.StartPt.Y ^ 2)
+        t.Scaling = 100
+        TextObjectToGeometry(t)
+        Assert.Equal(4 * r50, t.gFile.Skip(1).Max(Function(e) e.StartPt.X ^ 2 + e.StartPt.Y ^ 2), 6)
     End Sub
 
     <Fact>
