@@ -75,6 +75,7 @@ Module modPlot
             gDraw.SmoothingMode = SmoothingMode.None
         End If
         gDraw.Clear(LongToColor(PREFS.clBackColor))                                 'clear with background color
+        gDraw.Dispose()
 
         If Pic1.Width >= Pic1.Height Then                                           'calculate new viewport
             Dim rr As Double = CDbl(Pic1.Width) / CDbl(Pic1.Height)
