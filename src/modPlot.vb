@@ -136,6 +136,8 @@ Module modPlot
         If Plotting = True Or StartupCompl = False Or AppClosing = True Then Exit Sub   'wait until this routine is reentrant safe before leaving
         Plotting = True                                                             'flag plotting active to prevent multiple calls here
         ' A supplied Graphics receives the drawing, but Pic1 is still given ViewBMP at the end.
+        ' Only a Graphics made here is disposed at the end, with the pen.
+        Dim gOwn As Boolean = IsNothing(g)
         If IsNothing(g) = True Then g = Graphics.FromImage(ViewBMP)                 'use in memory Bitmap unless printing
         Dim pPen As New Pen(Color.Black, 1)                                         'set General pen thickness
         If PREFS.EnableViewSmoothing Then
@@ -333,6 +335,8 @@ ContinueDraw:
         MouseDragging = False                                                       'abort any drag attempt on this pass
         PlotTriggered = False
         Plotting = False
+        pPen.Dispose()
+        If gOwn Then g.Dispose()
         Exit Sub
 ExitDraw:
         Debug.WriteLine(Err.Number & ", " & Err.Description)
@@ -342,6 +346,8 @@ ExitDraw:
         MouseDragging = False                                                       'abort any drag attempt on this pass
         PlotTriggered = False
         Plotting = False
+        pPen.Dispose()
+        If gOwn Then g.Dispose()
     End Sub
 
 
