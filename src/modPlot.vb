@@ -360,7 +360,9 @@ ExitDraw:
     Public Sub PrintViewport(VP As dViewport, ByRef Pic1 As PictureBox, Optional g As Graphics = Nothing)
         If Plotting = True Or StartupCompl = False Or AppClosing = True Then Exit Sub   'wait until this routine is reentrant safe before leaving
         Plotting = True                                                             'flag plotting active to prevent multiple calls here
-        ' PrintBMP must already exist when no Graphics is passed.
+        ' PrintBMP must already exist when no Graphics is passed. Only a Graphics made here is
+        ' disposed at the end, with the pen.
+        Dim gOwn As Boolean = IsNothing(g)
         If IsNothing(g) = True Then g = Graphics.FromImage(PrintBMP)                'use in memory Bitmap unless printing
         Dim pPen As New Pen(Color.Black, 1)                                         'set General pen thickness
         If PREFS.EnableViewSmoothing Then
@@ -497,12 +499,16 @@ PlotGridDone:
         Pic1.Image = PrintBMP                                                       'show current drawing
         Pic1.Refresh()                                                              'update Pic1
         Plotting = False
+        pPen.Dispose()
+        If gOwn Then g.Dispose()
         Exit Sub
 
 ExitDraw:                                                                           'jump out of loop if there is an error
         Pic1.Image = PrintBMP                                                       'show current drawing
         Pic1.Refresh()                                                              'update Pic1
         Plotting = False
+        pPen.Dispose()
+        If gOwn Then g.Dispose()
 
     End Sub
 
