@@ -537,6 +537,9 @@ ExitDraw:                                                                       
 
         frmMain.Pic1.Image = tBMP                                                   'show updated drawing
         frmMain.Pic1.Refresh()                                                      'update Pic1
+        g.Dispose()
+        pPen.Dispose()
+        If savedBMP IsNot ViewBMP Then savedBMP.Dispose()                           'an earlier overlay's clone
         savedBMP = tBMP
     End Sub
 
