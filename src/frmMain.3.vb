@@ -911,6 +911,7 @@ Partial Public Class frmMain
             ' action.
             MsgR = vbCancel
         End If
+        sd.Dispose()
 
         Return
 
