@@ -637,8 +637,10 @@ bye:
         CharSetName = lPath.ToUpper
         Exit Sub
 bye:
-        ' On failure all 257 entries are cleared, and CharSetName keeps its old value.
+        ' On failure all 257 entries are cleared, and CharSetName with them, so the next text
+        ' loads its font again instead of taking the cleared glyphs for the last font.
         For eNdx = 0 To 256 : CFont(eNdx) = "" : Next
+        CharSetName = ""
     End Sub
 
     Structure TextObject
