@@ -338,12 +338,21 @@ Public Class MainTests
         Dim Exe As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "StickFont.exe")
         Dim psi As New ProcessStartInfo("mono", """" & Exe & """ -QUIETCONVERT """ & Project & """ """ & Output & """") With {.UseShellExecute = False}
         psi.EnvironmentVariables("HOME") = Home
+        Dim Watch As Stopwatch = Stopwatch.StartNew()
         Using p As Process = Process.Start(psi)
             Assert.True(p.WaitForExit(90000))
         End Using
         Dim GCode As String = IO.File.ReadAllText(Output)
         Assert.Contains("G01 Z0.0 F5.0", GCode)
         Assert.Contains("F25.0", GCode)
+
+        ' Without the switch the program opens the file and stays open
+        psi.Arguments = """" & Exe & """ """ & Project & """"
+        Using p As Process = Process.Start(psi)
+            Dim Ended As Boolean = p.WaitForExit(CInt(Watch.ElapsedMilliseconds) + 3000)
+            If Not Ended Then p.Kill()
+            Assert.False(Ended)
+        End Using
     End Sub
 
     <Fact>
