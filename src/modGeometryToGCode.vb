@@ -306,14 +306,14 @@ Module modGeometryToGCode
         FileClose(fnum)
         EndString = File.ReadAllText(fPath)
         Return EndString
-' On error the function closes all files opened with FileOpen and returns Nothing.
+' On error the function closes its own file, leaving the caller's open, and returns Nothing.
 lError:
         If QuietConvert = False Then
             MsgM = "Error in GeometryToGCode!" & vbCrLf
             MsgM = MsgM & Err.Description
             MsgR = MsgBox(MsgM, MsgBoxStyle.Exclamation, "StickFont")
         End If
-        FileClose()
+        If fnum > 0 Then FileClose(fnum)
     End Function
 
     ''' <summary>

@@ -122,6 +122,10 @@ Public Class FileTests
         GCodeToGeometry(g, F("arcs.nc"))
         Assert.True(GetDistance(g(1).Center, ToPoint(0, 0)) < 0.000001)
         Assert.Equal(ToPoint(0, 5), g(2).Center)
+        ' A text with no geometry (a project read that stopped early) is left out; the save goes on
+        DXFLayers(0).Enable = True : TObjects(1).gFile = Nothing
+        SaveProjectAsGCode(F("ab.nc"))
+        Assert.Contains("( OC )", IO.File.ReadAllText(F("ab.nc")))
         ' Multiple Z passes with a Z step of 0 stop the export before it writes anything (on a
         ' thread of its own, so an export that never ends fails rather than hangs)
         DXFLayers(1).GSettings.ZStep = 0
