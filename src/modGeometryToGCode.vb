@@ -552,7 +552,7 @@ lError:
             MsgM = MsgM & Err.Description
             MsgR = MsgBox(MsgM, MsgBoxStyle.Exclamation, "StickFont")
         End If
-        FileClose()
+        If fnum > 0 Then FileClose(fnum)
     End Function
 
     ''' <summary>
