@@ -58,9 +58,10 @@ Module modGeometryToGCode
                     lNum = TObjects(u).Layer
                     If DXFLayers(lNum).Enable = True Then
                         GLayer = DXFLayers(lNum).GSettings
-                        ' Line breaks become ^M so the text stays inside one comment line. It is
-                        ' cut to 100 characters, and the star rows match its length.
-                        ao = Replace(TObjects(u).Text, vbCrLf, "^M")
+                        ' Line breaks become ^M and parentheses square brackets, so the text stays
+                        ' inside one comment line. It is cut to 100 characters, and the star rows
+                        ' match its length.
+                        ao = Replace(Replace(Replace(TObjects(u).Text, vbCrLf, "^M"), "(", "["), ")", "]")
                         If ao.Length > 100 Then ao = ao.Substring(0, 100)
                         ' Print adds no line break, so the block number lands on the same line as
                         ' the comment that follows.

@@ -98,10 +98,10 @@ Public Class FileTests
         With DXFLayers(1).GSettings
             .EnableZStep = True : .ZTop = 0 : .ZStep = 0.1 : .ZDepth = -0.25
         End With
-        DXFLayers(0).Enable = False
+        DXFLayers(0).Enable = False : TObjects(2).Text = "(O)C"
         SaveProjectAsGCode(F("oc.nc"))
         Dim t As String = IO.File.ReadAllText(F("oc.nc"))
-        Assert.Contains("( OC )", t)
+        Assert.Contains("( [O]C )", t)   ' parentheses in the text would end the comment early
         Assert.DoesNotContain("( AB )", t)
         Dim n As Integer = Split(t, "Z-0.1 F").Length - 1   ' one plunge per chain and pass
         Assert.True(n > 0)
@@ -125,7 +125,7 @@ Public Class FileTests
         ' A text with no geometry (a project read that stopped early) is left out; the save goes on
         DXFLayers(0).Enable = True : TObjects(1).gFile = Nothing
         SaveProjectAsGCode(F("ab.nc"))
-        Assert.Contains("( OC )", IO.File.ReadAllText(F("ab.nc")))
+        Assert.Contains("( [O]C )", IO.File.ReadAllText(F("ab.nc")))
         ' Multiple Z passes with a Z step of 0 stop the export before it writes anything (on a
         ' thread of its own, so an export that never ends fails rather than hangs)
         DXFLayers(1).GSettings.ZStep = 0
