@@ -146,25 +146,25 @@ Module modGeometryToGCode
                         ' by the next delta instead of building up over many moves.
                         aStr1 = RegionalFormat(GLayer.ZRetract - EndPt2.Z, vF)
                         PtString = PtString & "G00Z" & aStr1 & vbCrLf
-                        EndPt2.Z = EndPt2.Z + aStr1
+                        EndPt2.Z = EndPt2.Z + Val(aStr1)
                         DecimalPathX = RegionalFormat(e.StartPt.X - EndPt2.X, vF)
                         DecimalPathY = RegionalFormat(e.StartPt.Y - EndPt2.Y, vF)
                         AddBlockNum(PtString)
                         PtString = PtString & "X" & DecimalPathX & "Y" & DecimalPathY & vbCrLf
-                        EndPt2.X = EndPt2.X + DecimalPathX
-                        EndPt2.Y = EndPt2.Y + DecimalPathY
+                        EndPt2.X = EndPt2.X + Val(DecimalPathX)
+                        EndPt2.Y = EndPt2.Y + Val(DecimalPathY)
                         ' The approach height is used only when it lies strictly between depth and
                         ' retract. Equal values skip that move.
                         If GLayer.ZApproach < GLayer.ZRetract And GLayer.ZApproach > GLayer.ZDepth Then
                             aStr1 = RegionalFormat(GLayer.ZApproach - EndPt2.Z, vF)
                             AddBlockNum(PtString)
                             PtString = PtString & "Z" & aStr1 & vbCrLf
-                            EndPt2.Z = EndPt2.Z + aStr1
+                            EndPt2.Z = EndPt2.Z + Val(aStr1)
                         End If
                         aStr1 = RegionalFormat(GLayer.ZDepth - EndPt2.Z, vF)
                         AddBlockNum(PtString)
                         PtString = PtString & "G01Z" & aStr1
-                        EndPt2.Z = EndPt2.Z + aStr1
+                        EndPt2.Z = EndPt2.Z + Val(aStr1)
                     Else
                         PtString = PtString & "G00Z" & RegionalFormat(GLayer.ZRetract, vF) & vbCrLf
                         AddBlockNum(PtString)

@@ -149,7 +149,11 @@ Public Class FileTests
         End With
         SaveProjectAsGCode(F("abs.nc"))
         PosT.IncrementalOutput = True : PosT.GHeader = "G91"
+        ' Also where the regional settings use a decimal comma
+        Dim ci = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
         SaveProjectAsGCode(F("inc.nc"))
+        Threading.Thread.CurrentThread.CurrentCulture = ci
         Dim a(0) As GeometryEntity, b(0) As GeometryEntity
         GCodeToGeometry(a, F("abs.nc"))
         GCodeToGeometry(b, F("inc.nc"))
