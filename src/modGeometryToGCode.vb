@@ -112,7 +112,7 @@ Module modGeometryToGCode
         If PosT.Decimals > 1 Then
             vF = vF & StrDup(PosT.Decimals - 1, "#")
         End If
-        ' The output is built in a temporary file and returned as one string.
+        ' The output is built in a temporary file, returned as one string, and the file deleted.
         Dim fPath As String = Path.GetTempFileName
         Dim fnum As Integer = FreeFile()
         FileOpen(fnum, fPath, OpenMode.Output)
@@ -306,15 +306,17 @@ Module modGeometryToGCode
         ToolPos = EndPt2
         FileClose(fnum)
         EndString = File.ReadAllText(fPath)
+        File.Delete(fPath)
         Return EndString
-' On error the function closes its own file, leaving the caller's open, and returns Nothing.
+' On error the function closes and deletes its own file, leaving the caller's open, and returns
+' Nothing.
 lError:
         If QuietConvert = False Then
             MsgM = "Error in GeometryToGCode!" & vbCrLf
             MsgM = MsgM & Err.Description
             MsgR = MsgBox(MsgM, MsgBoxStyle.Exclamation, "StickFont")
         End If
-        If fnum > 0 Then FileClose(fnum)
+        If fnum > 0 Then FileClose(fnum) : File.Delete(fPath)
     End Function
 
     ''' <summary>
@@ -333,6 +335,7 @@ lError:
         If UBound(iFile) = 1 Then
             Dim s As String = GeometryToGCodeMultipleZStep(iFile)
             FileClose(fnum)
+            File.Delete(fPath)
             Return s
         End If
         For i = 1 To UBound(iFile)
@@ -351,7 +354,8 @@ lError:
             Print(fnum, GeometryToGCodeMultipleZStep(vFile))
         End If
         FileClose(fnum)
-        Return File.ReadAllText(fPath)
+        GeometryToGCodeZStep = File.ReadAllText(fPath)
+        File.Delete(fPath)
     End Function
 
     ''' <summary>
@@ -546,6 +550,7 @@ lError:
         ToolPos = StartPt
         FileClose(fnum)
         EndString = File.ReadAllText(fPath)
+        File.Delete(fPath)
         Return EndString
 lError:
         If QuietConvert = False Then
@@ -553,7 +558,7 @@ lError:
             MsgM = MsgM & Err.Description
             MsgR = MsgBox(MsgM, MsgBoxStyle.Exclamation, "StickFont")
         End If
-        If fnum > 0 Then FileClose(fnum)
+        If fnum > 0 Then FileClose(fnum) : File.Delete(fPath)
     End Function
 
     ''' <summary>
