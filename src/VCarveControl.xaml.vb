@@ -74,8 +74,8 @@ Partial Public Class VCarveControl
         Else
             myThread = New System.Threading.Thread(New System.Threading.ThreadStart(AddressOf ThreadTask))
             myThread.IsBackground = True
-            myThread.Start()
             myThreadRunning = True
+            myThread.Start()
         End If
     End Sub
     Public Sub ThreadTask()
