@@ -87,6 +87,7 @@ Module modGeometryVCarve
         ' After a cancel nothing is added to gFile.
         If Not CancelOperation Then
             For n = 1 To ChainCount
+                nADone = n
                 bnFile = CalculateVCarveDepths(ABC(n).ResultData, CurCFG.VCarveToolAngle)
                 RemoveCoLinear(bnFile, 0.0002)
                 CopyGeometry(bnFile, gFile)
@@ -95,12 +96,12 @@ Module modGeometryVCarve
         BW.Stop()
         frmMain.SetStatusBarMessage("Elapsed processing time = " & Format(BW.ElapsedMilliseconds / 1000, "####0.000") & " seconds")
         Exit Sub
-' An error still converts and appends the chain results before it is logged; the elapsed-time
-' message is not shown.
+' An error after all tasks have finished still converts and appends the chain results not yet
+' taken, skipping the one it came from, before it is logged; the elapsed-time message is not shown.
 ErrHandler:
         frmProgress.Close()
-        If Not CancelOperation Then
-            For n = 1 To ChainCount
+        If Not CancelOperation And DoneFlag Then
+            For n = nADone + 1 To ChainCount
                 bnFile = CalculateVCarveDepths(ABC(n).ResultData, CurCFG.VCarveToolAngle)
                 RemoveCoLinear(bnFile, 0.0002)
                 CopyGeometry(bnFile, gFile)
