@@ -366,7 +366,7 @@ Partial Public Class VCarveControl
                 'force major arc to closer point on line
                 If LineIntersect(bisL2, ObjList(i), bistPt) Then
                     Dim midPt As dPoint = MidPoint(bisL2.StartPt, bistPt)
-                    If PointOnLine(bisL2, oArc.Center) Then
+                    If PointOnLine(bisL2, midPt) Then
                         rMin = Math.Sqrt(((midPt.X - bisL2.StartPt.X) ^ 2) + ((midPt.Y - bisL2.StartPt.Y) ^ 2))
                         If rMin > 0 And rMin <= rMax Then
                             oArc.Center = midPt
