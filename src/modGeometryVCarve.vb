@@ -1353,7 +1353,7 @@ ErrHandler:
                                     Pt2 = nTemp
                                 End If
                             ElseIf nIntersects = 2 Then
-                                If GetDistance(gObj1.EndPt, Pt2) < 0.0001 Then
+                                If GetDistance(gObj1.EndPt, Pt1) < 0.0001 Then
                                     nTemp = Pt1
                                     Pt1 = Pt2
                                     Pt2 = nTemp
