@@ -1378,7 +1378,7 @@ ErrHandler:
                                     Pt2 = nTemp
                                 End If
                             ElseIf nIntersects = 2 Then
-                                If GetDistance(gObj1.EndPt, Pt2) < dChop Then
+                                If GetDistance(gObj1.EndPt, Pt1) < dChop Then
                                     nTemp = Pt1
                                     Pt1 = Pt2
                                     Pt2 = nTemp
