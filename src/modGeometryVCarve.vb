@@ -1269,15 +1269,15 @@ ErrHandler:
                         If PointOnArc(gArc1, Pt2, 0.0002) Then
                             ' An arc point within 0.0005 of the last stored point is taken as the
                             ' same crossing found on the neighbouring entity. Only the last stored
-                            ' point is compared.
-                            If GetDistance(Pt2, pPts(nIntersects)) > 0.0005 Then
+                            ' point is compared, and the first one found is always kept.
+                            If nIntersects = 0 OrElse GetDistance(Pt2, pPts(nIntersects)) > 0.0005 Then
                                 nIntersects += 1
                                 ReDim Preserve pPts(nIntersects)
                                 pPts(nIntersects) = Pt2
                             End If
                         End If
                         If PointOnArc(gArc1, Pt1, 0.0002) Then
-                            If GetDistance(Pt1, pPts(nIntersects)) > 0.0005 Then
+                            If nIntersects = 0 OrElse GetDistance(Pt1, pPts(nIntersects)) > 0.0005 Then
                                 nIntersects += 1
                                 ReDim Preserve pPts(nIntersects)
                                 pPts(nIntersects) = Pt1
