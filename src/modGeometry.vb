@@ -992,7 +992,6 @@ Module modGeometry
             rObj.StartPt = sPt
             rObj.EndPt = ePt
             rObj.Type = entType.Rapid
-            GetArcCenterP(rObj, GetDistance(sPt, rObj.Center))
         Else
             rObj.StartPt = sPt
             rObj.EndPt = ePt
