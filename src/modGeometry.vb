@@ -2144,7 +2144,7 @@ Module modGeometry
         Dim e1, e2 As dPoint
         Dim rInt As Integer
         If R1 > 0 And R2 > 0 Then
-            rInt = GetAAIntersect(iObj1, iObj2, e1, e2)
+            rInt = GetAAIntersect(CreateCircle(iObj1.Center, R1), CreateCircle(iObj2.Center, R2), e1, e2)
             If rInt = 1 Then
                 ReDim Preserve tObj(UBound(tObj) + 1)
                 tObj(UBound(tObj)) = CreateCircle(e1, dRadius)
@@ -2157,11 +2157,11 @@ Module modGeometry
         End If
 
         iObj1 = gObj1
-        R1 -= dRadius
+        R1 = iObj1.Radius - dRadius
         iObj2 = gObj2
-        R2 += dRadius
+        R2 = iObj2.Radius + dRadius
         If R1 > 0 And R2 > 0 Then
-            rInt = GetAAIntersect(iObj1, iObj2, e1, e2)
+            rInt = GetAAIntersect(CreateCircle(iObj1.Center, R1), CreateCircle(iObj2.Center, R2), e1, e2)
             If rInt = 1 Then
                 ReDim Preserve tObj(UBound(tObj) + 1)
                 tObj(UBound(tObj)) = CreateCircle(e1, dRadius)
@@ -2174,11 +2174,11 @@ Module modGeometry
         End If
 
         iObj1 = gObj1
-        R1 += dRadius
+        R1 = iObj1.Radius + dRadius
         iObj2 = gObj2
-        R2 -= dRadius
+        R2 = iObj2.Radius - dRadius
         If R1 > 0 And R2 > 0 Then
-            rInt = GetAAIntersect(iObj1, iObj2, e1, e2)
+            rInt = GetAAIntersect(CreateCircle(iObj1.Center, R1), CreateCircle(iObj2.Center, R2), e1, e2)
             If rInt = 1 Then
                 ReDim Preserve tObj(UBound(tObj) + 1)
                 tObj(UBound(tObj)) = CreateCircle(e1, dRadius)
@@ -2191,11 +2191,11 @@ Module modGeometry
         End If
 
         iObj1 = gObj1
-        R1 -= dRadius
+        R1 = iObj1.Radius - dRadius
         iObj2 = gObj2
-        R2 -= dRadius
+        R2 = iObj2.Radius - dRadius
         If R1 > 0 And R2 > 0 Then
-            rInt = GetAAIntersect(iObj1, iObj2, e1, e2)
+            rInt = GetAAIntersect(CreateCircle(iObj1.Center, R1), CreateCircle(iObj2.Center, R2), e1, e2)
             If rInt = 1 Then
                 ReDim Preserve tObj(UBound(tObj) + 1)
                 tObj(UBound(tObj)) = CreateCircle(e1, dRadius)
