@@ -3836,6 +3836,8 @@ Module modGeometry
         Dim i As Integer
         Dim cAngle1, cAngle2 As Double
         For i = rStart To rEnd
+            ' Joints that wrap past rEnd are tested only on a closed chain; else they read straight.
+            cAngle1 = 180 : cAngle2 = 180
             If i < rEnd - 1 Then
                 cAngle1 = GetRelAngle(gFile(i).StartPt, gFile(i).EndPt, gFile(i + 1).EndPt) / RadCnvt
                 cAngle2 = GetRelAngle(gFile(i + 1).StartPt, gFile(i + 1).EndPt, gFile(i + 2).EndPt) / RadCnvt
