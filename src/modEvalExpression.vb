@@ -733,8 +733,8 @@ GoHome: If IsVariable Then
 
     ''' <summary>
     ''' Writes every alias of a number, because reads match the exact number only. 7100 also writes
-    ''' 14100 and 70100; 14100 writes 70100 and 7100; 70100 writes 7100. Downward aliases stop at
-    ''' 7949: 14960 writes 70960 but not 7960.
+    ''' 14100 and 70100; 14100 writes 70100 and 7100; 70100 writes 14100 and 7100. Downward aliases
+    ''' to the 7000 range stop at 7949: 14960 writes 70960 but not 7960.
     ''' </summary>
     Public Sub SetExtendedSysVar(ByVal vNum As Integer, ByVal VVal As String)
         If vNum >= 7000 And vNum < 8000 Then
@@ -752,6 +752,7 @@ GoHome: If IsVariable Then
         ElseIf vNum >= 70000 And vNum < 76000 Then
             AddExtendedSysVar(vNum, VVal)
             vNum -= 56000
+            AddExtendedSysVar(vNum, VVal)
             vNum -= 7000
             If vNum < 7950 Then AddExtendedSysVar(vNum, VVal)
         Else
