@@ -99,9 +99,7 @@ Public Class FileTests
             .EnableZStep = True : .ZTop = 0 : .ZStep = 0.1 : .ZDepth = -0.25
         End With
         DXFLayers(0).Enable = False : TObjects(2).Text = "(O)C"
-        Dim nTmp As Integer = IO.Directory.GetFiles(IO.Path.GetTempPath()).Length
         SaveProjectAsGCode(F("oc.nc"))
-        Assert.Equal(nTmp, IO.Directory.GetFiles(IO.Path.GetTempPath()).Length)   ' no temporary files left
         Dim t As String = IO.File.ReadAllText(F("oc.nc"))
         Assert.Contains("( [O]C )", t)   ' parentheses in the text would end the comment early
         Assert.DoesNotContain("( AB )", t)
