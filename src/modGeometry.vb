@@ -992,7 +992,6 @@ Module modGeometry
             rObj.StartPt = sPt
             rObj.EndPt = ePt
             rObj.Type = entType.Rapid
-            GetArcCenterP(rObj, GetDistance(sPt, rObj.Center))
         Else
             rObj.StartPt = sPt
             rObj.EndPt = ePt
@@ -2145,7 +2144,7 @@ Module modGeometry
         Dim e1, e2 As dPoint
         Dim rInt As Integer
         If R1 > 0 And R2 > 0 Then
-            rInt = GetAAIntersect(iObj1, iObj2, e1, e2)
+            rInt = GetAAIntersect(CreateCircle(iObj1.Center, R1), CreateCircle(iObj2.Center, R2), e1, e2)
             If rInt = 1 Then
                 ReDim Preserve tObj(UBound(tObj) + 1)
                 tObj(UBound(tObj)) = CreateCircle(e1, dRadius)
@@ -2158,11 +2157,11 @@ Module modGeometry
         End If
 
         iObj1 = gObj1
-        R1 -= dRadius
+        R1 = iObj1.Radius - dRadius
         iObj2 = gObj2
-        R2 += dRadius
+        R2 = iObj2.Radius + dRadius
         If R1 > 0 And R2 > 0 Then
-            rInt = GetAAIntersect(iObj1, iObj2, e1, e2)
+            rInt = GetAAIntersect(CreateCircle(iObj1.Center, R1), CreateCircle(iObj2.Center, R2), e1, e2)
             If rInt = 1 Then
                 ReDim Preserve tObj(UBound(tObj) + 1)
                 tObj(UBound(tObj)) = CreateCircle(e1, dRadius)
@@ -2175,11 +2174,11 @@ Module modGeometry
         End If
 
         iObj1 = gObj1
-        R1 += dRadius
+        R1 = iObj1.Radius + dRadius
         iObj2 = gObj2
-        R2 -= dRadius
+        R2 = iObj2.Radius - dRadius
         If R1 > 0 And R2 > 0 Then
-            rInt = GetAAIntersect(iObj1, iObj2, e1, e2)
+            rInt = GetAAIntersect(CreateCircle(iObj1.Center, R1), CreateCircle(iObj2.Center, R2), e1, e2)
             If rInt = 1 Then
                 ReDim Preserve tObj(UBound(tObj) + 1)
                 tObj(UBound(tObj)) = CreateCircle(e1, dRadius)
@@ -2192,11 +2191,11 @@ Module modGeometry
         End If
 
         iObj1 = gObj1
-        R1 -= dRadius
+        R1 = iObj1.Radius - dRadius
         iObj2 = gObj2
-        R2 -= dRadius
+        R2 = iObj2.Radius - dRadius
         If R1 > 0 And R2 > 0 Then
-            rInt = GetAAIntersect(iObj1, iObj2, e1, e2)
+            rInt = GetAAIntersect(CreateCircle(iObj1.Center, R1), CreateCircle(iObj2.Center, R2), e1, e2)
             If rInt = 1 Then
                 ReDim Preserve tObj(UBound(tObj) + 1)
                 tObj(UBound(tObj)) = CreateCircle(e1, dRadius)
@@ -3837,6 +3836,8 @@ Module modGeometry
         Dim i As Integer
         Dim cAngle1, cAngle2 As Double
         For i = rStart To rEnd
+            ' Joints that wrap past rEnd are tested only on a closed chain; else they read straight.
+            cAngle1 = 180 : cAngle2 = 180
             If i < rEnd - 1 Then
                 cAngle1 = GetRelAngle(gFile(i).StartPt, gFile(i).EndPt, gFile(i + 1).EndPt) / RadCnvt
                 cAngle2 = GetRelAngle(gFile(i + 1).StartPt, gFile(i + 1).EndPt, gFile(i + 2).EndPt) / RadCnvt

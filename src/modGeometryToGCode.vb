@@ -58,9 +58,10 @@ Module modGeometryToGCode
                     lNum = TObjects(u).Layer
                     If DXFLayers(lNum).Enable = True Then
                         GLayer = DXFLayers(lNum).GSettings
-                        ' Line breaks become ^M so the text stays inside one comment line. It is
-                        ' cut to 100 characters, and the star rows match its length.
-                        ao = Replace(TObjects(u).Text, vbCrLf, "^M")
+                        ' Line breaks become ^M and parentheses square brackets, so the text stays
+                        ' inside one comment line. It is cut to 100 characters, and the star rows
+                        ' match its length.
+                        ao = Replace(Replace(Replace(TObjects(u).Text, vbCrLf, "^M"), "(", "["), ")", "]")
                         If ao.Length > 100 Then ao = ao.Substring(0, 100)
                         ' Print adds no line break, so the block number lands on the same line as
                         ' the comment that follows.
@@ -111,7 +112,7 @@ Module modGeometryToGCode
         If PosT.Decimals > 1 Then
             vF = vF & StrDup(PosT.Decimals - 1, "#")
         End If
-        ' The output is built in a temporary file and returned as one string.
+        ' The output is built in a temporary file, returned as one string, and the file deleted.
         Dim fPath As String = Path.GetTempFileName
         Dim fnum As Integer = FreeFile()
         FileOpen(fnum, fPath, OpenMode.Output)
@@ -145,25 +146,25 @@ Module modGeometryToGCode
                         ' by the next delta instead of building up over many moves.
                         aStr1 = RegionalFormat(GLayer.ZRetract - EndPt2.Z, vF)
                         PtString = PtString & "G00Z" & aStr1 & vbCrLf
-                        EndPt2.Z = EndPt2.Z + aStr1
+                        EndPt2.Z = EndPt2.Z + Val(aStr1)
                         DecimalPathX = RegionalFormat(e.StartPt.X - EndPt2.X, vF)
                         DecimalPathY = RegionalFormat(e.StartPt.Y - EndPt2.Y, vF)
                         AddBlockNum(PtString)
                         PtString = PtString & "X" & DecimalPathX & "Y" & DecimalPathY & vbCrLf
-                        EndPt2.X = EndPt2.X + DecimalPathX
-                        EndPt2.Y = EndPt2.Y + DecimalPathY
+                        EndPt2.X = EndPt2.X + Val(DecimalPathX)
+                        EndPt2.Y = EndPt2.Y + Val(DecimalPathY)
                         ' The approach height is used only when it lies strictly between depth and
                         ' retract. Equal values skip that move.
                         If GLayer.ZApproach < GLayer.ZRetract And GLayer.ZApproach > GLayer.ZDepth Then
                             aStr1 = RegionalFormat(GLayer.ZApproach - EndPt2.Z, vF)
                             AddBlockNum(PtString)
                             PtString = PtString & "Z" & aStr1 & vbCrLf
-                            EndPt2.Z = EndPt2.Z + aStr1
+                            EndPt2.Z = EndPt2.Z + Val(aStr1)
                         End If
                         aStr1 = RegionalFormat(GLayer.ZDepth - EndPt2.Z, vF)
                         AddBlockNum(PtString)
                         PtString = PtString & "G01Z" & aStr1
-                        EndPt2.Z = EndPt2.Z + aStr1
+                        EndPt2.Z = EndPt2.Z + Val(aStr1)
                     Else
                         PtString = PtString & "G00Z" & RegionalFormat(GLayer.ZRetract, vF) & vbCrLf
                         AddBlockNum(PtString)
@@ -305,15 +306,17 @@ Module modGeometryToGCode
         ToolPos = EndPt2
         FileClose(fnum)
         EndString = File.ReadAllText(fPath)
+        File.Delete(fPath)
         Return EndString
-' On error the function closes all files opened with FileOpen and returns Nothing.
+' On error the function closes and deletes its own file, leaving the caller's open, and returns
+' Nothing.
 lError:
         If QuietConvert = False Then
             MsgM = "Error in GeometryToGCode!" & vbCrLf
             MsgM = MsgM & Err.Description
             MsgR = MsgBox(MsgM, MsgBoxStyle.Exclamation, "StickFont")
         End If
-        FileClose()
+        If fnum > 0 Then FileClose(fnum) : File.Delete(fPath)
     End Function
 
     ''' <summary>
@@ -332,6 +335,7 @@ lError:
         If UBound(iFile) = 1 Then
             Dim s As String = GeometryToGCodeMultipleZStep(iFile)
             FileClose(fnum)
+            File.Delete(fPath)
             Return s
         End If
         For i = 1 To UBound(iFile)
@@ -350,7 +354,8 @@ lError:
             Print(fnum, GeometryToGCodeMultipleZStep(vFile))
         End If
         FileClose(fnum)
-        Return File.ReadAllText(fPath)
+        GeometryToGCodeZStep = File.ReadAllText(fPath)
+        File.Delete(fPath)
     End Function
 
     ''' <summary>
@@ -545,6 +550,7 @@ lError:
         ToolPos = StartPt
         FileClose(fnum)
         EndString = File.ReadAllText(fPath)
+        File.Delete(fPath)
         Return EndString
 lError:
         If QuietConvert = False Then
@@ -552,7 +558,7 @@ lError:
             MsgM = MsgM & Err.Description
             MsgR = MsgBox(MsgM, MsgBoxStyle.Exclamation, "StickFont")
         End If
-        FileClose()
+        If fnum > 0 Then FileClose(fnum) : File.Delete(fPath)
     End Function
 
     ''' <summary>

@@ -87,6 +87,7 @@ Module modGeometryVCarve
         ' After a cancel nothing is added to gFile.
         If Not CancelOperation Then
             For n = 1 To ChainCount
+                nADone = n
                 bnFile = CalculateVCarveDepths(ABC(n).ResultData, CurCFG.VCarveToolAngle)
                 RemoveCoLinear(bnFile, 0.0002)
                 CopyGeometry(bnFile, gFile)
@@ -95,12 +96,12 @@ Module modGeometryVCarve
         BW.Stop()
         frmMain.SetStatusBarMessage("Elapsed processing time = " & Format(BW.ElapsedMilliseconds / 1000, "####0.000") & " seconds")
         Exit Sub
-' An error still converts and appends the chain results before it is logged; the elapsed-time
-' message is not shown.
+' An error after all tasks have finished still converts and appends the chain results not yet
+' taken, skipping the one it came from, before it is logged; the elapsed-time message is not shown.
 ErrHandler:
         frmProgress.Close()
-        If Not CancelOperation Then
-            For n = 1 To ChainCount
+        If Not CancelOperation And DoneFlag Then
+            For n = nADone + 1 To ChainCount
                 bnFile = CalculateVCarveDepths(ABC(n).ResultData, CurCFG.VCarveToolAngle)
                 RemoveCoLinear(bnFile, 0.0002)
                 CopyGeometry(bnFile, gFile)
@@ -1268,15 +1269,15 @@ ErrHandler:
                         If PointOnArc(gArc1, Pt2, 0.0002) Then
                             ' An arc point within 0.0005 of the last stored point is taken as the
                             ' same crossing found on the neighbouring entity. Only the last stored
-                            ' point is compared.
-                            If GetDistance(Pt2, pPts(nIntersects)) > 0.0005 Then
+                            ' point is compared, and the first one found is always kept.
+                            If nIntersects = 0 OrElse GetDistance(Pt2, pPts(nIntersects)) > 0.0005 Then
                                 nIntersects += 1
                                 ReDim Preserve pPts(nIntersects)
                                 pPts(nIntersects) = Pt2
                             End If
                         End If
                         If PointOnArc(gArc1, Pt1, 0.0002) Then
-                            If GetDistance(Pt1, pPts(nIntersects)) > 0.0005 Then
+                            If nIntersects = 0 OrElse GetDistance(Pt1, pPts(nIntersects)) > 0.0005 Then
                                 nIntersects += 1
                                 ReDim Preserve pPts(nIntersects)
                                 pPts(nIntersects) = Pt1
@@ -1352,7 +1353,7 @@ ErrHandler:
                                     Pt2 = nTemp
                                 End If
                             ElseIf nIntersects = 2 Then
-                                If GetDistance(gObj1.EndPt, Pt2) < 0.0001 Then
+                                If GetDistance(gObj1.EndPt, Pt1) < 0.0001 Then
                                     nTemp = Pt1
                                     Pt1 = Pt2
                                     Pt2 = nTemp
@@ -1377,7 +1378,7 @@ ErrHandler:
                                     Pt2 = nTemp
                                 End If
                             ElseIf nIntersects = 2 Then
-                                If GetDistance(gObj1.EndPt, Pt2) < dChop Then
+                                If GetDistance(gObj1.EndPt, Pt1) < dChop Then
                                     nTemp = Pt1
                                     Pt1 = Pt2
                                     Pt2 = nTemp
