@@ -118,9 +118,10 @@ Re_Fire:
             sw.Restart()
         End If
         If myThreadRunning And Not CancelOperation Then GoTo Re_Fire
+        myThread.Join()
 
         frmProgress.Close()
-        Return myReturnVal
+        Return myReturnVal And Not CancelOperation
 
     End Function
 
@@ -241,12 +242,13 @@ Re_Fire:
             sw.Restart()
         End If
         ' The wait ends when the worker clears myThreadRunning or the user cancels. After a cancel
-        ' the result is whatever myReturnVal holds at that moment.
+        ' the worker still ends its pass, so it is waited for; the result is then False.
         If myThreadRunning And Not CancelOperation Then GoTo Re_Fire
+        myThread.Join()
 
         frmProgress.Close()
 
-        Return myReturnVal
+        Return myReturnVal And Not CancelOperation
 
     End Function
 
