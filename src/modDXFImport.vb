@@ -870,7 +870,9 @@ ErrOut:
     Private Sub ProcessEntity()
 
         ' Called whenever a new entity starts or a section ends. Entities gather their values over
-        ' many group pairs and are only turned into geometry here.
+        ' many group pairs and are only turned into geometry here. An entity on a layer other than
+        ' the requested one had its data codes skipped, so it adds nothing.
+        If myReqLayer <> "" And curLayer <> myReqLayer And Not myBlocksOnly Then Exit Sub
         Select Case DXFEntType      ' process last complete (or incomplete) entity before the next DXFEntType starts
             Case "POINT"
                 gObj.Type = EntType.Point

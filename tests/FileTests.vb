@@ -78,6 +78,9 @@ Public Class FileTests
         Assert.Equal(2 * UBound(was), UBound(gFile))
         Assert.Equal(was(1).StartPt, gFile(1).StartPt)
         Assert.Equal(was(UBound(was)).EndPt, gFile(UBound(gFile)).EndPt)
+        ' One layer alone: the entities on the other layers add nothing
+        Assert.True(LoadDXFLayer(F("all.dxf"), "ENGRAVE", True))
+        Assert.Equal(UBound(TObjects(2).gFile), UBound(gFile))
         ' Arc and circle centres keep all their decimals, also after a G-code export with 3
         Dim c As dPoint = ToPoint(40.123456789, 10.987654321)
         gFile = {Nothing, New GeometryEntity(entType.CCWArc, ToPoint(c.X + 5, c.Y), ToPoint(c.X - 5, c.Y), c),
