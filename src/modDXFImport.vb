@@ -938,8 +938,9 @@ ErrOut:
                 gObj.Type = EntType.Feed
                 gObj.StartPt.X = ELCenter.X + ELPoint.X
                 gObj.StartPt.Y = ELCenter.Y + ELPoint.Y
-                ' The ellipse is drawn as 3-degree Feed chords. ELEnd must not be less than
-                ' ELStart, or no chords are added inside the loop.
+                ' The ellipse is drawn as 3-degree Feed chords, counterclockwise from ELStart, so an
+                ' ELEnd below ELStart is reached past 360 degrees.
+                If ELEnd < ELStart Then ELEnd = ELEnd + 360
                 For ELStep = ELStart To ELEnd Step 3
                     ELPoint.X = Cos(ELStep * 0.0174532925199433) * ELMajor
                     ELPoint.Y = Sin(ELStep * 0.0174532925199433) * ELMajor * ELRatio

@@ -204,6 +204,11 @@ Public Class FileTests
         Assert.True(t.pP.Y > 60)
         SaveProjectAsGCode(F("t.nc"))
         Assert.Contains("( Hi 2 )", IO.File.ReadAllText(F("t.nc")))
+        ' An elliptical arc across angle 0
+        IO.File.WriteAllLines(F("e.dxf"), Split("0|SECTION|2|ENTITIES|" &
+            "0|ELLIPSE|8|0|10|0|20|-50|11|10|21|0|40|0.5|41|4.712389|42|1.570796|0|ENDSEC|0|EOF", "|"))
+        Assert.True(LoadDXFLayer(F("e.dxf"), "", True))
+        Assert.Contains(gFile, Function(e) GetDistance(e.EndPt, ToPoint(10, -50)) < 0.001)
     End Sub
 
     <Fact>
