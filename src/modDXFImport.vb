@@ -423,9 +423,11 @@ Re_Fire:
 
                         ' SEQEND ends a POLYLINE. The last pending vertex is flushed first, then
                         ' the closing segment back to PLStartP is added when flag bit 1 was set.
+                        ' A bulge left on the last vertex of an open one is dropped.
                         Case "SEQEND"
                             ProcessEntity()
                             If PLClosed Then ClosePolyLine()
+                            dBulge = 0
                             FirstP = False
                             DXFEntType = ""
 
@@ -971,7 +973,8 @@ ErrOut:
 
             Case "LWPOLYLINE"
                 ' For a closed LWPOLYLINE the closing segment runs from the last vertex back to
-                ' LWStartP. It uses the bulge still pending from the last vertex.
+                ' LWStartP. It uses the bulge still pending from the last vertex; an open one drops
+                ' it, so it cannot bend the next polyline's first segment.
                 If LWClosed Then
                     If dBulge = 0 Then      ' bulge = 0 thru the Polyline data
                         gObj.Type = EntType.Feed
@@ -1000,6 +1003,7 @@ ErrOut:
                         dBulge = 0
                     End If
                 End If
+                dBulge = 0
 
                 '~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~
                 ' & Arc 
