@@ -1052,10 +1052,12 @@ ErrOut:
 
     Private Sub AddObject()
         ' An extrusion direction of (0,0,negative) means the entity was drawn mirrored, so X is
-        ' negated. Only start and end points are flipped.
+        ' negated, the centre's too, and the arc (only ARC reads group 230) turns clockwise.
         If GrCode210 = 0 And GrCode220 = 0 And GrCode230 < 0 Then
             gObj.StartPt.X = -gObj.StartPt.X
             gObj.EndPt.X = -gObj.EndPt.X
+            gObj.Center.X = -gObj.Center.X
+            If gObj.Type = EntType.CCWArc Then gObj.Type = EntType.CWArc
         End If
 
         ' In blocks-only mode objects go into the newest block and get no UCS shift. The shift is

@@ -204,12 +204,15 @@ Public Class FileTests
         Assert.True(t.pP.Y > 60)
         SaveProjectAsGCode(F("t.nc"))
         Assert.Contains("( Hi 2 )", IO.File.ReadAllText(F("t.nc")))
-        ' An open polyline ending on a bulge, a straight one, and an elliptical arc across angle 0
+        ' An open polyline ending on a bulge, a straight one, a mirrored arc and an elliptical arc
+        ' across angle 0
         IO.File.WriteAllLines(F("e.dxf"), Split("0|SECTION|2|ENTITIES|" &
             "0|LWPOLYLINE|8|0|10|0|20|5|10|10|20|5|42|1|0|LWPOLYLINE|8|0|10|0|20|10|10|10|20|10|" &
+            "0|ARC|8|0|10|50|20|0|40|10|50|0|51|90|230|-1|" &
             "0|ELLIPSE|8|0|10|0|20|-50|11|10|21|0|40|0.5|41|4.712389|42|1.570796|0|ENDSEC|0|EOF", "|"))
         Assert.True(LoadDXFLayer(F("e.dxf"), "", True))
         Assert.Equal(entType.Feed, gFile(2).Type)
+        Assert.Equal(-50.0, gFile(3).Center.X) : Assert.Equal(entType.CWArc, gFile(3).Type)
         Assert.Contains(gFile, Function(e) GetDistance(e.EndPt, ToPoint(10, -50)) < 0.001)
     End Sub
 
