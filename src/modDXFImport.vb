@@ -853,11 +853,11 @@ ErrOut:
             If DXFBlocks(i).BlockName = BlockName Then
                 For ii = 1 To UBound(DXFBlocks(i).BFile)
                     gObj = DXFBlocks(i).BFile(ii)
-                    ' Order matters. Each block object is rotated about the origin, then scaled,
+                    ' Order matters. Each block object is scaled about the origin, then rotated,
                     ' then moved to the insertion point, so scaling and rotation never act on the
                     ' insertion offset.
-                    gObj = RotateObject(ZeroPt, gObj, BlockRotation)
                     gObj = ScaleObject(gObj, ZeroPt, BlockScale)
+                    gObj = RotateObject(ZeroPt, gObj, BlockRotation)
                     gObj = ShiftObject(gObj, BlockInsPt)
                     AddObject()
                 Next
