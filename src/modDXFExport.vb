@@ -70,8 +70,8 @@ Module modDXFExport
         FileClose(fNum)
     End Sub
     ''' <summary>
-    ''' Entities go to a new temp file whose text is returned. Any error jumps to eH, which returns
-    ''' the text written so far.
+    ''' Entities go to a new temp file whose text is returned, and the file is deleted. Any error
+    ''' jumps to eH, which returns the text written so far.
     ''' </summary>
     Public Function GeometryToDXF(ByVal iFile() As GeometryEntity, ByVal LayerName As String, Optional ByVal bSelectedOnly As Boolean = False) As String
         On Error GoTo eH
@@ -186,8 +186,9 @@ Module modDXFExport
             DXFHandle += 1
         Next
 
-' The normal path also reaches this label, so the file is closed on both paths.
+' The normal path also reaches this label, so the file is closed and deleted on both paths.
 eH:     FileClose(fNum)
-        Return System.IO.File.ReadAllText(tmp)
+        GeometryToDXF = System.IO.File.ReadAllText(tmp)
+        System.IO.File.Delete(tmp)
     End Function
 End Module

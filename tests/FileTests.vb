@@ -64,8 +64,11 @@ Public Class FileTests
     Public Sub DXFExportImport()
         MakeProject()
         Dim n As Integer = UBound(TObjects(1).gFile) + UBound(TObjects(2).gFile) + UBound(gFile)
+        Dim nTmp As Integer = IO.Directory.GetFiles(IO.Path.GetTempPath()).Length
         SaveDXFFile(F("all.dxf"))
         SaveDXFFile(F("sel.dxf"), True)
+        ' The exports leave no temp files behind
+        Assert.Equal(nTmp, IO.Directory.GetFiles(IO.Path.GetTempPath()).Length)
         Assert.True(LoadDXFLayer(F("all.dxf"), "", True))
         Assert.Equal(n, UBound(gFile))
         ' A second file read gets nothing left over from the first
