@@ -1014,7 +1014,7 @@ ErrOut:
                 ' DXF arcs always run counterclockwise from the start angle to the end angle.
                 gObj.Type = EntType.CCWArc
                 AddObject()
-                LastP = EntA.EndPt
+                LastP = gObj.EndPt
 
 
                 '~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~
