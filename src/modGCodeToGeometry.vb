@@ -73,12 +73,13 @@ Module modGCodeToGeometry
 
         'Get first copy of file
         If GetNextBlock(tFN, tEntity) Then
-            ' The first block with coordinates is not stored; it only sets the starting position.
-            ' If it is an arc, bPoint is left unset.
+            ' The first block with coordinates is not stored; it only sets the starting position,
+            ' also when it is an arc.
             If EType = 0 Or EType = 1 Then
                 tEntity.StartPt = tEntity.EndPt
                 bPoint = tEntity.EndPt
             End If
+            If EType = 2 Or EType = 3 Then bPoint = tEntity.EndPt
             Do While Not EOF(tFN)
                 ' Progress is updated at most once every 100 ms.
                 If tWatch.ElapsedMilliseconds > pDelay Then
