@@ -70,6 +70,8 @@ Module modGCodeToGeometry
         FileOpen(tFN, fPath, OpenMode.Input)
         G90Mode = True
         Group02 = 17 '28/8/2015
+        Group00 = 0 'each file starts in G0 at the origin
+        LastPoint = ZeroPt
 
         'Get first copy of file
         If GetNextBlock(tFN, tEntity) Then
