@@ -58,7 +58,8 @@ Module modGCodeToGeometry
         Dim tWatch As New Stopwatch
         tWatch.Start()
 
-        ' Any runtime error closes the file and the progress form and shows the error text.
+        ' Any runtime error closes the file and the progress form, trims GFile to the entities
+        ' read so far and shows the error text.
         On Error GoTo DoErr
         'Open the file
         lSize = System.IO.File.ReadAllLines(fPath).Count
@@ -115,6 +116,7 @@ Module modGCodeToGeometry
         Exit Sub
 DoErr:
         FileClose(tFN)
+        ReDim Preserve GFile(eCnt)
         If FormLoaded(frmProgress) Then
             frmProgress.Close()
         End If
