@@ -857,6 +857,15 @@ ErrOut:
                     ' then moved to the insertion point, so scaling and rotation never act on the
                     ' insertion offset.
                     gObj = ScaleObject(gObj, ZeroPt, BlockScale)
+                    ' A scale below 0 in X or in Y alone mirrors the object, so an arc turns the
+                    ' other way.
+                    If BlockScale.X * BlockScale.Y < 0 Then
+                        If gObj.Type = EntType.CWArc Then
+                            gObj.Type = EntType.CCWArc
+                        ElseIf gObj.Type = EntType.CCWArc Then
+                            gObj.Type = EntType.CWArc
+                        End If
+                    End If
                     gObj = RotateObject(ZeroPt, gObj, BlockRotation)
                     gObj = ShiftObject(gObj, BlockInsPt)
                     AddObject()

@@ -207,20 +207,21 @@ Public Class FileTests
         Assert.True(t.pP.Y > 60)
         SaveProjectAsGCode(F("t.nc"))
         Assert.Contains("( Hi 2 )", IO.File.ReadAllText(F("t.nc")))
-        ' An open polyline ending on a bulge, a straight one, a mirrored arc, a block line scaled
-        ' by 2 in X and turned 90 degrees, a degree 2 spline and an elliptical arc across angle 0
+        ' An open polyline ending on a bulge, a straight one, a mirrored arc, a block of a line and
+        ' an arc scaled by 2 in X and turned 90 degrees, then by -1 in X, a degree 2 spline and an
+        ' elliptical arc across angle 0
         IO.File.WriteAllLines(F("e.dxf"), Split("0|SECTION|2|BLOCKS|0|BLOCK|8|0|2|B|0|LINE|8|0|10|0|20|0|11|10|21|0|" &
-            "0|ENDBLK|0|ENDSEC|0|SECTION|2|ENTITIES|" &
+            "0|ARC|8|0|10|0|20|0|40|10|50|0|51|90|0|ENDBLK|0|ENDSEC|0|SECTION|2|ENTITIES|" &
             "0|LWPOLYLINE|8|0|10|0|20|5|10|10|20|5|42|1|0|LWPOLYLINE|8|0|10|0|20|10|10|10|20|10|" &
-            "0|ARC|8|0|10|50|20|0|40|10|50|0|51|90|230|-1|0|INSERT|8|0|2|B|41|2|50|90|" &
+            "0|ARC|8|0|10|50|20|0|40|10|50|0|51|90|230|-1|0|INSERT|8|0|2|B|41|2|50|90|0|INSERT|8|0|2|B|41|-1|" &
             "0|SPLINE|8|0|71|2|73|3|10|0|20|0|10|10|20|20|10|20|20|0|" &
             "0|ELLIPSE|8|0|10|0|20|-50|11|10|21|0|40|0.5|41|4.712389|42|1.570796|0|ENDSEC|0|EOF", "|"))
         Assert.True(LoadDXFLayer(F("e.dxf"), "", True, True))
         Assert.True(LoadDXFLayer(F("e.dxf"), ""))
         Assert.Equal(entType.Feed, gFile(2).Type)
         Assert.Equal(-50.0, gFile(3).Center.X) : Assert.Equal(entType.CWArc, gFile(3).Type)
-        Assert.Equal(20.0, gFile(4).EndPt.Y, 9)
-        Assert.InRange(GetDistance(gFile(4 + 37).EndPt, ToPoint(10, 10)), 0, 0.01)
+        Assert.Equal(20.0, gFile(4).EndPt.Y, 9) : Assert.Equal(entType.CWArc, gFile(7).Type)
+        Assert.InRange(GetDistance(gFile(7 + 37).EndPt, ToPoint(10, 10)), 0, 0.01)
         Assert.Contains(gFile, Function(e) GetDistance(e.EndPt, ToPoint(10, -50)) < 0.001)
     End Sub
 
