@@ -118,9 +118,10 @@ Re_Fire:
             sw.Restart()
         End If
         If myThreadRunning And Not CancelOperation Then GoTo Re_Fire
+        myThread.Join()
 
         frmProgress.Close()
-        Return myReturnVal
+        Return myReturnVal And Not CancelOperation
 
     End Function
 
@@ -241,12 +242,13 @@ Re_Fire:
             sw.Restart()
         End If
         ' The wait ends when the worker clears myThreadRunning or the user cancels. After a cancel
-        ' the result is whatever myReturnVal holds at that moment.
+        ' the worker still ends its pass, so it is waited for; the result is then False.
         If myThreadRunning And Not CancelOperation Then GoTo Re_Fire
+        myThread.Join()
 
         frmProgress.Close()
 
-        Return myReturnVal
+        Return myReturnVal And Not CancelOperation
 
     End Function
 
@@ -421,9 +423,11 @@ Re_Fire:
 
                         ' SEQEND ends a POLYLINE. The last pending vertex is flushed first, then
                         ' the closing segment back to PLStartP is added when flag bit 1 was set.
+                        ' A bulge left on the last vertex of an open one is dropped.
                         Case "SEQEND"
                             ProcessEntity()
                             If PLClosed Then ClosePolyLine()
+                            dBulge = 0
                             FirstP = False
                             DXFEntType = ""
 
@@ -849,11 +853,20 @@ ErrOut:
             If DXFBlocks(i).BlockName = BlockName Then
                 For ii = 1 To UBound(DXFBlocks(i).BFile)
                     gObj = DXFBlocks(i).BFile(ii)
-                    ' Order matters. Each block object is rotated about the origin, then scaled,
+                    ' Order matters. Each block object is scaled about the origin, then rotated,
                     ' then moved to the insertion point, so scaling and rotation never act on the
                     ' insertion offset.
-                    gObj = RotateObject(ZeroPt, gObj, BlockRotation)
                     gObj = ScaleObject(gObj, ZeroPt, BlockScale)
+                    ' A scale below 0 in X or in Y alone mirrors the object, so an arc turns the
+                    ' other way.
+                    If BlockScale.X * BlockScale.Y < 0 Then
+                        If gObj.Type = EntType.CWArc Then
+                            gObj.Type = EntType.CCWArc
+                        ElseIf gObj.Type = EntType.CCWArc Then
+                            gObj.Type = EntType.CWArc
+                        End If
+                    End If
+                    gObj = RotateObject(ZeroPt, gObj, BlockRotation)
                     gObj = ShiftObject(gObj, BlockInsPt)
                     AddObject()
                 Next
@@ -868,7 +881,9 @@ ErrOut:
     Private Sub ProcessEntity()
 
         ' Called whenever a new entity starts or a section ends. Entities gather their values over
-        ' many group pairs and are only turned into geometry here.
+        ' many group pairs and are only turned into geometry here. An entity on a layer other than
+        ' the requested one had its data codes skipped, so it adds nothing.
+        If myReqLayer <> "" And curLayer <> myReqLayer And Not myBlocksOnly Then Exit Sub
         Select Case DXFEntType      ' process last complete (or incomplete) entity before the next DXFEntType starts
             Case "POINT"
                 gObj.Type = EntType.Point
@@ -934,8 +949,9 @@ ErrOut:
                 gObj.Type = EntType.Feed
                 gObj.StartPt.X = ELCenter.X + ELPoint.X
                 gObj.StartPt.Y = ELCenter.Y + ELPoint.Y
-                ' The ellipse is drawn as 3-degree Feed chords. ELEnd must not be less than
-                ' ELStart, or no chords are added inside the loop.
+                ' The ellipse is drawn as 3-degree Feed chords, counterclockwise from ELStart, so an
+                ' ELEnd below ELStart is reached past 360 degrees.
+                If ELEnd < ELStart Then ELEnd = ELEnd + 360
                 For ELStep = ELStart To ELEnd Step 3
                     ELPoint.X = Cos(ELStep * 0.0174532925199433) * ELMajor
                     ELPoint.Y = Sin(ELStep * 0.0174532925199433) * ELMajor * ELRatio
@@ -966,7 +982,8 @@ ErrOut:
 
             Case "LWPOLYLINE"
                 ' For a closed LWPOLYLINE the closing segment runs from the last vertex back to
-                ' LWStartP. It uses the bulge still pending from the last vertex.
+                ' LWStartP. It uses the bulge still pending from the last vertex; an open one drops
+                ' it, so it cannot bend the next polyline's first segment.
                 If LWClosed Then
                     If dBulge = 0 Then      ' bulge = 0 thru the Polyline data
                         gObj.Type = EntType.Feed
@@ -995,6 +1012,7 @@ ErrOut:
                         dBulge = 0
                     End If
                 End If
+                dBulge = 0
 
                 '~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~
                 ' & Arc 
@@ -1005,7 +1023,7 @@ ErrOut:
                 ' DXF arcs always run counterclockwise from the start angle to the end angle.
                 gObj.Type = EntType.CCWArc
                 AddObject()
-                LastP = EntA.EndPt
+                LastP = gObj.EndPt
 
 
                 '~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~
@@ -1043,10 +1061,12 @@ ErrOut:
 
     Private Sub AddObject()
         ' An extrusion direction of (0,0,negative) means the entity was drawn mirrored, so X is
-        ' negated. Only start and end points are flipped.
+        ' negated, the centre's too, and the arc (only ARC reads group 230) turns clockwise.
         If GrCode210 = 0 And GrCode220 = 0 And GrCode230 < 0 Then
             gObj.StartPt.X = -gObj.StartPt.X
             gObj.EndPt.X = -gObj.EndPt.X
+            gObj.Center.X = -gObj.Center.X
+            If gObj.Type = EntType.CCWArc Then gObj.Type = EntType.CWArc
         End If
 
         ' In blocks-only mode objects go into the newest block and get no UCS shift. The shift is

@@ -58,7 +58,8 @@ Module modGCodeToGeometry
         Dim tWatch As New Stopwatch
         tWatch.Start()
 
-        ' Any runtime error closes the file and the progress form and shows the error text.
+        ' Any runtime error closes the file and the progress form, trims GFile to the entities
+        ' read so far and shows the error text.
         On Error GoTo DoErr
         'Open the file
         lSize = System.IO.File.ReadAllLines(fPath).Count
@@ -70,15 +71,18 @@ Module modGCodeToGeometry
         FileOpen(tFN, fPath, OpenMode.Input)
         G90Mode = True
         Group02 = 17 '28/8/2015
+        Group00 = 0 'each file starts in G0 at the origin
+        LastPoint = ZeroPt
 
         'Get first copy of file
         If GetNextBlock(tFN, tEntity) Then
-            ' The first block with coordinates is not stored; it only sets the starting position.
-            ' If it is an arc, bPoint is left unset.
+            ' The first block with coordinates is not stored; it only sets the starting position,
+            ' also when it is an arc.
             If EType = 0 Or EType = 1 Then
                 tEntity.StartPt = tEntity.EndPt
                 bPoint = tEntity.EndPt
             End If
+            If EType = 2 Or EType = 3 Then bPoint = tEntity.EndPt
             Do While Not EOF(tFN)
                 ' Progress is updated at most once every 100 ms.
                 If tWatch.ElapsedMilliseconds > pDelay Then
@@ -112,6 +116,7 @@ Module modGCodeToGeometry
         Exit Sub
 DoErr:
         FileClose(tFN)
+        ReDim Preserve GFile(eCnt)
         If FormLoaded(frmProgress) Then
             frmProgress.Close()
         End If
