@@ -76,7 +76,9 @@ Public Class FileTests
         Assert.Equal(UBound(TObjects(2).gFile) + 2, UBound(gFile))
         Assert.Equal(10.0, gFile(UBound(gFile)).EndPt.Y, 9)
         ' Background › Import DXF File keeps the drawing there and adds the file's entities after it
+        ' ... also after a cancelled load left CancelOperation set
         Dim was = gFile.Clone()
+        CancelOperation = True
         Assert.True(Global.StickFont.My.MyProject.Forms.frmMain.LoadDXFFile(F("sel.dxf"), True))
         Assert.Equal(2 * UBound(was), UBound(gFile))
         Assert.Equal(was(1).StartPt, gFile(1).StartPt)
