@@ -379,8 +379,8 @@ Public Sub WriteSketchNCProjectFile(ByVal fPath As String, Optional ByVal bSelec
                     PrintLine(fNo, "GROUP = " & i)
                     ' COLOR and GROUP are not read back by ReadSketchNCProjectFile.
                     PrintLine(fNo, "COLOR = -257")
-                    PrintLine(fNo, "START = " & Format(gE.StartPt.X, DisplayFormat) & ", " & Format(gE.StartPt.Y, DisplayFormat))
-                    PrintLine(fNo, "END = " & Format(gE.EndPt.X, DisplayFormat) & ", " & Format(gE.EndPt.Y, DisplayFormat))
+                    PrintLine(fNo, "START = " & RegionalFormat(gE.StartPt.X, DisplayFormat) & ", " & RegionalFormat(gE.StartPt.Y, DisplayFormat))
+                    PrintLine(fNo, "END = " & RegionalFormat(gE.EndPt.X, DisplayFormat) & ", " & RegionalFormat(gE.EndPt.Y, DisplayFormat))
                     PrintLine(fNo, "")
                 Case entType.CWArc, entType.CCWArc
                     If gE.Type = entType.CWArc Then
@@ -391,16 +391,16 @@ Public Sub WriteSketchNCProjectFile(ByVal fPath As String, Optional ByVal bSelec
                     PrintLine(fNo, "LAYER = " & modDXFImport.DXFLayers(modStickFont.TObjects(i).Layer).Name)
                     PrintLine(fNo, "GROUP = " & i)
                     PrintLine(fNo, "COLOR = -257")   'use the modale color
-                    PrintLine(fNo, "START = " & Format(gE.StartPt.X, DisplayFormat) & ", " & Format(gE.StartPt.Y, DisplayFormat))
-                    PrintLine(fNo, "END = " & Format(gE.EndPt.X, DisplayFormat) & ", " & Format(gE.EndPt.Y, DisplayFormat))
-                    PrintLine(fNo, "CENTER = " & Format(gE.Center.X, DisplayFormat) & ", " & Format(gE.Center.Y, DisplayFormat))
+                    PrintLine(fNo, "START = " & RegionalFormat(gE.StartPt.X, DisplayFormat) & ", " & RegionalFormat(gE.StartPt.Y, DisplayFormat))
+                    PrintLine(fNo, "END = " & RegionalFormat(gE.EndPt.X, DisplayFormat) & ", " & RegionalFormat(gE.EndPt.Y, DisplayFormat))
+                    PrintLine(fNo, "CENTER = " & RegionalFormat(gE.Center.X, DisplayFormat) & ", " & RegionalFormat(gE.Center.Y, DisplayFormat))
                     PrintLine(fNo, "")
                 Case entType.Point
                     PrintLine(fNo, "*POINT")
                     PrintLine(fNo, "LAYER = " & modDXFImport.DXFLayers(modStickFont.TObjects(i).Layer).Name)
                     PrintLine(fNo, "GROUP = " & i)
                     PrintLine(fNo, "COLOR = -257")
-                    PrintLine(fNo, "START = " & Format(gE.StartPt.X, DisplayFormat) & ", " & Format(gE.StartPt.Y, DisplayFormat))
+                    PrintLine(fNo, "START = " & RegionalFormat(gE.StartPt.X, DisplayFormat) & ", " & RegionalFormat(gE.StartPt.Y, DisplayFormat))
                     PrintLine(fNo, "")
             End Select
         Next j
@@ -420,8 +420,8 @@ Public Sub WriteSketchNCProjectFile(ByVal fPath As String, Optional ByVal bSelec
                 ' text objects, every background entity gets GROUP = 4.
                 PrintLine(fNo, "GROUP = " & i)
                 PrintLine(fNo, "COLOR = -257")
-                PrintLine(fNo, "START = " & Format(gE.StartPt.X, DisplayFormat) & ", " & Format(gE.StartPt.Y, DisplayFormat))
-                PrintLine(fNo, "END = " & Format(gE.EndPt.X, DisplayFormat) & ", " & Format(gE.EndPt.Y, DisplayFormat))
+                PrintLine(fNo, "START = " & RegionalFormat(gE.StartPt.X, DisplayFormat) & ", " & RegionalFormat(gE.StartPt.Y, DisplayFormat))
+                PrintLine(fNo, "END = " & RegionalFormat(gE.EndPt.X, DisplayFormat) & ", " & RegionalFormat(gE.EndPt.Y, DisplayFormat))
                 PrintLine(fNo, "")
             Case entType.CWArc, entType.CCWArc
                 If gE.Type = entType.CWArc Then
@@ -432,16 +432,16 @@ Public Sub WriteSketchNCProjectFile(ByVal fPath As String, Optional ByVal bSelec
                 PrintLine(fNo, "LAYER = StickFont_Background")
                 PrintLine(fNo, "GROUP = " & i)
                 PrintLine(fNo, "COLOR = -257")   'use the modale color
-                PrintLine(fNo, "START = " & Format(gE.StartPt.X, DisplayFormat) & ", " & Format(gE.StartPt.Y, DisplayFormat))
-                PrintLine(fNo, "END = " & Format(gE.EndPt.X, DisplayFormat) & ", " & Format(gE.EndPt.Y, DisplayFormat))
-                PrintLine(fNo, "CENTER = " & Format(gE.Center.X, DisplayFormat) & ", " & Format(gE.Center.Y, DisplayFormat))
+                PrintLine(fNo, "START = " & RegionalFormat(gE.StartPt.X, DisplayFormat) & ", " & RegionalFormat(gE.StartPt.Y, DisplayFormat))
+                PrintLine(fNo, "END = " & RegionalFormat(gE.EndPt.X, DisplayFormat) & ", " & RegionalFormat(gE.EndPt.Y, DisplayFormat))
+                PrintLine(fNo, "CENTER = " & RegionalFormat(gE.Center.X, DisplayFormat) & ", " & RegionalFormat(gE.Center.Y, DisplayFormat))
                 PrintLine(fNo, "")
             Case entType.Point
                 PrintLine(fNo, "*POINT")
                 PrintLine(fNo, "LAYER = StickFont_Background")
                 PrintLine(fNo, "GROUP = " & i)
                 PrintLine(fNo, "COLOR = -257")
-                PrintLine(fNo, "START = " & Format(gE.StartPt.X, DisplayFormat) & ", " & Format(gE.StartPt.Y, DisplayFormat))
+                PrintLine(fNo, "START = " & RegionalFormat(gE.StartPt.X, DisplayFormat) & ", " & RegionalFormat(gE.StartPt.Y, DisplayFormat))
                 PrintLine(fNo, "")
         End Select
     Next j

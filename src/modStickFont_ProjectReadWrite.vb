@@ -497,10 +497,10 @@ ReadProjectFile_Error:
                         ' The padding lines up the columns. The reader trims the key, so "LINE"
                         ' still matches.
                         Print(FNum, "LINE    = ")
-                        Print(FNum, Format(MyEntity.StartPt.X, gFormat))
-                        Print(FNum, ", " + Format(MyEntity.StartPt.Y, gFormat))
-                        Print(FNum, ", " + Format(MyEntity.EndPt.X, gFormat))
-                        Print(FNum, ", " + Format(MyEntity.EndPt.Y, gFormat))
+                        Print(FNum, RegionalFormat(MyEntity.StartPt.X, gFormat))
+                        Print(FNum, ", " + RegionalFormat(MyEntity.StartPt.Y, gFormat))
+                        Print(FNum, ", " + RegionalFormat(MyEntity.EndPt.X, gFormat))
+                        Print(FNum, ", " + RegionalFormat(MyEntity.EndPt.Y, gFormat))
                         PrintLine(FNum, "")
 
                     Case entType.CCWArc, entType.CWArc
@@ -509,12 +509,12 @@ ReadProjectFile_Error:
                         Else
                             Print(FNum, "ARC_CCW = ")
                         End If
-                        Print(FNum, Format(MyEntity.StartPt.X, gFormat))
-                        Print(FNum, ", " + Format(MyEntity.StartPt.Y, gFormat))
-                        Print(FNum, ", " + Format(MyEntity.EndPt.X, gFormat))
-                        Print(FNum, ", " + Format(MyEntity.EndPt.Y, gFormat))
-                        Print(FNum, ", " + Format(MyEntity.Center.X, gFormat))
-                        Print(FNum, ", " + Format(MyEntity.Center.Y, gFormat))
+                        Print(FNum, RegionalFormat(MyEntity.StartPt.X, gFormat))
+                        Print(FNum, ", " + RegionalFormat(MyEntity.StartPt.Y, gFormat))
+                        Print(FNum, ", " + RegionalFormat(MyEntity.EndPt.X, gFormat))
+                        Print(FNum, ", " + RegionalFormat(MyEntity.EndPt.Y, gFormat))
+                        Print(FNum, ", " + RegionalFormat(MyEntity.Center.X, gFormat))
+                        Print(FNum, ", " + RegionalFormat(MyEntity.Center.Y, gFormat))
                         PrintLine(FNum, "")
 
                 End Select

@@ -46,7 +46,11 @@ Public Class FileTests
         Assert.Equal(F("old.stk"), ProjectName)
         ' All selected: the writer as a full save uses it, without the main window's title and list
         TObjects(1).Selected = True
+        ' ... under a locale with a decimal comma, as the reader reads a decimal point
+        Dim cc = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
         Assert.True(WriteStickFontProjectFile(F("all.stk"), True))
+        Threading.Thread.CurrentThread.CurrentCulture = cc
         NewProject()
         ReadStickFontProjectFile(F("all.stk"))
         Assert.Equal(2, UBound(TObjects))
@@ -55,6 +59,7 @@ Public Class FileTests
         Assert.Equal(nOC, UBound(TObjects(2).gFile))
         Assert.Equal(2, UBound(gFile))
         Assert.Equal(entType.CCWArc, gFile(2).Type)
+        Assert.Equal(10.0, gFile(1).EndPt.X)
         ReadStickFontProjectFile(F("sel.stk"))
         Assert.Equal(1, UBound(TObjects))
         Assert.Equal("OC", TObjects(1).Text)
@@ -162,8 +167,12 @@ Public Class FileTests
     Public Sub SketchNCWriteReadAndExportSelected()
         MakeProject()
         Dim nOC As Integer = UBound(TObjects(2).gFile)
+        ' Written under a locale with a decimal comma, read back with a decimal point
+        Dim cc = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
         WriteSketchNCProjectFile(F("all.snc"))
         WriteSketchNCProjectFile(F("sel.snc"), True)
+        Threading.Thread.CurrentThread.CurrentCulture = cc
         ReDim gFile(0)
         ReadSketchNCProjectFile(F("all.snc"))
         Assert.Equal(UBound(TObjects(1).gFile) + nOC + 2, UBound(gFile))
@@ -171,6 +180,7 @@ Public Class FileTests
         ReadSketchNCProjectFile(F("sel.snc"))
         Assert.Equal(nOC + 2, UBound(gFile))
         Assert.Equal(entType.CCWArc, gFile(nOC + 2).Type)
+        Assert.Equal(10.0, gFile(nOC + 2).EndPt.Y)
     End Sub
 
     <Fact>
