@@ -133,9 +133,10 @@ NextChar:
 
         If pos1 > Len(bst) Then Return tstr
         CastChar = Mid(bst, pos1, 1)
-        ' Inside a comment every character is copied as is until ")". A ";" comment has no closer,
-        ' so it runs to the end of the line.
+        ' Inside a comment every character is copied as is (\, { and } escaped) until ")". A ";"
+        ' comment has no closer, so it runs to the end of the line.
         If InBrackets Then
+            If InStr("\{}", CastChar) > 0 Then tstr = tstr & "\"
             tstr = tstr & Mid(ast, pos1, 1)
             pos1 = pos1 + 1
             If CastChar = ")" Then InBrackets = False
@@ -239,6 +240,8 @@ NextChar:
         End If
 
 AddCast:
+        ' \, { and } are RTF control characters, so each is written after a backslash.
+        If InStr("\{}", CastChar) > 0 Then tstr = tstr & "\"
         tstr = tstr & Mid(ast, pos1, 1)
         pos1 = pos1 + 1
         GoTo NextChar

@@ -179,6 +179,7 @@ Public Class ViewportTests
         ' Export the settings file, change the dialog, import the file: the settings come back
         Dim ini As String = Path.Combine(Path.GetTempPath(), "viewport_gcode_settings.ini")
         File.Delete(ini)
+        PosT.GHeader = "(C:\CNC\{A})"
         f = New FrmGCodeExport()
         f.Show()
         Dim tmr As Timer = ClickLater(Of FrmGCodeExport)("Save", ini)
@@ -190,6 +191,8 @@ Public Class ViewportTests
         tmr = ClickLater(Of FrmGCodeExport)("Open", ini)
         f.mnuFileImport.PerformClick()
         tmr.Dispose()
+        ' The coloured header box shows the header as it is
+        Assert.Contains("(C:\CNC\{A})", f.RtHeader.Text)
         f.BtnOk.PerformClick()
         Assert.Equal(2, PosT.Decimals)
         Assert.True(PosT.CenterAsR)
