@@ -101,13 +101,13 @@ Module modStickFont_ProjectReadWrite
 
         For Each tmp In File.ReadAllLines(myFilePath)
             i = i + 1
-            ' The signature must appear within the first ten lines. Reaching i = 11 means it was
-            ' not found.
+            ' The signature must appear within the first ten lines. Reaching i = 11, or the end of
+            ' a shorter file with tmp on a line without it, means it was not found.
             If i > 10 Then Exit For
             If InStr(1, tmp.ToUpper, "STICKFONT") > 0 Then Exit For
         Next
 
-        If i > 10 Then
+        If i > 10 Or InStr(1, tmp.ToUpper, "STICKFONT") = 0 Then
             If Not QuietConvert Then
                 MsgM = "Invalid File Format!" + vbNewLine + vbNewLine
                 MsgBox(MsgM, MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation)

@@ -63,6 +63,12 @@ Public Class FileTests
         ReadStickFontProjectFile(F("sel.stk"))
         Assert.Equal(1, UBound(TObjects))
         Assert.Equal("OC", TObjects(1).Text)
+        ' A short file without the project signature is refused
+        IO.File.WriteAllLines(F("bad.stk"), {"[TEXT OBJECT]", "Text = ""X"""})
+        QuietConvert = True
+        ReadStickFontProjectFile(F("bad.stk"))
+        QuietConvert = False
+        Assert.Equal(0, UBound(TObjects))
     End Sub
 
     <Fact>
