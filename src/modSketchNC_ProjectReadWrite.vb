@@ -60,6 +60,9 @@ Private Sub ReadProjectFile_Thread()
     Dim NewLayer As DXFLayerType
     Dim MaxIndex As Integer
     ' Entities from the file are appended after those already in gFile rather than replacing them.
+    ' They are gathered in a copy that takes gFile's place only once the whole file is read, so a
+    ' repaint meanwhile draws the old drawing and a cancel leaves it as it was.
+    Dim gNew() As GeometryEntity = gFile.Clone()
     MaxIndex = UBound(gFile)
     myPostS.GetDefaultSettings()
     NewLayer.Name = ""
@@ -71,6 +74,7 @@ Private Sub ReadProjectFile_Thread()
     ' division never uses 0.
     LINE_CNT = System.IO.File.ReadAllLines(myFilePath).Count
     For Each sInp In System.IO.File.ReadAllLines(myFilePath)
+        If CancelOperation Then Exit For
         CURRENT_LINE += 1
         dProgressVal = Fix(CURRENT_LINE / LINE_CNT * 100)
         ' Upper-casing makes section names and keywords case-insensitive. Text values are taken
@@ -200,8 +204,8 @@ Private Sub ReadProjectFile_Thread()
                         ' The array grows by 500 spare slots so it is not copied for every entity.
                         ' For example, UBound 10 grows to 511 when entity 11 arrives, and the
                         ' spare slots are trimmed after the loop.
-                        If MaxIndex > UBound(gFile) Then ReDim Preserve gFile(MaxIndex + 500)
-                        gFile(MaxIndex) = gE
+                        If MaxIndex > UBound(gNew) Then ReDim Preserve gNew(MaxIndex + 500)
+                        gNew(MaxIndex) = gE
                         bIsEntityStarted = False
                         ' gTemp is never assigned, so this resets every field of gE to its default
                         ' before the next entity.
@@ -261,18 +265,21 @@ Private Sub ReadProjectFile_Thread()
         End Select
     Next
 
-    ' This stores the last entity, which has no following marker, and cuts gFile down to the
+    ' This stores the last entity, which has no following marker, and cuts the copy down to the
     ' entities actually read.
     If bIsEntityStarted Then
         MaxIndex += 1
-        ReDim Preserve gFile(MaxIndex)
-        gFile(MaxIndex) = gE
+        ReDim Preserve gNew(MaxIndex)
+        gNew(MaxIndex) = gE
     Else
-        ReDim Preserve gFile(MaxIndex)
+        ReDim Preserve gNew(MaxIndex)
     End If
 
-    ' Settings are replaced as a whole only after the full file is parsed. myThreadRunning is
-    ' cleared last so the polling loop closes the window only after PosT is set.
+    ' Drawing and settings are replaced as a whole only after the full file is parsed, and not
+    ' after a cancel. myThreadRunning is cleared last so the polling loop closes the window only
+    ' after PosT is set.
+    If CancelOperation Then myThreadRunning = False : Exit Sub
+    gFile = gNew
     PosT = myPostS
     myThreadRunning = False
 End Sub
