@@ -42,7 +42,7 @@ Module modStickFont_ProjectReadWrite
         td.Start()
 
         ' The UI thread polls the worker's progress every 100 ms. DoEvents keeps the progress form
-        ' responsive. Cancelling ends this wait but does not stop the worker thread.
+        ' responsive. Cancelling ends this wait, and the worker stops reading at its next line.
         Do
             If nTimer.ElapsedMilliseconds > tUpdate Then
                 If Not QuietConvert Then
@@ -118,6 +118,8 @@ Module modStickFont_ProjectReadWrite
 
         For Each tmp In File.ReadAllLines(myFilePath)
 
+            ' After a cancel what was read up to here stays loaded.
+            If CancelOperation Then Exit For
             linecount = linecount + 1
             dProgressVal = Fix((linecount / NumLines) * 100.0)
 
