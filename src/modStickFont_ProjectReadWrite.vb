@@ -173,9 +173,9 @@ Module modStickFont_ProjectReadWrite
 
                     Select Case tmpname
                         Case "TEXT"
-                            ' Every double quote is removed, then the "^M" marker becomes a line
-                            ' break again, mirroring the writer.
-                            tmpvalue = Replace(tmpvalue, Chr(34), "")
+                            ' The double quotes the writer puts around the text are removed, then
+                            ' the "^M" marker becomes a line break again, mirroring the writer.
+                            If Len(tmpvalue) > 1 And Left(tmpvalue, 1) = Chr(34) And Right(tmpvalue, 1) = Chr(34) Then tmpvalue = Mid(tmpvalue, 2, Len(tmpvalue) - 2)
                             TObjects(CurObj).Text = Replace(tmpvalue, "^M", vbNewLine)
                         Case "FONT"
                             TObjects(CurObj).FontName = SearchFont(tmpvalue)
