@@ -154,6 +154,7 @@ Module modStickFont_ProjectReadWrite
 
                     ' Text Object properties:
                     tmpname = ""
+                    tmpvalue = ""
                     For j = 1 To Len(tmp2)
                         If Mid(tmp2, j, 1) = "=" Then
                             If j > 1 Then
@@ -217,6 +218,7 @@ Module modStickFont_ProjectReadWrite
 
                     ' Layer properties:
                     tmpname = ""
+                    tmpvalue = ""
                     For j = 1 To Len(tmp2)
                         If Mid(tmp2, j, 1) = "=" Then
                             If j > 1 Then
