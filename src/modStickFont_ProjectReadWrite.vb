@@ -238,7 +238,7 @@ Module modStickFont_ProjectReadWrite
                             tmpvalue = tmpvalue.ToUpper
                             ' The writer always prefixes colours with "&H", which selects
                             ' hexadecimal parsing.
-                            If tmpvalue.Contains("&H") Or tmpvalue.Contains("0x") Then
+                            If tmpvalue.Contains("&H") Or tmpvalue.Contains("0X") Then
                                 DXFLayers(CurLay).Color = Base16To10(tmpvalue)
                             Else
                                 DXFLayers(CurLay).Color = ColorRGBToLong(tmpvalue)
