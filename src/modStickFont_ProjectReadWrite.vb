@@ -542,6 +542,8 @@ ReadProjectFile_Error:
         Return True
 
 Project_FileSave_Error:
+        ' The file is closed on a write error too, so it is not left open and locked.
+        FileClose(FNum)
 
     End Function
 
