@@ -244,19 +244,19 @@ Private Sub ReadProjectFile_Thread()
                     ' The entity keeps an index into importLayers, not the name.
                     If itemIndex <= UBound(importLayers) Then gE.Layer = itemIndex Else gE.Layer = 0
                 ElseIf Left(sInp2, 5) = "START" Then
-                    itemIndex = InStr(1, sInp, "=", CompareMethod.Text)
+                    itemIndex = InStr(1, sInp2, "=", CompareMethod.Text)
                     If itemIndex > 0 Then
                         gE.StartPt.X = GetValue(sInp2, itemIndex)
                         gE.StartPt.Y = GetValue(sInp2, itemIndex)
                     End If
                 ElseIf Left(sInp2, 3) = "END" Then
-                    itemIndex = InStr(1, sInp, "=", CompareMethod.Text)
+                    itemIndex = InStr(1, sInp2, "=", CompareMethod.Text)
                     If itemIndex > 0 Then
                         gE.EndPt.X = GetValue(sInp2, itemIndex)
                         gE.EndPt.Y = GetValue(sInp2, itemIndex)
                     End If
                 ElseIf Left(sInp2, 6) = "CENTER" Then
-                    itemIndex = InStr(1, sInp, "=", CompareMethod.Text)
+                    itemIndex = InStr(1, sInp2, "=", CompareMethod.Text)
                     If itemIndex > 0 Then
                         gE.Center.X = GetValue(sInp2, itemIndex)
                         gE.Center.Y = GetValue(sInp2, itemIndex)
