@@ -371,7 +371,7 @@ Public Sub WriteSketchNCProjectFile(ByVal fPath As String, Optional ByVal bSelec
     For i = 1 To UBound(modStickFont.TObjects)
         For j = 1 To UBound(modStickFont.TObjects(i).gFile)
             If loopTimer.ElapsedMilliseconds > pTime Then
-                frmProgress.Value = Fix(j / UBound(modMain.gFile) * 100)
+                frmProgress.Value = Fix(i / UBound(modStickFont.TObjects) * 100)
                 loopTimer.Restart()
             End If
             gE = modStickFont.TObjects(i).gFile(j)
