@@ -628,6 +628,7 @@ ErrorHandler:
             PrintLine(numFile, " Cut End Code = " & .CutEndCode)
             PrintLine(numFile, " G-Code Header = " & .GHeader)
             PrintLine(numFile, " G-Code Footer = " & .GFooter)
+            PrintLine(numFile, " Tool Change Code = " & .ToolChangeCode)
             PrintLine(numFile, "")
         End With
 
