@@ -638,6 +638,7 @@ ErrorHandler:
 ErrorHandler:
         strT = "Error in frmGCodeExport::mnuFileExport_Click!  " & Err.Number & ", " & Err.Description
         Call AddToErrorLog(strT)
+        FileClose(numFile)
 
     End Sub
 
