@@ -582,10 +582,13 @@ Public Class FrmGCodeExport
         Call ColorizeProgram(RtFooter)
         Exit Sub
 
-' Errors are only logged. Values read before the error stay in tempPost but are not displayed.
+' Errors are logged and reported. Values read before the error stay in tempPost and are displayed.
 ErrorHandler:
         strT = "Error in frmGCodeExport::mnuFileImport_Click!  " & Err.Number & ", " & Err.Description
         Call AddToErrorLog(strT)
+        MsgM = "Error reading file!"
+        MsgR = MsgBox(MsgM, MsgBoxStyle.Exclamation, "StickFont")
+        Call DisplaySettings()
 
     End Sub
 
@@ -639,6 +642,8 @@ ErrorHandler:
         strT = "Error in frmGCodeExport::mnuFileExport_Click!  " & Err.Number & ", " & Err.Description
         Call AddToErrorLog(strT)
         FileClose(numFile)
+        MsgM = "Error writing file!"
+        MsgR = MsgBox(MsgM, MsgBoxStyle.Exclamation, "StickFont")
 
     End Sub
 
