@@ -158,6 +158,7 @@ NextChar:
                 ' Longer words are tried first, so a word such as WHILE is not split into WH and a
                 ' variable.
                 tstr = tstr & "\cf29 " & Mid(ast, pos1, 5)
+                fx = 29
                 pos1 = pos1 + 5
                 GoTo NextChar
             End If
@@ -165,6 +166,7 @@ NextChar:
             '4 character reserved words
             If InStr(1, "GOTO|THEN|ATAN|ACOS|ASIN|SQRT", Mid(bst, pos1, 4)) Then
                 tstr = tstr & "\cf29 " & Mid(ast, pos1, 4)
+                fx = 29
                 pos1 = pos1 + 4
                 GoTo NextChar
             End If
@@ -172,6 +174,7 @@ NextChar:
             ' 3 character reserved words
             If InStr(1, "END|XOR|MOD|AND|SIN|COS|TAN|ATN|SQR|ABS|BIN|BCD|RND|FIX|FUP|EXP", Mid(bst, pos1, 3)) Then
                 tstr = tstr & "\cf29 " & Mid(ast, pos1, 3)
+                fx = 29
                 pos1 = pos1 + 3
                 GoTo NextChar
             End If
@@ -180,6 +183,7 @@ NextChar:
             ' 2 character reserved words
             If InStr(1, "IF|DO|OR|LN|TH|WH", Mid(bst, pos1, 2)) Then
                 tstr = tstr & "\cf29 " & Mid(ast, pos1, 2)
+                fx = 29
                 pos1 = pos1 + 2
                 GoTo NextChar
             End If
@@ -210,6 +214,7 @@ NextChar:
         If Not InBrackets Then
             If CastChar = "(" Then
                 tstr = tstr & "\cf27 "
+                fx = 27
                 InBrackets = True
                 GoTo AddCast
             End If
