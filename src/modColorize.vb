@@ -125,7 +125,9 @@ Module modColorize
         Dim InBrackets As Boolean
 
         InBrackets = False
-        bst = UCase(ast)
+        ' Four blanks after the line keep the reserved word tests below from matching a shorter
+        ' tail, such as a last N inside ROUND. They add nothing to the output.
+        bst = UCase(ast) & Space(4)
         tstr = ""
         ftmp = -1
         pos1 = 1
