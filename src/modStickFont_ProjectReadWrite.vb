@@ -376,8 +376,8 @@ Module modStickFont_ProjectReadWrite
 
         ' PosT is replaced only after the whole file has been parsed. Keys missing from the file
         ' keep the defaults from GetDefaultSettings. An error jumps past this line and leaves PosT
-        ' as it was.
-        PosT = gPosT
+        ' as it was, as does a cancel.
+        If Not CancelOperation Then PosT = gPosT
 
         ' Convert Text Objects To Geometry:
         For i = 1 To UBound(TObjects)
