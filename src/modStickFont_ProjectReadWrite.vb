@@ -163,10 +163,10 @@ Module modStickFont_ProjectReadWrite
                             If Len(tmp2) > j Then
                                 ' The value is cut from the original line so its case is kept,
                                 ' while the "=" position comes from the trimmed upper-case copy.
-                                ' The two line up only when the line has no leading spaces, as the
-                                ' writer produces. j + 2 skips "=" and the one space after it: in
-                                ' "Name = Cut", "=" is at 6 and Mid from 8 gives "Cut".
-                                tmpvalue = Mid(tmp, j + 2)
+                                ' Leading blanks are dropped from both, so the two line up. j + 2
+                                ' skips "=" and the one space after it: in "Name = Cut", "=" is at
+                                ' 6 and Mid from 8 gives "Cut".
+                                tmpvalue = Mid(tmp.TrimStart, j + 2)
                             End If
                             Exit For
                         End If
@@ -225,7 +225,7 @@ Module modStickFont_ProjectReadWrite
                                 tmpname = Trim(Left(tmp2, j - 1))
                             End If
                             If Len(tmp2) > j Then
-                                tmpvalue = Mid(tmp, j + 2)
+                                tmpvalue = Mid(tmp.TrimStart, j + 2)
                             End If
                             Exit For
                         End If
@@ -275,7 +275,7 @@ Module modStickFont_ProjectReadWrite
                     If j > 0 Then
                         tmpname = tmp2.Substring(0, j - 1).Trim
                         If tmp2.Length > j Then
-                            tmpvalue = Mid(tmp, j + 2).Trim
+                            tmpvalue = Mid(tmp.TrimStart, j + 2).Trim
                         End If
                     End If
 
