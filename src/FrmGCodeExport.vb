@@ -582,10 +582,13 @@ Public Class FrmGCodeExport
         Call ColorizeProgram(RtFooter)
         Exit Sub
 
-' Errors are only logged. Values read before the error stay in tempPost but are not displayed.
+' Errors are logged and reported. Values read before the error stay in tempPost and are displayed.
 ErrorHandler:
         strT = "Error in frmGCodeExport::mnuFileImport_Click!  " & Err.Number & ", " & Err.Description
         Call AddToErrorLog(strT)
+        MsgM = "Error reading file!"
+        MsgR = MsgBox(MsgM, MsgBoxStyle.Exclamation, "StickFont")
+        Call DisplaySettings()
 
     End Sub
 
@@ -628,6 +631,7 @@ ErrorHandler:
             PrintLine(numFile, " Cut End Code = " & .CutEndCode)
             PrintLine(numFile, " G-Code Header = " & .GHeader)
             PrintLine(numFile, " G-Code Footer = " & .GFooter)
+            PrintLine(numFile, " Tool Change Code = " & .ToolChangeCode)
             PrintLine(numFile, "")
         End With
 
@@ -637,6 +641,9 @@ ErrorHandler:
 ErrorHandler:
         strT = "Error in frmGCodeExport::mnuFileExport_Click!  " & Err.Number & ", " & Err.Description
         Call AddToErrorLog(strT)
+        FileClose(numFile)
+        MsgM = "Error writing file!"
+        MsgR = MsgBox(MsgM, MsgBoxStyle.Exclamation, "StickFont")
 
     End Sub
 

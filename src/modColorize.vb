@@ -125,7 +125,9 @@ Module modColorize
         Dim InBrackets As Boolean
 
         InBrackets = False
-        bst = UCase(ast)
+        ' Four blanks after the line keep the reserved word tests below from matching a shorter
+        ' tail, such as a last N inside ROUND. They add nothing to the output.
+        bst = UCase(ast) & Space(4)
         tstr = ""
         ftmp = -1
         pos1 = 1
@@ -133,9 +135,10 @@ NextChar:
 
         If pos1 > Len(bst) Then Return tstr
         CastChar = Mid(bst, pos1, 1)
-        ' Inside a comment every character is copied as is until ")". A ";" comment has no closer,
-        ' so it runs to the end of the line.
+        ' Inside a comment every character is copied as is (\, { and } escaped) until ")". A ";"
+        ' comment has no closer, so it runs to the end of the line.
         If InBrackets Then
+            If InStr("\{}", CastChar) > 0 Then tstr = tstr & "\"
             tstr = tstr & Mid(ast, pos1, 1)
             pos1 = pos1 + 1
             If CastChar = ")" Then InBrackets = False
@@ -157,6 +160,7 @@ NextChar:
                 ' Longer words are tried first, so a word such as WHILE is not split into WH and a
                 ' variable.
                 tstr = tstr & "\cf29 " & Mid(ast, pos1, 5)
+                fx = 29
                 pos1 = pos1 + 5
                 GoTo NextChar
             End If
@@ -164,6 +168,7 @@ NextChar:
             '4 character reserved words
             If InStr(1, "GOTO|THEN|ATAN|ACOS|ASIN|SQRT", Mid(bst, pos1, 4)) Then
                 tstr = tstr & "\cf29 " & Mid(ast, pos1, 4)
+                fx = 29
                 pos1 = pos1 + 4
                 GoTo NextChar
             End If
@@ -171,6 +176,7 @@ NextChar:
             ' 3 character reserved words
             If InStr(1, "END|XOR|MOD|AND|SIN|COS|TAN|ATN|SQR|ABS|BIN|BCD|RND|FIX|FUP|EXP", Mid(bst, pos1, 3)) Then
                 tstr = tstr & "\cf29 " & Mid(ast, pos1, 3)
+                fx = 29
                 pos1 = pos1 + 3
                 GoTo NextChar
             End If
@@ -179,6 +185,7 @@ NextChar:
             ' 2 character reserved words
             If InStr(1, "IF|DO|OR|LN|TH|WH", Mid(bst, pos1, 2)) Then
                 tstr = tstr & "\cf29 " & Mid(ast, pos1, 2)
+                fx = 29
                 pos1 = pos1 + 2
                 GoTo NextChar
             End If
@@ -209,6 +216,7 @@ NextChar:
         If Not InBrackets Then
             If CastChar = "(" Then
                 tstr = tstr & "\cf27 "
+                fx = 27
                 InBrackets = True
                 GoTo AddCast
             End If
@@ -239,6 +247,8 @@ NextChar:
         End If
 
 AddCast:
+        ' \, { and } are RTF control characters, so each is written after a backslash.
+        If InStr("\{}", CastChar) > 0 Then tstr = tstr & "\"
         tstr = tstr & Mid(ast, pos1, 1)
         pos1 = pos1 + 1
         GoTo NextChar

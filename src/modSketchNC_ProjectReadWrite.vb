@@ -60,6 +60,9 @@ Private Sub ReadProjectFile_Thread()
     Dim NewLayer As DXFLayerType
     Dim MaxIndex As Integer
     ' Entities from the file are appended after those already in gFile rather than replacing them.
+    ' They are gathered in a copy that takes gFile's place only once the whole file is read, so a
+    ' repaint meanwhile draws the old drawing and a cancel leaves it as it was.
+    Dim gNew() As GeometryEntity = gFile.Clone()
     MaxIndex = UBound(gFile)
     myPostS.GetDefaultSettings()
     NewLayer.Name = ""
@@ -71,6 +74,7 @@ Private Sub ReadProjectFile_Thread()
     ' division never uses 0.
     LINE_CNT = System.IO.File.ReadAllLines(myFilePath).Count
     For Each sInp In System.IO.File.ReadAllLines(myFilePath)
+        If CancelOperation Then Exit For
         CURRENT_LINE += 1
         dProgressVal = Fix(CURRENT_LINE / LINE_CNT * 100)
         ' Upper-casing makes section names and keywords case-insensitive. Text values are taken
@@ -200,8 +204,8 @@ Private Sub ReadProjectFile_Thread()
                         ' The array grows by 500 spare slots so it is not copied for every entity.
                         ' For example, UBound 10 grows to 511 when entity 11 arrives, and the
                         ' spare slots are trimmed after the loop.
-                        If MaxIndex > UBound(gFile) Then ReDim Preserve gFile(MaxIndex + 500)
-                        gFile(MaxIndex) = gE
+                        If MaxIndex > UBound(gNew) Then ReDim Preserve gNew(MaxIndex + 500)
+                        gNew(MaxIndex) = gE
                         bIsEntityStarted = False
                         ' gTemp is never assigned, so this resets every field of gE to its default
                         ' before the next entity.
@@ -240,19 +244,19 @@ Private Sub ReadProjectFile_Thread()
                     ' The entity keeps an index into importLayers, not the name.
                     If itemIndex <= UBound(importLayers) Then gE.Layer = itemIndex Else gE.Layer = 0
                 ElseIf Left(sInp2, 5) = "START" Then
-                    itemIndex = InStr(1, sInp, "=", CompareMethod.Text)
+                    itemIndex = InStr(1, sInp2, "=", CompareMethod.Text)
                     If itemIndex > 0 Then
                         gE.StartPt.X = GetValue(sInp2, itemIndex)
                         gE.StartPt.Y = GetValue(sInp2, itemIndex)
                     End If
                 ElseIf Left(sInp2, 3) = "END" Then
-                    itemIndex = InStr(1, sInp, "=", CompareMethod.Text)
+                    itemIndex = InStr(1, sInp2, "=", CompareMethod.Text)
                     If itemIndex > 0 Then
                         gE.EndPt.X = GetValue(sInp2, itemIndex)
                         gE.EndPt.Y = GetValue(sInp2, itemIndex)
                     End If
                 ElseIf Left(sInp2, 6) = "CENTER" Then
-                    itemIndex = InStr(1, sInp, "=", CompareMethod.Text)
+                    itemIndex = InStr(1, sInp2, "=", CompareMethod.Text)
                     If itemIndex > 0 Then
                         gE.Center.X = GetValue(sInp2, itemIndex)
                         gE.Center.Y = GetValue(sInp2, itemIndex)
@@ -261,18 +265,21 @@ Private Sub ReadProjectFile_Thread()
         End Select
     Next
 
-    ' This stores the last entity, which has no following marker, and cuts gFile down to the
+    ' This stores the last entity, which has no following marker, and cuts the copy down to the
     ' entities actually read.
     If bIsEntityStarted Then
         MaxIndex += 1
-        ReDim Preserve gFile(MaxIndex)
-        gFile(MaxIndex) = gE
+        ReDim Preserve gNew(MaxIndex)
+        gNew(MaxIndex) = gE
     Else
-        ReDim Preserve gFile(MaxIndex)
+        ReDim Preserve gNew(MaxIndex)
     End If
 
-    ' Settings are replaced as a whole only after the full file is parsed. myThreadRunning is
-    ' cleared last so the polling loop closes the window only after PosT is set.
+    ' Drawing and settings are replaced as a whole only after the full file is parsed, and not
+    ' after a cancel. myThreadRunning is cleared last so the polling loop closes the window only
+    ' after PosT is set.
+    If CancelOperation Then myThreadRunning = False : Exit Sub
+    gFile = gNew
     PosT = myPostS
     myThreadRunning = False
 End Sub
@@ -364,7 +371,7 @@ Public Sub WriteSketchNCProjectFile(ByVal fPath As String, Optional ByVal bSelec
     For i = 1 To UBound(modStickFont.TObjects)
         For j = 1 To UBound(modStickFont.TObjects(i).gFile)
             If loopTimer.ElapsedMilliseconds > pTime Then
-                frmProgress.Value = Fix(j / UBound(modMain.gFile) * 100)
+                frmProgress.Value = Fix(i / UBound(modStickFont.TObjects) * 100)
                 loopTimer.Restart()
             End If
             gE = modStickFont.TObjects(i).gFile(j)
@@ -379,8 +386,8 @@ Public Sub WriteSketchNCProjectFile(ByVal fPath As String, Optional ByVal bSelec
                     PrintLine(fNo, "GROUP = " & i)
                     ' COLOR and GROUP are not read back by ReadSketchNCProjectFile.
                     PrintLine(fNo, "COLOR = -257")
-                    PrintLine(fNo, "START = " & Format(gE.StartPt.X, DisplayFormat) & ", " & Format(gE.StartPt.Y, DisplayFormat))
-                    PrintLine(fNo, "END = " & Format(gE.EndPt.X, DisplayFormat) & ", " & Format(gE.EndPt.Y, DisplayFormat))
+                    PrintLine(fNo, "START = " & RegionalFormat(gE.StartPt.X, DisplayFormat) & ", " & RegionalFormat(gE.StartPt.Y, DisplayFormat))
+                    PrintLine(fNo, "END = " & RegionalFormat(gE.EndPt.X, DisplayFormat) & ", " & RegionalFormat(gE.EndPt.Y, DisplayFormat))
                     PrintLine(fNo, "")
                 Case entType.CWArc, entType.CCWArc
                     If gE.Type = entType.CWArc Then
@@ -391,16 +398,16 @@ Public Sub WriteSketchNCProjectFile(ByVal fPath As String, Optional ByVal bSelec
                     PrintLine(fNo, "LAYER = " & modDXFImport.DXFLayers(modStickFont.TObjects(i).Layer).Name)
                     PrintLine(fNo, "GROUP = " & i)
                     PrintLine(fNo, "COLOR = -257")   'use the modale color
-                    PrintLine(fNo, "START = " & Format(gE.StartPt.X, DisplayFormat) & ", " & Format(gE.StartPt.Y, DisplayFormat))
-                    PrintLine(fNo, "END = " & Format(gE.EndPt.X, DisplayFormat) & ", " & Format(gE.EndPt.Y, DisplayFormat))
-                    PrintLine(fNo, "CENTER = " & Format(gE.Center.X, DisplayFormat) & ", " & Format(gE.Center.Y, DisplayFormat))
+                    PrintLine(fNo, "START = " & RegionalFormat(gE.StartPt.X, DisplayFormat) & ", " & RegionalFormat(gE.StartPt.Y, DisplayFormat))
+                    PrintLine(fNo, "END = " & RegionalFormat(gE.EndPt.X, DisplayFormat) & ", " & RegionalFormat(gE.EndPt.Y, DisplayFormat))
+                    PrintLine(fNo, "CENTER = " & RegionalFormat(gE.Center.X, DisplayFormat) & ", " & RegionalFormat(gE.Center.Y, DisplayFormat))
                     PrintLine(fNo, "")
                 Case entType.Point
                     PrintLine(fNo, "*POINT")
                     PrintLine(fNo, "LAYER = " & modDXFImport.DXFLayers(modStickFont.TObjects(i).Layer).Name)
                     PrintLine(fNo, "GROUP = " & i)
                     PrintLine(fNo, "COLOR = -257")
-                    PrintLine(fNo, "START = " & Format(gE.StartPt.X, DisplayFormat) & ", " & Format(gE.StartPt.Y, DisplayFormat))
+                    PrintLine(fNo, "START = " & RegionalFormat(gE.StartPt.X, DisplayFormat) & ", " & RegionalFormat(gE.StartPt.Y, DisplayFormat))
                     PrintLine(fNo, "")
             End Select
         Next j
@@ -420,8 +427,8 @@ Public Sub WriteSketchNCProjectFile(ByVal fPath As String, Optional ByVal bSelec
                 ' text objects, every background entity gets GROUP = 4.
                 PrintLine(fNo, "GROUP = " & i)
                 PrintLine(fNo, "COLOR = -257")
-                PrintLine(fNo, "START = " & Format(gE.StartPt.X, DisplayFormat) & ", " & Format(gE.StartPt.Y, DisplayFormat))
-                PrintLine(fNo, "END = " & Format(gE.EndPt.X, DisplayFormat) & ", " & Format(gE.EndPt.Y, DisplayFormat))
+                PrintLine(fNo, "START = " & RegionalFormat(gE.StartPt.X, DisplayFormat) & ", " & RegionalFormat(gE.StartPt.Y, DisplayFormat))
+                PrintLine(fNo, "END = " & RegionalFormat(gE.EndPt.X, DisplayFormat) & ", " & RegionalFormat(gE.EndPt.Y, DisplayFormat))
                 PrintLine(fNo, "")
             Case entType.CWArc, entType.CCWArc
                 If gE.Type = entType.CWArc Then
@@ -432,16 +439,16 @@ Public Sub WriteSketchNCProjectFile(ByVal fPath As String, Optional ByVal bSelec
                 PrintLine(fNo, "LAYER = StickFont_Background")
                 PrintLine(fNo, "GROUP = " & i)
                 PrintLine(fNo, "COLOR = -257")   'use the modale color
-                PrintLine(fNo, "START = " & Format(gE.StartPt.X, DisplayFormat) & ", " & Format(gE.StartPt.Y, DisplayFormat))
-                PrintLine(fNo, "END = " & Format(gE.EndPt.X, DisplayFormat) & ", " & Format(gE.EndPt.Y, DisplayFormat))
-                PrintLine(fNo, "CENTER = " & Format(gE.Center.X, DisplayFormat) & ", " & Format(gE.Center.Y, DisplayFormat))
+                PrintLine(fNo, "START = " & RegionalFormat(gE.StartPt.X, DisplayFormat) & ", " & RegionalFormat(gE.StartPt.Y, DisplayFormat))
+                PrintLine(fNo, "END = " & RegionalFormat(gE.EndPt.X, DisplayFormat) & ", " & RegionalFormat(gE.EndPt.Y, DisplayFormat))
+                PrintLine(fNo, "CENTER = " & RegionalFormat(gE.Center.X, DisplayFormat) & ", " & RegionalFormat(gE.Center.Y, DisplayFormat))
                 PrintLine(fNo, "")
             Case entType.Point
                 PrintLine(fNo, "*POINT")
                 PrintLine(fNo, "LAYER = StickFont_Background")
                 PrintLine(fNo, "GROUP = " & i)
                 PrintLine(fNo, "COLOR = -257")
-                PrintLine(fNo, "START = " & Format(gE.StartPt.X, DisplayFormat) & ", " & Format(gE.StartPt.Y, DisplayFormat))
+                PrintLine(fNo, "START = " & RegionalFormat(gE.StartPt.X, DisplayFormat) & ", " & RegionalFormat(gE.StartPt.Y, DisplayFormat))
                 PrintLine(fNo, "")
         End Select
     Next j

@@ -42,7 +42,7 @@ Module modStickFont_ProjectReadWrite
         td.Start()
 
         ' The UI thread polls the worker's progress every 100 ms. DoEvents keeps the progress form
-        ' responsive. Cancelling ends this wait but does not stop the worker thread.
+        ' responsive. Cancelling ends this wait, and the worker stops reading at its next line.
         Do
             If nTimer.ElapsedMilliseconds > tUpdate Then
                 If Not QuietConvert Then
@@ -101,13 +101,13 @@ Module modStickFont_ProjectReadWrite
 
         For Each tmp In File.ReadAllLines(myFilePath)
             i = i + 1
-            ' The signature must appear within the first ten lines. Reaching i = 11 means it was
-            ' not found.
+            ' The signature must appear within the first ten lines. Reaching i = 11, or the end of
+            ' a shorter file with tmp on a line without it, means it was not found.
             If i > 10 Then Exit For
             If InStr(1, tmp.ToUpper, "STICKFONT") > 0 Then Exit For
         Next
 
-        If i > 10 Then
+        If i > 10 Or InStr(1, tmp.ToUpper, "STICKFONT") = 0 Then
             If Not QuietConvert Then
                 MsgM = "Invalid File Format!" + vbNewLine + vbNewLine
                 MsgBox(MsgM, MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation)
@@ -118,6 +118,8 @@ Module modStickFont_ProjectReadWrite
 
         For Each tmp In File.ReadAllLines(myFilePath)
 
+            ' After a cancel what was read up to here stays loaded.
+            If CancelOperation Then Exit For
             linecount = linecount + 1
             dProgressVal = Fix((linecount / NumLines) * 100.0)
 
@@ -152,6 +154,7 @@ Module modStickFont_ProjectReadWrite
 
                     ' Text Object properties:
                     tmpname = ""
+                    tmpvalue = ""
                     For j = 1 To Len(tmp2)
                         If Mid(tmp2, j, 1) = "=" Then
                             If j > 1 Then
@@ -160,10 +163,10 @@ Module modStickFont_ProjectReadWrite
                             If Len(tmp2) > j Then
                                 ' The value is cut from the original line so its case is kept,
                                 ' while the "=" position comes from the trimmed upper-case copy.
-                                ' The two line up only when the line has no leading spaces, as the
-                                ' writer produces. j + 2 skips "=" and the one space after it: in
-                                ' "Name = Cut", "=" is at 6 and Mid from 8 gives "Cut".
-                                tmpvalue = Mid(tmp, j + 2)
+                                ' Leading blanks are dropped from both, so the two line up. j + 2
+                                ' skips "=" and the one space after it: in "Name = Cut", "=" is at
+                                ' 6 and Mid from 8 gives "Cut".
+                                tmpvalue = Mid(tmp.TrimStart, j + 2)
                             End If
                             Exit For
                         End If
@@ -171,9 +174,9 @@ Module modStickFont_ProjectReadWrite
 
                     Select Case tmpname
                         Case "TEXT"
-                            ' Every double quote is removed, then the "^M" marker becomes a line
-                            ' break again, mirroring the writer.
-                            tmpvalue = Replace(tmpvalue, Chr(34), "")
+                            ' The double quotes the writer puts around the text are removed, then
+                            ' the "^M" marker becomes a line break again, mirroring the writer.
+                            If Len(tmpvalue) > 1 And Left(tmpvalue, 1) = Chr(34) And Right(tmpvalue, 1) = Chr(34) Then tmpvalue = Mid(tmpvalue, 2, Len(tmpvalue) - 2)
                             TObjects(CurObj).Text = Replace(tmpvalue, "^M", vbNewLine)
                         Case "FONT"
                             TObjects(CurObj).FontName = SearchFont(tmpvalue)
@@ -215,13 +218,14 @@ Module modStickFont_ProjectReadWrite
 
                     ' Layer properties:
                     tmpname = ""
+                    tmpvalue = ""
                     For j = 1 To Len(tmp2)
                         If Mid(tmp2, j, 1) = "=" Then
                             If j > 1 Then
                                 tmpname = Trim(Left(tmp2, j - 1))
                             End If
                             If Len(tmp2) > j Then
-                                tmpvalue = Mid(tmp, j + 2)
+                                tmpvalue = Mid(tmp.TrimStart, j + 2)
                             End If
                             Exit For
                         End If
@@ -234,7 +238,7 @@ Module modStickFont_ProjectReadWrite
                             tmpvalue = tmpvalue.ToUpper
                             ' The writer always prefixes colours with "&H", which selects
                             ' hexadecimal parsing.
-                            If tmpvalue.Contains("&H") Or tmpvalue.Contains("0x") Then
+                            If tmpvalue.Contains("&H") Or tmpvalue.Contains("0X") Then
                                 DXFLayers(CurLay).Color = Base16To10(tmpvalue)
                             Else
                                 DXFLayers(CurLay).Color = ColorRGBToLong(tmpvalue)
@@ -271,7 +275,7 @@ Module modStickFont_ProjectReadWrite
                     If j > 0 Then
                         tmpname = tmp2.Substring(0, j - 1).Trim
                         If tmp2.Length > j Then
-                            tmpvalue = Mid(tmp, j + 2).Trim
+                            tmpvalue = Mid(tmp.TrimStart, j + 2).Trim
                         End If
                     End If
 
@@ -372,8 +376,8 @@ Module modStickFont_ProjectReadWrite
 
         ' PosT is replaced only after the whole file has been parsed. Keys missing from the file
         ' keep the defaults from GetDefaultSettings. An error jumps past this line and leaves PosT
-        ' as it was.
-        PosT = gPosT
+        ' as it was, as does a cancel.
+        If Not CancelOperation Then PosT = gPosT
 
         ' Convert Text Objects To Geometry:
         For i = 1 To UBound(TObjects)
@@ -497,10 +501,10 @@ ReadProjectFile_Error:
                         ' The padding lines up the columns. The reader trims the key, so "LINE"
                         ' still matches.
                         Print(FNum, "LINE    = ")
-                        Print(FNum, Format(MyEntity.StartPt.X, gFormat))
-                        Print(FNum, ", " + Format(MyEntity.StartPt.Y, gFormat))
-                        Print(FNum, ", " + Format(MyEntity.EndPt.X, gFormat))
-                        Print(FNum, ", " + Format(MyEntity.EndPt.Y, gFormat))
+                        Print(FNum, RegionalFormat(MyEntity.StartPt.X, gFormat))
+                        Print(FNum, ", " + RegionalFormat(MyEntity.StartPt.Y, gFormat))
+                        Print(FNum, ", " + RegionalFormat(MyEntity.EndPt.X, gFormat))
+                        Print(FNum, ", " + RegionalFormat(MyEntity.EndPt.Y, gFormat))
                         PrintLine(FNum, "")
 
                     Case entType.CCWArc, entType.CWArc
@@ -509,12 +513,12 @@ ReadProjectFile_Error:
                         Else
                             Print(FNum, "ARC_CCW = ")
                         End If
-                        Print(FNum, Format(MyEntity.StartPt.X, gFormat))
-                        Print(FNum, ", " + Format(MyEntity.StartPt.Y, gFormat))
-                        Print(FNum, ", " + Format(MyEntity.EndPt.X, gFormat))
-                        Print(FNum, ", " + Format(MyEntity.EndPt.Y, gFormat))
-                        Print(FNum, ", " + Format(MyEntity.Center.X, gFormat))
-                        Print(FNum, ", " + Format(MyEntity.Center.Y, gFormat))
+                        Print(FNum, RegionalFormat(MyEntity.StartPt.X, gFormat))
+                        Print(FNum, ", " + RegionalFormat(MyEntity.StartPt.Y, gFormat))
+                        Print(FNum, ", " + RegionalFormat(MyEntity.EndPt.X, gFormat))
+                        Print(FNum, ", " + RegionalFormat(MyEntity.EndPt.Y, gFormat))
+                        Print(FNum, ", " + RegionalFormat(MyEntity.Center.X, gFormat))
+                        Print(FNum, ", " + RegionalFormat(MyEntity.Center.Y, gFormat))
                         PrintLine(FNum, "")
 
                 End Select
@@ -538,6 +542,8 @@ ReadProjectFile_Error:
         Return True
 
 Project_FileSave_Error:
+        ' The file is closed on a write error too, so it is not left open and locked.
+        FileClose(FNum)
 
     End Function
 
