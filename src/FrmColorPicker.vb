@@ -110,6 +110,8 @@ Err:    DeleteSetting("StickFont.v3", "Preferences_Colors", "Custom Colors")
 
     Private Sub PicColors_MouseUp(sender As Object, e As MouseEventArgs) Handles picColors.MouseUp
         Dim c As Long
+        ' A release off the 256 x 256 palette, after a drag out of the box, picks nothing.
+        If e.X < 0 Or e.Y < 0 Or e.X >= 256 Or e.Y >= 256 Then Exit Sub
         ' A click at (40, 20) gives 2*16 + 1 = 33, stored as -34.
         c = Fix(e.X / 16) * 16 + Fix(e.Y / 16)
         lblColor.BackColor = LongToColor(DXFColors(c))

@@ -147,6 +147,8 @@ Public Class ViewportTests
         PickedColor = &H123456
         f = New FrmColorPicker()
         f.Show()
+        ' A press on the palette released off it, after a drag, picks nothing
+        GetType(Control).GetMethod("OnMouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.picColors, {New MouseEventArgs(MouseButtons.Left, 1, 300, 20, 0)})
         f.btnOk.PerformClick()
         Assert.Equal(&H123456L, PickedColorValue)
     End Sub
