@@ -337,9 +337,14 @@ Public Class frmLayers
 
     Private Sub BtnRenameLayer_Click(sender As Object, e As EventArgs) Handles btnRenameLayer.Click
         Dim LayerName As String = InputBox("Enter the new name for layer """ & DXFLayers(ActiveLayer).Name & """", "StickFont", "")
+        Dim LayerNum As Integer
 
         ' InputBox returns an empty string on Cancel, so Cancel leaves the name unchanged.
         If LayerName = "" Then Exit Sub            ' exit with no data
+        ' Layers are looked up by name, so as for a new layer, the name of another layer is refused.
+        For LayerNum = 0 To UBound(DXFLayers)
+            If LayerNum <> ActiveLayer And UCase(DXFLayers(LayerNum).Name) = UCase(LayerName) Then Exit Sub
+        Next LayerNum
         DXFLayers(ActiveLayer).Name = LayerName
         DisplayLayers()
         If ProjectChanged() Then

@@ -107,6 +107,19 @@ Public Class ViewportTests
         f.btnPasteLayer.PerformClick()
         Assert.Equal(40.0, DXFLayers(1).GSettings.FeedR)
 
+        ' Renaming "Default" to the other layer's name, in another case, leaves both names
+        Dim tmrName As New Timer With {.Interval = 300}
+        AddHandler tmrName.Tick, Sub()
+                                     Dim box As Form = Application.OpenForms.OfType(Of Form)().First(Function(x) x.Visible AndAlso x IsNot f)
+                                     tmrName.Stop()
+                                     box.Controls.OfType(Of TextBox)().First().Text = "engrave"
+                                     box.AcceptButton.PerformClick()
+                                 End Sub
+        tmrName.Start()
+        f.btnRenameLayer.PerformClick()
+        tmrName.Dispose()
+        Assert.Equal("Default", DXFLayers(1).Name)
+
         ' Delete "Engrave" with its text; the text panel no longer shows the deleted text
         ActiveLayer = 0
         cObject = 2
