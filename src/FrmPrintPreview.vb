@@ -33,9 +33,10 @@ Public Class FrmPrintPreview
                     If myPageSettings.Landscape Then
                         .Orientation = 2
                         ' PaperSize is in hundredths of an inch, so dividing by 100 gives inches,
-                        ' e.g. 850 x 1100 becomes 8.5 x 11.
-                        .PageSize.X = myPageSettings.PaperSize.Height / 100
-                        .PageSize.Y = myPageSettings.PaperSize.Width / 100
+                        ' e.g. 850 x 1100 becomes 8.5 x 11. PageSize keeps the paper upright, as
+                        ' printer setup does; the preview and the print turn it for Landscape.
+                        .PageSize.X = myPageSettings.PaperSize.Width / 100
+                        .PageSize.Y = myPageSettings.PaperSize.Height / 100
                     Else
                         .Orientation = 1
                         .PageSize.X = myPageSettings.PaperSize.Width / 100
