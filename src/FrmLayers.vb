@@ -110,7 +110,7 @@ Public Class frmLayers
                     .Tag = "LYR" & Count
                     .Checked = DXFLayers(LayerNum - 1).Enable
                     .Text = DXFLayers(LayerNum - 1).Name
-                    ColorData = DXFLayers(LayerNum).Color                       ' get the color number
+                    ColorData = DXFLayers(LayerNum - 1).Color                   ' get the color number
                     If ColorData < 0 Then
                         .SubItems(0).BackColor = LongToColor(DXFColors(Math.Abs(ColorData) - 1))
                     Else
