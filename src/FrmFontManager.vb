@@ -212,8 +212,8 @@ Partial Public Class FrmFontManager
                 Dim sFileToDelete As String = lvFonts.Items(i).Tag
                 If IO.File.Exists(sFileToDelete) Then
                     IO.File.Delete(sFileToDelete)
+                    nFilesRemoved += 1
                 End If
-                nFilesRemoved += 1
             End If
         Next
         If nFilesRemoved = 0 Then
