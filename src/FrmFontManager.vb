@@ -92,6 +92,12 @@ Partial Public Class FrmFontManager
     ''' </summary>
     Private Sub SetupWatchers()
         Dim i As Integer = 0
+        ' The watchers of the earlier folder list are released before it is rebuilt.
+        If Not IsNothing(FontWatcher) Then
+            For i = 1 To UBound(FontWatcher)
+                If Not IsNothing(FontWatcher(i)) Then FontWatcher(i).Dispose()
+            Next i
+        End If
         ReDim FontWatcher(UBound(CurCFG.FontFolders))
         For i = 1 To UBound(CurCFG.FontFolders)
             If CurCFG.FontFolders(i) <> "" Then
@@ -106,6 +112,7 @@ Partial Public Class FrmFontManager
                     AddHandler FontWatcher(i).Deleted, AddressOf WatcherEvent
                     AddHandler FontWatcher(i).Renamed, AddressOf WatcherEvent
                     FontWatcher(i).EnableRaisingEvents = True
+                    components.Add(FontWatcher(i)) ' released with the form
                 End If
             End If
         Next i
