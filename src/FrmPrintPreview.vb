@@ -68,6 +68,7 @@ Public Class FrmPrintPreview
     Private Sub Form_Resize()
         Dim idy, idx, iLeft, iTop As Integer
         Dim pRatio As Double
+        Dim OldBMP As Bitmap
 
         ' Shown calls this again once the form is visible. A zero page size would make the ratio
         ' below a division by zero.
@@ -111,10 +112,13 @@ Public Class FrmPrintPreview
         picPreview.Refresh()
 
         ' SetPreviewScale reads the box size, so it must run after the box is resized.
+        OldBMP = PrintBMP
         PrintBMP = New Bitmap(picPreview.Width, picPreview.Height)
         SetPreviewScale()
 
         PrintViewport(pVP, picPreview, Nothing)
+        ' The earlier bitmap is released once the box shows the new one.
+        If Not IsNothing(OldBMP) And picPreview.Image IsNot OldBMP Then OldBMP.Dispose()
     End Sub
 
     ''' <summary>
