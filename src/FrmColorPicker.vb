@@ -21,9 +21,11 @@ Public Class FrmColorPicker
             For fy = 0 To 15
                 br = New SolidBrush(LongToColor(DXFColors(c)))
                 g.FillRectangle(br, (fx * 16), (fy * 16), 16, 16)
+                br.Dispose()
                 c = c + 1
             Next
         Next
+        g.Dispose()
 
         lblColor.BackColor = modColors.LongToColor(PickedColor)
         ' Negative n means palette entry |n|-1; zero or positive is a raw colour value.
