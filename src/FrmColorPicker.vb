@@ -95,6 +95,7 @@ Public Class FrmColorPicker
         End If
 
         A1 = ColorDlgBox.CustomColors
+        ColorDlgBox.Dispose()
 
         s = ""
 
