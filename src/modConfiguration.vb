@@ -369,11 +369,10 @@ Module modConfiguration
         If strTemp <> "" Then PosT.GHeader = strTemp
         strTemp = GetSetting("StickFont.v3", strSection, "Footer", "")
         If strTemp <> "" Then PosT.GFooter = strTemp
-        strTemp = GetSetting("StickFont.v3", strSection, "Tool Change Code", "")
-        ' An empty stored string is skipped, so clearing one of these code texts does not persist.
-        ' After the next load the field keeps its earlier value, for example the default tool
-        ' change line set in GetDefaultSettings.
-        If strTemp <> "" Then PosT.ToolChangeCode = strTemp
+        strTemp = GetSetting("StickFont.v3", strSection, "Tool Change Code", PosT.ToolChangeCode)
+        ' A missing key keeps the earlier value, for example the default tool change line set in
+        ' GetDefaultSettings, while a stored empty string clears it as it was saved.
+        PosT.ToolChangeCode = strTemp
 
         strTemp = GetSetting("StickFont.v3", strSection, "Number Style", "")
         If strTemp <> "" Then PosT.NumStyle = Val(strTemp)
