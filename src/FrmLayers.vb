@@ -110,7 +110,7 @@ Public Class frmLayers
                     .Tag = "LYR" & Count
                     .Checked = DXFLayers(LayerNum - 1).Enable
                     .Text = DXFLayers(LayerNum - 1).Name
-                    ColorData = DXFLayers(LayerNum).Color                       ' get the color number
+                    ColorData = DXFLayers(LayerNum - 1).Color                   ' get the color number
                     If ColorData < 0 Then
                         .SubItems(0).BackColor = LongToColor(DXFColors(Math.Abs(ColorData) - 1))
                     Else
@@ -337,9 +337,14 @@ Public Class frmLayers
 
     Private Sub BtnRenameLayer_Click(sender As Object, e As EventArgs) Handles btnRenameLayer.Click
         Dim LayerName As String = InputBox("Enter the new name for layer """ & DXFLayers(ActiveLayer).Name & """", "StickFont", "")
+        Dim LayerNum As Integer
 
         ' InputBox returns an empty string on Cancel, so Cancel leaves the name unchanged.
         If LayerName = "" Then Exit Sub            ' exit with no data
+        ' Layers are looked up by name, so as for a new layer, the name of another layer is refused.
+        For LayerNum = 0 To UBound(DXFLayers)
+            If LayerNum <> ActiveLayer And UCase(DXFLayers(LayerNum).Name) = UCase(LayerName) Then Exit Sub
+        Next LayerNum
         DXFLayers(ActiveLayer).Name = LayerName
         DisplayLayers()
         If ProjectChanged() Then

@@ -33,9 +33,10 @@ Public Class FrmPrintPreview
                     If myPageSettings.Landscape Then
                         .Orientation = 2
                         ' PaperSize is in hundredths of an inch, so dividing by 100 gives inches,
-                        ' e.g. 850 x 1100 becomes 8.5 x 11.
-                        .PageSize.X = myPageSettings.PaperSize.Height / 100
-                        .PageSize.Y = myPageSettings.PaperSize.Width / 100
+                        ' e.g. 850 x 1100 becomes 8.5 x 11. PageSize keeps the paper upright, as
+                        ' printer setup does; the preview and the print turn it for Landscape.
+                        .PageSize.X = myPageSettings.PaperSize.Width / 100
+                        .PageSize.Y = myPageSettings.PaperSize.Height / 100
                     Else
                         .Orientation = 1
                         .PageSize.X = myPageSettings.PaperSize.Width / 100
@@ -67,6 +68,7 @@ Public Class FrmPrintPreview
     Private Sub Form_Resize()
         Dim idy, idx, iLeft, iTop As Integer
         Dim pRatio As Double
+        Dim OldBMP As Bitmap
 
         ' Shown calls this again once the form is visible. A zero page size would make the ratio
         ' below a division by zero.
@@ -110,10 +112,13 @@ Public Class FrmPrintPreview
         picPreview.Refresh()
 
         ' SetPreviewScale reads the box size, so it must run after the box is resized.
+        OldBMP = PrintBMP
         PrintBMP = New Bitmap(picPreview.Width, picPreview.Height)
         SetPreviewScale()
 
         PrintViewport(pVP, picPreview, Nothing)
+        ' The earlier bitmap is released once the box shows the new one.
+        If Not IsNothing(OldBMP) And picPreview.Image IsNot OldBMP Then OldBMP.Dispose()
     End Sub
 
     ''' <summary>
