@@ -207,6 +207,8 @@ ErrHandler:
             MsgBox(MsgM, MsgBoxStyle.Exclamation)
             Exit Sub
         End If
+        ' A cancel left over from an earlier operation is not taken for a cancel of this load.
+        CancelOperation = False
 
         Select Case fType.ToUpper
 
@@ -264,7 +266,9 @@ ErrHandler:
             ClearUndoStack()
             PushToUndoStack(cmdType.CMD_NONE)
             UpdateButtonStates()
-            ProjectName = fPath
+            ' A cancelled load holds only part of the file, so it is not made the project's file
+            ' (Save would overwrite the file with that part); the project stays untitled.
+            If CancelOperation Then ProjectName = "" Else ProjectName = fPath
             SetCaption()
             AddRecentFile(fPath)
             SetEditFlag(False)
