@@ -302,8 +302,6 @@ ErrHandler:
             MsgR = MsgBox(MsgM, MsgBoxStyle.Exclamation, "StickFont")
             Return False
         End If
-        ' A cancel left over from an earlier operation does not stop this load.
-        CancelOperation = False
         If Not bInsert Then
             ClearDrawing(VP, Pic1)
             stMessage.Text = ""

@@ -90,7 +90,9 @@ Public Class FileTests
         ' ... also after a cancelled load left CancelOperation set
         Dim was = gFile.Clone()
         CancelOperation = True
-        Assert.True(Global.StickFont.My.MyProject.Forms.frmMain.LoadDXFFile(F("sel.dxf"), True))
+        Dim tmr = ClickLater(Of frmMain)("Open", F("sel.dxf"))
+        Global.StickFont.My.MyProject.Forms.frmMain.mnuFileImportDXF.PerformClick()
+        tmr.Dispose()
         Assert.Equal(2 * UBound(was), UBound(gFile))
         Assert.Equal(was(1).StartPt, gFile(1).StartPt)
         Assert.Equal(was(UBound(was)).EndPt, gFile(UBound(gFile)).EndPt)
