@@ -1,10 +1,8 @@
 Imports TDxInput
 Imports System.Math
 Imports System.Drawing.Printing
-Imports IWshRuntimeLibrary
 Imports System.IO
 Imports System.Security.Cryptography
-Imports CodeVendor
 Imports System.Threading.Thread
 Imports System.ComponentModel
 Imports System.Drawing.Drawing2D

@@ -1,6 +1,5 @@
 Imports System.Drawing.Drawing2D
 Imports System.Drawing.Printing
-Imports StickFont.MathHelperClass
 Imports StickFont.modMain
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
