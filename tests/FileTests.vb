@@ -134,8 +134,8 @@ Public Class FileTests
             Dim cuts = g.Where(Function(e) e.StartPt.Z = z And e.EndPt.Z = z).ToList()
             cuts.Insert(0, Nothing)
             Assert.Equal(UBound(TObjects(2).gFile), cuts.Count - 1)
-            Dim x = TObjects(2).Extents(), y = GetExtents(cuts.ToArray())
-            Assert.Equal(x.mP.X, y.mP.X, 3) : Assert.Equal(x.pP.Y, y.pP.Y, 3)
+            Dim textExt = TObjects(2).Extents(), cutsExt = GetExtents(cuts.ToArray())
+            Assert.Equal(textExt.mP.X, cutsExt.mP.X, 3) : Assert.Equal(textExt.pP.Y, cutsExt.pP.Y, 3)
         Next
         ' Arcs by I and J keep their centres: a 270 degree arc and a full circle
         IO.File.WriteAllText(F("arcs.nc"), "G00X10Y0" & vbCrLf & "G02X0Y10I-10J0" & vbCrLf & "G03X0Y10I0J-5" & vbCrLf)
