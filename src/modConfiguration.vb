@@ -71,21 +71,20 @@ Module modConfiguration
 
     Public AppPrintSettings As AppPrinterSettingsType
     Structure AppPrinterSettingsType
+        ' Name of the printer
         Dim PrinterName As String
 
-        ' Name of the printer
+        ' 1= Portrait, 2= Landscape
         Dim Orientation As Integer
 
-        ' 1= Portrait, 2= Landscape
+        ' Print color or mono chrome
         Dim Color As Boolean
 
-        ' Print color or mono chrome
+        ' Number of copies
         Dim numCopies As Integer
 
-        ' Number of copies
-        Dim PageSize As dPoint
-
         ' Page Size. Height and Width must be switched if the Orientation is Landscape
+        Dim PageSize As dPoint
     End Structure
 
     ' Set the values back to the default, used from the "reset to default" button
