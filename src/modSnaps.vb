@@ -44,7 +44,7 @@ Module modSnaps
         Dim iM As Double
         ' Converts radians to degrees, then rounds to the nearest OrthoAngle step while keeping
         ' the length. With a step of 45, 30 degrees becomes 45.
-        iA = modGeometry.GetAngle(X - bX, Y - bY) / 0.0174532925199433
+        iA = modGeometry.GetAngle(X - bX, Y - bY) / RadCnvt
         iM = iA / PREFS.OrthoAngle - Fix(iA / PREFS.OrthoAngle)
         If iM > 0.5 Then
             iA = Fix(iA / PREFS.OrthoAngle) * PREFS.OrthoAngle + PREFS.OrthoAngle
@@ -52,8 +52,8 @@ Module modSnaps
             iA = Fix(iA / PREFS.OrthoAngle) * PREFS.OrthoAngle
         End If
         iD = Math.Sqrt((X - bX) ^ 2 + (Y - bY) ^ 2)
-        X = bX + Math.Cos(iA * 0.0174532925199433) * iD
-        Y = bY + Math.Sin(iA * 0.0174532925199433) * iD
+        X = bX + Math.Cos(iA * RadCnvt) * iD
+        Y = bY + Math.Sin(iA * RadCnvt) * iD
     End Sub
 
 
