@@ -2337,8 +2337,8 @@ Module modGeometry
         Dim angle1 As Double = GetAngle(pVertex, iPt1)
         Dim angle2 As Double = GetAngle(pVertex, iPt2)
         Dim iAngle As Double = (angle1 + angle2) / 2
-        bisectLine.EndPt.X = bisectLine.StartPt.X + Math.Cos(iAngle#)
-        bisectLine.EndPt.Y = bisectLine.StartPt.Y + Math.Sin(iAngle#)
+        bisectLine.EndPt.X = bisectLine.StartPt.X + Math.Cos(iAngle)
+        bisectLine.EndPt.Y = bisectLine.StartPt.Y + Math.Sin(iAngle)
         Return bisectLine
 
     End Function
@@ -2395,8 +2395,8 @@ Module modGeometry
             Dim L1 As Double = GetAngle(iIntercept, I1)
             Dim r2 As Double = GetAngle(iIntercept, I2)
             Dim iAngle As Double = (L1 + r2) / 2
-            bLine1.EndPt.X = iIntercept.X + Math.Cos(iAngle#)
-            bLine1.EndPt.Y = iIntercept.Y + Math.Sin(iAngle#)
+            bLine1.EndPt.X = iIntercept.X + Math.Cos(iAngle)
+            bLine1.EndPt.Y = iIntercept.Y + Math.Sin(iAngle)
             bLine2.EndPt.X = iIntercept.X + Math.Cos(iAngle - hPI)
             bLine2.EndPt.Y = iIntercept.Y + Math.Sin(iAngle - hPI)
             Return True
