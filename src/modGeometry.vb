@@ -616,8 +616,8 @@ Module modGeometry
         Dim iAngle As Single
         Dim sAngle As Single
         Dim eAngle As Single
-        Dim sChord As Double = 0
-        Dim totChord As Double = 0
+        Dim sSweep As Double = 0
+        Dim totSweep As Double = 0
         Dim sRadius As Double
         Dim eRadius As Double
         Dim cRadius As Single
@@ -634,18 +634,18 @@ Module modGeometry
         eAngle = GetAngle(gObj.Center, gObj.EndPt)
         ' Equal start and end angles mean a full circle.
         If sAngle = eAngle Then
-            totChord = TwoPI
+            totSweep = TwoPI
         ElseIf gObj.Type = entType.CWArc Then
             If sAngle > eAngle Then
-                totChord = sAngle - eAngle
+                totSweep = sAngle - eAngle
             Else
-                totChord = TwoPI - (eAngle - sAngle)
+                totSweep = TwoPI - (eAngle - sAngle)
             End If
         ElseIf gObj.Type = entType.CCWArc Then
             If sAngle < eAngle Then
-                totChord = eAngle - sAngle
+                totSweep = eAngle - sAngle
             Else
-                totChord = TwoPI - (sAngle - eAngle)
+                totSweep = TwoPI - (sAngle - eAngle)
             End If
         End If
 
@@ -662,13 +662,13 @@ Module modGeometry
 
         tObj.Type = entType.Feed
         tObj.Center = ZeroPt
-        ' sChord counts swept angle, not length. The loop stops once the swept angle reaches
-        ' totChord, and the closing segment below then runs from the last computed point to EndPt.
-        Do While sChord < totChord
-            cDistance = sRadius + cRadius * (sChord / totChord)
+        ' sSweep counts swept angle, not length. The loop stops once the swept angle reaches
+        ' totSweep, and the closing segment below then runs from the last computed point to EndPt.
+        Do While sSweep < totSweep
+            cDistance = sRadius + cRadius * (sSweep / totSweep)
             tObj.EndPt.X = gObj.Center.X + (Math.Cos(iAngle) * cDistance)
             tObj.EndPt.Y = gObj.Center.Y + (Math.Sin(iAngle) * cDistance)
-            sChord += Math.Abs(Pstep)
+            sSweep += Math.Abs(Pstep)
             iAngle += Pstep
             AddObject(iFile, tObj, iIndex)
             tObj.StartPt = tObj.EndPt
