@@ -2586,7 +2586,7 @@ Module modGeometry
         Dim r1 As Double = iArc1.Radius
         Dim r2 As Double = iArc2.Radius
         Dim tot, dif As Double
-        Dim angle1, p1, cLen As Double
+        Dim chordDist, p1, cLen As Double
         Dim P2 As dPoint
 
         tot = r1 + r2
@@ -2599,17 +2599,17 @@ Module modGeometry
             Return 0
         End If
 
-        ' angle1 is not an angle. It is the distance from iArc1's center to the common chord along
+        ' chordDist is the distance from iArc1's center to the common chord along
         ' the line of centers, a = (r1² - r2² + d²) / 2d. Example: r1 = 5, r2 = 5, d = 6 gives a =
         ' 3, and p1 = 4 is the half-chord.
-        angle1 = (r1 * r1 - r2 * r2 + cDist * cDist) / (2 * cDist)
+        chordDist = (r1 * r1 - r2 * r2 + cDist * cDist) / (2 * cDist)
         ' When |a| reaches r1, as at external tangency, p1 stays 0 rather than taking Sqrt of a
         ' negative.
-        If Math.Abs(r1) > Math.Abs(angle1) Then
-            p1 = Math.Sqrt(r1 * r1 - angle1 * angle1)
+        If Math.Abs(r1) > Math.Abs(chordDist) Then
+            p1 = Math.Sqrt(r1 * r1 - chordDist * chordDist)
         End If
-        P2.X = iArc1.Center.X + (angle1 / cDist * (iArc2.Center.X - iArc1.Center.X))
-        P2.Y = iArc1.Center.Y + (angle1 / cDist * (iArc2.Center.Y - iArc1.Center.Y))
+        P2.X = iArc1.Center.X + (chordDist / cDist * (iArc2.Center.X - iArc1.Center.X))
+        P2.Y = iArc1.Center.Y + (chordDist / cDist * (iArc2.Center.Y - iArc1.Center.Y))
         If Math.Abs(cDist - (r1 + r2)) < 0.0001 Then
             I1 = P2
             Return 2
