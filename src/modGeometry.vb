@@ -2392,9 +2392,9 @@ Module modGeometry
             End If
             bLine1 = New GeometryEntity(entType.Feed, iIntercept, Nothing, Nothing)
             bLine2 = New GeometryEntity(entType.Feed, iIntercept, Nothing, Nothing)
-            Dim L1 As Double = GetAngle(iIntercept, I1)
-            Dim r2 As Double = GetAngle(iIntercept, I2)
-            Dim iAngle As Double = (L1 + r2) / 2
+            Dim angle1 As Double = GetAngle(iIntercept, I1)
+            Dim angle2 As Double = GetAngle(iIntercept, I2)
+            Dim iAngle As Double = (angle1 + angle2) / 2
             bLine1.EndPt.X = iIntercept.X + Math.Cos(iAngle)
             bLine1.EndPt.Y = iIntercept.Y + Math.Sin(iAngle)
             bLine2.EndPt.X = iIntercept.X + Math.Cos(iAngle - hPI)
