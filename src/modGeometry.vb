@@ -3174,7 +3174,7 @@ Module modGeometry
         Dim gObj3, gObj4 As GeometryEntity
         Dim op1, op2 As dPoint
         Dim rInt As Integer
-        Dim Valid1, Valid2 As Boolean
+        Dim op1OnBoth, op2OnBoth As Boolean
         Dim Ang1, Ang2, pAngle As Double
         Dim flipped As Boolean
 
@@ -3207,17 +3207,17 @@ Module modGeometry
             ' False.
             If rInt <> 1 Then Return False
             If gObj2.Type < 2 Then
-                Valid1 = PointOnLine(lObj1, op1, 0.0002) And PointOnArc(gObj3, op1, 0.0002)
-                Valid2 = PointOnLine(lObj1, op2, 0.0002) And PointOnArc(gObj3, op2, 0.0002)
-                If Valid1 = False And Valid2 = False Then
+                op1OnBoth = PointOnLine(lObj1, op1, 0.0002) And PointOnArc(gObj3, op1, 0.0002)
+                op2OnBoth = PointOnLine(lObj1, op2, 0.0002) And PointOnArc(gObj3, op2, 0.0002)
+                If op1OnBoth = False And op2OnBoth = False Then
                     Return False
-                ElseIf Valid1 = True And Valid2 = False Then
+                ElseIf op1OnBoth = True And op2OnBoth = False Then
                     If GetDistance(lObj1.StartPt, pPt2) < GetDistance(lObj1.StartPt, op1) Then
                         gObj2.StartPt = op1
                     Else
                         gObj2.EndPt = op1
                     End If
-                ElseIf Valid1 = False And Valid2 = True Then
+                ElseIf op1OnBoth = False And op2OnBoth = True Then
                     If GetDistance(lObj1.EndPt, pPt2) < GetDistance(lObj1.EndPt, op2) Then
                         gObj2.EndPt = op2
                     Else
@@ -3255,11 +3255,11 @@ Module modGeometry
                     End If
                 End If
             Else
-                Valid1 = PointOnArc(gObj3, op1, 0.0002) And PointOnLine(lObj1, op1, 0.0002)
-                Valid2 = PointOnArc(gObj3, op2, 0.0002) And PointOnLine(lObj1, op2, 0.0002)
-                If Valid1 = False And Valid2 = False Then
+                op1OnBoth = PointOnArc(gObj3, op1, 0.0002) And PointOnLine(lObj1, op1, 0.0002)
+                op2OnBoth = PointOnArc(gObj3, op2, 0.0002) And PointOnLine(lObj1, op2, 0.0002)
+                If op1OnBoth = False And op2OnBoth = False Then
                     Return False
-                ElseIf Valid1 = True And Valid2 = False Then
+                ElseIf op1OnBoth = True And op2OnBoth = False Then
                     If GetDistance(gObj3.StartPt, gObj3.EndPt) = 0 Then Return False
                     If gObj3.Type = entType.CWArc Then
                         If GetSweepAngle2(gObj3, pPt2) < GetSweepAngle2(gObj3, op1) Then
@@ -3274,7 +3274,7 @@ Module modGeometry
                             gObj2.StartPt = op1
                         End If
                     End If
-                ElseIf Valid1 = False And Valid2 = True Then
+                ElseIf op1OnBoth = False And op2OnBoth = True Then
                     If GetDistance(gObj3.StartPt, gObj3.EndPt) = 0 Then Return False
                     If gObj3.Type = entType.CWArc Then
                         If GetSweepAngle2(gObj3, pPt2) < GetSweepAngle2(gObj3, op2) Then
@@ -3368,11 +3368,11 @@ Module modGeometry
             gObj4 = gObj2
             rInt = GetAAIntersect(gObj3, gObj4, op1, op2)
             If rInt <> 1 Then Return False
-            Valid1 = PointOnArc(gObj3, op1, 0.0002) And PointOnArc(gObj4, op1, 0.0002)
-            Valid2 = PointOnArc(gObj3, op2, 0.0002) And PointOnArc(gObj4, op2, 0.0002)
-            If Valid1 = False And Valid2 = False Then
+            op1OnBoth = PointOnArc(gObj3, op1, 0.0002) And PointOnArc(gObj4, op1, 0.0002)
+            op2OnBoth = PointOnArc(gObj3, op2, 0.0002) And PointOnArc(gObj4, op2, 0.0002)
+            If op1OnBoth = False And op2OnBoth = False Then
                 Return False
-            ElseIf Valid1 = True And Valid2 = False Then
+            ElseIf op1OnBoth = True And op2OnBoth = False Then
                 If GetDistance(gObj4.StartPt, gObj4.EndPt) = 0 Then Return False
                 If gObj4.Type = entType.CWArc Then
                     If GetSweepAngle2(gObj4, pPt2) < GetSweepAngle2(gObj4, op1) Then
@@ -3387,7 +3387,7 @@ Module modGeometry
                         gObj2.StartPt = op1
                     End If
                 End If
-            ElseIf Valid1 = False And Valid2 = True Then
+            ElseIf op1OnBoth = False And op2OnBoth = True Then
                 If GetDistance(gObj4.StartPt, gObj4.EndPt) = 0 Then Return False
                 If gObj4.Type = entType.CWArc Then
                     If GetSweepAngle2(gObj4, pPt2) < GetSweepAngle2(gObj4, op2) Then
