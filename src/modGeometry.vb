@@ -3536,7 +3536,7 @@ Module modGeometry
     ''' mode the first chord that touches selects the arc. The walk is split at angle 0 / 2*PI so
     ''' the angles stay in GetAngle's range.
     ''' </summary>
-    Private Sub FindPickArc(ByRef gObj As GeometryEntity, ByVal eCount As Integer, ByVal selCrossing As Boolean, ByVal selState As Boolean, ByRef LastSel As Integer)
+    Private Sub FindPickArc(ByRef gObj As GeometryEntity, ByVal gIndex As Integer, ByVal selCrossing As Boolean, ByVal selState As Boolean, ByRef LastSel As Integer)
 
         Dim sAngle As Double = GetAngle(gObj.Center, gObj.StartPt)
         Dim eAngle As Double = GetAngle(gObj.Center, gObj.EndPt)
@@ -3544,7 +3544,7 @@ Module modGeometry
         Dim StepAngle As Double
         Dim rInt As Integer
         Dim rObj As GeometryEntity
-        Dim arcLine As dPoint
+        Dim arcPt As dPoint
         Dim iPt1, iPt2 As dPoint
         Dim pRadius As Double = GetDistance(gObj.Center, gObj.StartPt)
         ' A zero radius would divide by zero below. 0.0021 keeps the ratio (0.0021 - 0.002) /
@@ -3560,14 +3560,14 @@ Module modGeometry
         If gObj.Type = entType.CWArc Then
             If sAngle <= eAngle Then
                 Do While dAngle >= 0
-                    arcLine.X = gObj.Center.X + Math.Cos(dAngle) * pRadius
-                    arcLine.Y = gObj.Center.Y + Math.Sin(dAngle) * pRadius
-                    rObj.EndPt = arcLine
+                    arcPt.X = gObj.Center.X + Math.Cos(dAngle) * pRadius
+                    arcPt.Y = gObj.Center.Y + Math.Sin(dAngle) * pRadius
+                    rObj.EndPt = arcPt
                     rInt = GetLBIntersect(rObj, iPt1, iPt2)
                     If selCrossing = False And rInt <> 3 Then Exit Sub
                     If selCrossing = True And rInt > 0 Then
                         gObj.Selected = selState
-                        LastSel = eCount
+                        LastSel = gIndex
                         Exit Sub
                     End If
                     rObj.StartPt = rObj.EndPt
@@ -3576,14 +3576,14 @@ Module modGeometry
                 dAngle = TwoPI
             End If
             Do While dAngle >= eAngle
-                arcLine.X = gObj.Center.X + Math.Cos(dAngle) * pRadius
-                arcLine.Y = gObj.Center.Y + Math.Sin(dAngle) * pRadius
-                rObj.EndPt = arcLine
+                arcPt.X = gObj.Center.X + Math.Cos(dAngle) * pRadius
+                arcPt.Y = gObj.Center.Y + Math.Sin(dAngle) * pRadius
+                rObj.EndPt = arcPt
                 rInt = GetLBIntersect(rObj, iPt1, iPt2)
                 If selCrossing = False And rInt <> 3 Then Exit Sub
                 If selCrossing = True And rInt > 0 Then
                     gObj.Selected = selState
-                    LastSel = eCount
+                    LastSel = gIndex
                     Exit Sub
                 End If
                 rObj.StartPt = rObj.EndPt
@@ -3592,14 +3592,14 @@ Module modGeometry
         Else
             If sAngle >= eAngle Then
                 Do While dAngle <= TwoPI
-                    arcLine.X = gObj.Center.X + Math.Cos(dAngle) * pRadius
-                    arcLine.Y = gObj.Center.Y + Math.Sin(dAngle) * pRadius
-                    rObj.EndPt = arcLine
+                    arcPt.X = gObj.Center.X + Math.Cos(dAngle) * pRadius
+                    arcPt.Y = gObj.Center.Y + Math.Sin(dAngle) * pRadius
+                    rObj.EndPt = arcPt
                     rInt = GetLBIntersect(rObj, iPt1, iPt2)
                     If selCrossing = False And rInt <> 3 Then Exit Sub
                     If selCrossing = True And rInt > 0 Then
                         gObj.Selected = selState
-                        LastSel = eCount
+                        LastSel = gIndex
                         Exit Sub
                     End If
                     rObj.StartPt = rObj.EndPt
@@ -3608,14 +3608,14 @@ Module modGeometry
                 dAngle = 0
             End If
             Do While dAngle <= eAngle
-                arcLine.X = gObj.Center.X + Math.Cos(dAngle) * pRadius
-                arcLine.Y = gObj.Center.Y + Math.Sin(dAngle) * pRadius
-                rObj.EndPt = arcLine
+                arcPt.X = gObj.Center.X + Math.Cos(dAngle) * pRadius
+                arcPt.Y = gObj.Center.Y + Math.Sin(dAngle) * pRadius
+                rObj.EndPt = arcPt
                 rInt = GetLBIntersect(rObj, iPt1, iPt2)
                 If selCrossing = False And rInt <> 3 Then Exit Sub
                 If selCrossing = True And rInt > 0 Then
                     gObj.Selected = selState
-                    LastSel = eCount
+                    LastSel = gIndex
                     Exit Sub
                 End If
                 rObj.StartPt = rObj.EndPt
@@ -3627,12 +3627,12 @@ Module modGeometry
         If selCrossing = True Then
             If rInt > 0 Then
                 gObj.Selected = selState
-                LastSel = eCount
+                LastSel = gIndex
             End If
         Else
             If rInt = 3 Then
                 gObj.Selected = selState
-                LastSel = eCount
+                LastSel = gIndex
             End If
         End If
 
