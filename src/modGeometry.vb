@@ -2250,32 +2250,32 @@ Module modGeometry
                 Dim iBisect As GeometryEntity
                 Dim linePts As GeometryEntity
                 Dim vLine1 As GeometryEntity
-                Dim CLine, ALine1, ALine2 As GeometryEntity
+                Dim cArc, ALine1, ALine2 As GeometryEntity
                 Dim BL1, BL2 As GeometryEntity
                 Dim iPt, iPt2 As dPoint
                 Dim iInt As Integer
                 Dim bisectFound As Boolean
                 If gObj1.Type > 1 Then
                     bisectFound = CreateBisectorLine2(gObj2, gObj3, iBisect)
-                    CLine = gObj1
+                    cArc = gObj1
                     linePts = gObj2
                     vLine1 = gObj3
                 ElseIf gObj2.Type > 1 Then
                     bisectFound = CreateBisectorLine2(gObj1, gObj3, iBisect)
-                    CLine = gObj2
+                    cArc = gObj2
                     linePts = gObj1
                     vLine1 = gObj3
                 ElseIf gObj3.Type > 1 Then
                     bisectFound = CreateBisectorLine2(gObj1, gObj2, iBisect)
-                    CLine = gObj3
+                    cArc = gObj3
                     linePts = gObj1
                     vLine1 = gObj2
                 End If
                 ' ALine1 is moved to the side of the arc's circle away from linePts and made
                 ' parallel to linePts; ALine2 does the same for vLine1.
-                ALine1.StartPt = PointPerp(linePts, CLine.Center)
-                ALine1.EndPt = CLine.Center
-                iInt = GetLAIntersect(ALine1, CLine, iPt, iPt2)
+                ALine1.StartPt = PointPerp(linePts, cArc.Center)
+                ALine1.EndPt = cArc.Center
+                iInt = GetLAIntersect(ALine1, cArc, iPt, iPt2)
                 If GetDistance(ALine1.StartPt, iPt2) > GetDistance(ALine1.StartPt, iPt) Then
                     ALine1.StartPt = iPt2
                 Else
@@ -2284,9 +2284,9 @@ Module modGeometry
                 ALine1.EndPt.X = ALine1.StartPt.X + (linePts.EndPt.X - linePts.StartPt.X)
                 ALine1.EndPt.Y = ALine1.StartPt.Y + (linePts.EndPt.Y - linePts.StartPt.Y)
 
-                ALine2.StartPt = PointPerp(vLine1, CLine.Center)
-                ALine2.EndPt = CLine.Center
-                iInt = GetLAIntersect(ALine2, CLine, iPt, iPt2)
+                ALine2.StartPt = PointPerp(vLine1, cArc.Center)
+                ALine2.EndPt = cArc.Center
+                iInt = GetLAIntersect(ALine2, cArc, iPt, iPt2)
                 If GetDistance(ALine2.StartPt, iPt2) > GetDistance(ALine2.StartPt, iPt) Then
                     ALine2.StartPt = iPt2
                 Else
@@ -2298,10 +2298,10 @@ Module modGeometry
                 LineIntersect(linePts, vLine1, BL1.StartPt)
                 LineIntersect(ALine1, ALine2, BL1.EndPt)
 
-                iInt = GetLAIntersect(BL1, CLine, iPt, iPt2)
-                BL1.StartPt = CLine.Center
+                iInt = GetLAIntersect(BL1, cArc, iPt, iPt2)
+                BL1.StartPt = cArc.Center
                 BL1.EndPt = iPt
-                BL2.StartPt = CLine.Center
+                BL2.StartPt = cArc.Center
                 BL2.EndPt = iPt2
                 LineIntersect(iBisect, BL1, iPt)
                 LineIntersect(iBisect, BL2, iPt2)
