@@ -2095,19 +2095,19 @@ Module modGeometry
                 iLine = OffsetLine(gObj1, -dRadius)
             End If
             iRing = CreateCircle(gObj2.Center, p2 + dRadius)
-            TestCurrentObjects(tObj, iRing, iLine, I1, I2, dRadius)
+            AddTangentCircles(tObj, iRing, iLine, I1, I2, dRadius)
         Else
             iRing = CreateCircle(gObj2.Center, p2 + dRadius)
             iLine = OffsetLine(gObj1, dRadius)
-            TestCurrentObjects(tObj, iRing, iLine, I1, I2, dRadius)
+            AddTangentCircles(tObj, iRing, iLine, I1, I2, dRadius)
             iLine = OffsetLine(gObj1, -dRadius)
-            TestCurrentObjects(tObj, iRing, iLine, I1, I2, dRadius)
+            AddTangentCircles(tObj, iRing, iLine, I1, I2, dRadius)
             If p2 - dRadius > 0 Then
                 iRing = CreateCircle(gObj2.Center, p2 - dRadius)
                 iLine = OffsetLine(gObj1, dRadius)
-                TestCurrentObjects(tObj, iRing, iLine, I1, I2, dRadius)
+                AddTangentCircles(tObj, iRing, iLine, I1, I2, dRadius)
                 iLine = OffsetLine(gObj1, -dRadius)
-                TestCurrentObjects(tObj, iRing, iLine, I1, I2, dRadius)
+                AddTangentCircles(tObj, iRing, iLine, I1, I2, dRadius)
             End If
         End If
         Return UBound(tObj)
@@ -2119,7 +2119,7 @@ Module modGeometry
     ''' one for a tangent touch. iPt1 and iPt2 are scratch values, and the caller's copies do not
     ''' change.
     ''' </summary>
-    Private Sub TestCurrentObjects(ByRef tObj() As GeometryEntity, ByVal oObj2 As GeometryEntity, ByVal oLine As GeometryEntity, ByVal iPt1 As dPoint, ByVal iPt2 As dPoint, ByVal dRadius As Double)
+    Private Sub AddTangentCircles(ByRef tObj() As GeometryEntity, ByVal oObj2 As GeometryEntity, ByVal oLine As GeometryEntity, ByVal iPt1 As dPoint, ByVal iPt2 As dPoint, ByVal dRadius As Double)
 
         Dim rInt As Integer = GetLAIntersect(oLine, oObj2, iPt1, iPt2)
         If rInt = 1 Then
