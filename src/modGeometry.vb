@@ -363,7 +363,7 @@ Module modGeometry
 
     ''' <summary>
     ''' Computes acos through acos(x) = PI/2 - atan(x / sqrt(1 - x²)). Any |op1| of 1 or more
-    ''' returns 0, including -1, where acos would be PI. BreakArc and FindPickArc replace that 0
+    ''' returns 0, including -1, where acos would be PI. BreakArc and WindowSelectArc replace that 0
     ''' with one degree. Example: 0.5 gives 1.0472, which is 60 degrees.
     ''' </summary>
     Public Function ArcCosine(ByVal op1 As Double) As Double
@@ -3523,7 +3523,7 @@ Module modGeometry
                         lastSel = i
                     End If
                 Case entType.CWArc, entType.CCWArc
-                    FindPickArc(gFile(i), i, bFlip, selState, lastSel)
+                    WindowSelectArc(gFile(i), i, bFlip, selState, lastSel)
             End Select
         Next i
         Return lastSel
@@ -3536,7 +3536,7 @@ Module modGeometry
     ''' mode the first chord that touches selects the arc. The walk is split at angle 0 / 2*PI so
     ''' the angles stay in GetAngle's range.
     ''' </summary>
-    Private Sub FindPickArc(ByRef gObj As GeometryEntity, ByVal gIndex As Integer, ByVal selCrossing As Boolean, ByVal selState As Boolean, ByRef LastSel As Integer)
+    Private Sub WindowSelectArc(ByRef gObj As GeometryEntity, ByVal gIndex As Integer, ByVal selCrossing As Boolean, ByVal selState As Boolean, ByRef LastSel As Integer)
 
         Dim sAngle As Double = GetAngle(gObj.Center, gObj.StartPt)
         Dim eAngle As Double = GetAngle(gObj.Center, gObj.EndPt)
