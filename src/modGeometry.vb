@@ -363,7 +363,7 @@ Module modGeometry
 
     ''' <summary>
     ''' Computes acos through acos(x) = PI/2 - atan(x / sqrt(1 - x²)). Any |op1| of 1 or more
-    ''' returns 0, including -1, where acos would be PI. BreakArc and FindPickArc replace that 0
+    ''' returns 0, including -1, where acos would be PI. BreakArc and WindowSelectArc replace that 0
     ''' with one degree. Example: 0.5 gives 1.0472, which is 60 degrees.
     ''' </summary>
     Public Function ArcCosine(ByVal op1 As Double) As Double
@@ -616,8 +616,8 @@ Module modGeometry
         Dim iAngle As Single
         Dim sAngle As Single
         Dim eAngle As Single
-        Dim sChord As Double = 0
-        Dim totChord As Double = 0
+        Dim sSweep As Double = 0
+        Dim totSweep As Double = 0
         Dim sRadius As Double
         Dim eRadius As Double
         Dim cRadius As Single
@@ -634,18 +634,18 @@ Module modGeometry
         eAngle = GetAngle(gObj.Center, gObj.EndPt)
         ' Equal start and end angles mean a full circle.
         If sAngle = eAngle Then
-            totChord = TwoPI
+            totSweep = TwoPI
         ElseIf gObj.Type = entType.CWArc Then
             If sAngle > eAngle Then
-                totChord = sAngle - eAngle
+                totSweep = sAngle - eAngle
             Else
-                totChord = TwoPI - (eAngle - sAngle)
+                totSweep = TwoPI - (eAngle - sAngle)
             End If
         ElseIf gObj.Type = entType.CCWArc Then
             If sAngle < eAngle Then
-                totChord = eAngle - sAngle
+                totSweep = eAngle - sAngle
             Else
-                totChord = TwoPI - (sAngle - eAngle)
+                totSweep = TwoPI - (sAngle - eAngle)
             End If
         End If
 
@@ -662,13 +662,13 @@ Module modGeometry
 
         tObj.Type = entType.Feed
         tObj.Center = ZeroPt
-        ' sChord counts swept angle, not length. The loop stops once the swept angle reaches
-        ' totChord, and the closing segment below then runs from the last computed point to EndPt.
-        Do While sChord < totChord
-            cDistance = sRadius + cRadius * (sChord / totChord)
+        ' sSweep counts swept angle, not length. The loop stops once the swept angle reaches
+        ' totSweep, and the closing segment below then runs from the last computed point to EndPt.
+        Do While sSweep < totSweep
+            cDistance = sRadius + cRadius * (sSweep / totSweep)
             tObj.EndPt.X = gObj.Center.X + (Math.Cos(iAngle) * cDistance)
             tObj.EndPt.Y = gObj.Center.Y + (Math.Sin(iAngle) * cDistance)
-            sChord += Math.Abs(Pstep)
+            sSweep += Math.Abs(Pstep)
             iAngle += Pstep
             AddObject(iFile, tObj, iIndex)
             tObj.StartPt = tObj.EndPt
@@ -2079,14 +2079,14 @@ Module modGeometry
 
         ReDim tObj(0)
         Dim I1, I2 As dPoint
-        Dim iLine, iLine2 As GeometryEntity
+        Dim iLine, iRing As GeometryEntity
         ' p1 is the distance from the arc's center to the infinite line, and p2 is the arc radius.
         ' A line that misses the circle admits only circles outside it on the arc's side: the line
         ' is offset toward the center and paired with a ring of radius p2 + dRadius. Otherwise
         ' both sides and both p2 ± dRadius rings are tried, the inner ring only while p2 >
         ' dRadius.
-        Dim rLine As dPoint = PointPerp(gObj1, gObj2.Center)
-        Dim p1 As Double = GetDistance(gObj2.Center, rLine)
+        Dim footPt As dPoint = PointPerp(gObj1, gObj2.Center)
+        Dim p1 As Double = GetDistance(gObj2.Center, footPt)
         Dim p2 As Double = GetDistance(gObj2.Center, gObj2.StartPt)
         If p1 > p2 Then
             If IsLeft(gObj1.StartPt, gObj1.EndPt, gObj2.Center) Then
@@ -2094,20 +2094,20 @@ Module modGeometry
             Else
                 iLine = OffsetLine(gObj1, -dRadius)
             End If
-            iLine2 = CreateCircle(gObj2.Center, p2 + dRadius)
-            TestCurrentObjects(tObj, iLine2, iLine, I1, I2, dRadius)
+            iRing = CreateCircle(gObj2.Center, p2 + dRadius)
+            AddTangentCircles(tObj, iRing, iLine, I1, I2, dRadius)
         Else
-            iLine2 = CreateCircle(gObj2.Center, p2 + dRadius)
+            iRing = CreateCircle(gObj2.Center, p2 + dRadius)
             iLine = OffsetLine(gObj1, dRadius)
-            TestCurrentObjects(tObj, iLine2, iLine, I1, I2, dRadius)
+            AddTangentCircles(tObj, iRing, iLine, I1, I2, dRadius)
             iLine = OffsetLine(gObj1, -dRadius)
-            TestCurrentObjects(tObj, iLine2, iLine, I1, I2, dRadius)
+            AddTangentCircles(tObj, iRing, iLine, I1, I2, dRadius)
             If p2 - dRadius > 0 Then
-                iLine2 = CreateCircle(gObj2.Center, p2 - dRadius)
+                iRing = CreateCircle(gObj2.Center, p2 - dRadius)
                 iLine = OffsetLine(gObj1, dRadius)
-                TestCurrentObjects(tObj, iLine2, iLine, I1, I2, dRadius)
+                AddTangentCircles(tObj, iRing, iLine, I1, I2, dRadius)
                 iLine = OffsetLine(gObj1, -dRadius)
-                TestCurrentObjects(tObj, iLine2, iLine, I1, I2, dRadius)
+                AddTangentCircles(tObj, iRing, iLine, I1, I2, dRadius)
             End If
         End If
         Return UBound(tObj)
@@ -2119,7 +2119,7 @@ Module modGeometry
     ''' one for a tangent touch. iPt1 and iPt2 are scratch values, and the caller's copies do not
     ''' change.
     ''' </summary>
-    Private Sub TestCurrentObjects(ByRef tObj() As GeometryEntity, ByVal oObj2 As GeometryEntity, ByVal oLine As GeometryEntity, ByVal iPt1 As dPoint, ByVal iPt2 As dPoint, ByVal dRadius As Double)
+    Private Sub AddTangentCircles(ByRef tObj() As GeometryEntity, ByVal oObj2 As GeometryEntity, ByVal oLine As GeometryEntity, ByVal iPt1 As dPoint, ByVal iPt2 As dPoint, ByVal dRadius As Double)
 
         Dim rInt As Integer = GetLAIntersect(oLine, oObj2, iPt1, iPt2)
         If rInt = 1 Then
@@ -2250,32 +2250,32 @@ Module modGeometry
                 Dim iBisect As GeometryEntity
                 Dim linePts As GeometryEntity
                 Dim vLine1 As GeometryEntity
-                Dim CLine, ALine1, ALine2 As GeometryEntity
+                Dim cArc, ALine1, ALine2 As GeometryEntity
                 Dim BL1, BL2 As GeometryEntity
                 Dim iPt, iPt2 As dPoint
                 Dim iInt As Integer
                 Dim bisectFound As Boolean
                 If gObj1.Type > 1 Then
                     bisectFound = CreateBisectorLine2(gObj2, gObj3, iBisect)
-                    CLine = gObj1
+                    cArc = gObj1
                     linePts = gObj2
                     vLine1 = gObj3
                 ElseIf gObj2.Type > 1 Then
                     bisectFound = CreateBisectorLine2(gObj1, gObj3, iBisect)
-                    CLine = gObj2
+                    cArc = gObj2
                     linePts = gObj1
                     vLine1 = gObj3
                 ElseIf gObj3.Type > 1 Then
                     bisectFound = CreateBisectorLine2(gObj1, gObj2, iBisect)
-                    CLine = gObj3
+                    cArc = gObj3
                     linePts = gObj1
                     vLine1 = gObj2
                 End If
                 ' ALine1 is moved to the side of the arc's circle away from linePts and made
                 ' parallel to linePts; ALine2 does the same for vLine1.
-                ALine1.StartPt = PointPerp(linePts, CLine.Center)
-                ALine1.EndPt = CLine.Center
-                iInt = GetLAIntersect(ALine1, CLine, iPt, iPt2)
+                ALine1.StartPt = PointPerp(linePts, cArc.Center)
+                ALine1.EndPt = cArc.Center
+                iInt = GetLAIntersect(ALine1, cArc, iPt, iPt2)
                 If GetDistance(ALine1.StartPt, iPt2) > GetDistance(ALine1.StartPt, iPt) Then
                     ALine1.StartPt = iPt2
                 Else
@@ -2284,9 +2284,9 @@ Module modGeometry
                 ALine1.EndPt.X = ALine1.StartPt.X + (linePts.EndPt.X - linePts.StartPt.X)
                 ALine1.EndPt.Y = ALine1.StartPt.Y + (linePts.EndPt.Y - linePts.StartPt.Y)
 
-                ALine2.StartPt = PointPerp(vLine1, CLine.Center)
-                ALine2.EndPt = CLine.Center
-                iInt = GetLAIntersect(ALine2, CLine, iPt, iPt2)
+                ALine2.StartPt = PointPerp(vLine1, cArc.Center)
+                ALine2.EndPt = cArc.Center
+                iInt = GetLAIntersect(ALine2, cArc, iPt, iPt2)
                 If GetDistance(ALine2.StartPt, iPt2) > GetDistance(ALine2.StartPt, iPt) Then
                     ALine2.StartPt = iPt2
                 Else
@@ -2298,10 +2298,10 @@ Module modGeometry
                 LineIntersect(linePts, vLine1, BL1.StartPt)
                 LineIntersect(ALine1, ALine2, BL1.EndPt)
 
-                iInt = GetLAIntersect(BL1, CLine, iPt, iPt2)
-                BL1.StartPt = CLine.Center
+                iInt = GetLAIntersect(BL1, cArc, iPt, iPt2)
+                BL1.StartPt = cArc.Center
                 BL1.EndPt = iPt
-                BL2.StartPt = CLine.Center
+                BL2.StartPt = cArc.Center
                 BL2.EndPt = iPt2
                 LineIntersect(iBisect, BL1, iPt)
                 LineIntersect(iBisect, BL2, iPt2)
@@ -2337,8 +2337,8 @@ Module modGeometry
         Dim angle1 As Double = GetAngle(pVertex, iPt1)
         Dim angle2 As Double = GetAngle(pVertex, iPt2)
         Dim iAngle As Double = (angle1 + angle2) / 2
-        bisectLine.EndPt.X = bisectLine.StartPt.X + Math.Cos(iAngle#)
-        bisectLine.EndPt.Y = bisectLine.StartPt.Y + Math.Sin(iAngle#)
+        bisectLine.EndPt.X = bisectLine.StartPt.X + Math.Cos(iAngle)
+        bisectLine.EndPt.Y = bisectLine.StartPt.Y + Math.Sin(iAngle)
         Return bisectLine
 
     End Function
@@ -2392,11 +2392,11 @@ Module modGeometry
             End If
             bLine1 = New GeometryEntity(entType.Feed, iIntercept, Nothing, Nothing)
             bLine2 = New GeometryEntity(entType.Feed, iIntercept, Nothing, Nothing)
-            Dim L1 As Double = GetAngle(iIntercept, I1)
-            Dim r2 As Double = GetAngle(iIntercept, I2)
-            Dim iAngle As Double = (L1 + r2) / 2
-            bLine1.EndPt.X = iIntercept.X + Math.Cos(iAngle#)
-            bLine1.EndPt.Y = iIntercept.Y + Math.Sin(iAngle#)
+            Dim angle1 As Double = GetAngle(iIntercept, I1)
+            Dim angle2 As Double = GetAngle(iIntercept, I2)
+            Dim iAngle As Double = (angle1 + angle2) / 2
+            bLine1.EndPt.X = iIntercept.X + Math.Cos(iAngle)
+            bLine1.EndPt.Y = iIntercept.Y + Math.Sin(iAngle)
             bLine2.EndPt.X = iIntercept.X + Math.Cos(iAngle - hPI)
             bLine2.EndPt.Y = iIntercept.Y + Math.Sin(iAngle - hPI)
             Return True
@@ -2586,7 +2586,7 @@ Module modGeometry
         Dim r1 As Double = iArc1.Radius
         Dim r2 As Double = iArc2.Radius
         Dim tot, dif As Double
-        Dim angle1, p1, cLen As Double
+        Dim chordDist, p1, cLen As Double
         Dim P2 As dPoint
 
         tot = r1 + r2
@@ -2599,17 +2599,17 @@ Module modGeometry
             Return 0
         End If
 
-        ' angle1 is not an angle. It is the distance from iArc1's center to the common chord along
+        ' chordDist is the distance from iArc1's center to the common chord along
         ' the line of centers, a = (r1² - r2² + d²) / 2d. Example: r1 = 5, r2 = 5, d = 6 gives a =
         ' 3, and p1 = 4 is the half-chord.
-        angle1 = (r1 * r1 - r2 * r2 + cDist * cDist) / (2 * cDist)
+        chordDist = (r1 * r1 - r2 * r2 + cDist * cDist) / (2 * cDist)
         ' When |a| reaches r1, as at external tangency, p1 stays 0 rather than taking Sqrt of a
         ' negative.
-        If Math.Abs(r1) > Math.Abs(angle1) Then
-            p1 = Math.Sqrt(r1 * r1 - angle1 * angle1)
+        If Math.Abs(r1) > Math.Abs(chordDist) Then
+            p1 = Math.Sqrt(r1 * r1 - chordDist * chordDist)
         End If
-        P2.X = iArc1.Center.X + (angle1 / cDist * (iArc2.Center.X - iArc1.Center.X))
-        P2.Y = iArc1.Center.Y + (angle1 / cDist * (iArc2.Center.Y - iArc1.Center.Y))
+        P2.X = iArc1.Center.X + (chordDist / cDist * (iArc2.Center.X - iArc1.Center.X))
+        P2.Y = iArc1.Center.Y + (chordDist / cDist * (iArc2.Center.Y - iArc1.Center.Y))
         If Math.Abs(cDist - (r1 + r2)) < 0.0001 Then
             I1 = P2
             Return 2
@@ -3174,7 +3174,7 @@ Module modGeometry
         Dim gObj3, gObj4 As GeometryEntity
         Dim op1, op2 As dPoint
         Dim rInt As Integer
-        Dim Valid1, Valid2 As Boolean
+        Dim op1OnBoth, op2OnBoth As Boolean
         Dim Ang1, Ang2, pAngle As Double
         Dim flipped As Boolean
 
@@ -3207,17 +3207,17 @@ Module modGeometry
             ' False.
             If rInt <> 1 Then Return False
             If gObj2.Type < 2 Then
-                Valid1 = PointOnLine(lObj1, op1, 0.0002) And PointOnArc(gObj3, op1, 0.0002)
-                Valid2 = PointOnLine(lObj1, op2, 0.0002) And PointOnArc(gObj3, op2, 0.0002)
-                If Valid1 = False And Valid2 = False Then
+                op1OnBoth = PointOnLine(lObj1, op1, 0.0002) And PointOnArc(gObj3, op1, 0.0002)
+                op2OnBoth = PointOnLine(lObj1, op2, 0.0002) And PointOnArc(gObj3, op2, 0.0002)
+                If op1OnBoth = False And op2OnBoth = False Then
                     Return False
-                ElseIf Valid1 = True And Valid2 = False Then
+                ElseIf op1OnBoth = True And op2OnBoth = False Then
                     If GetDistance(lObj1.StartPt, pPt2) < GetDistance(lObj1.StartPt, op1) Then
                         gObj2.StartPt = op1
                     Else
                         gObj2.EndPt = op1
                     End If
-                ElseIf Valid1 = False And Valid2 = True Then
+                ElseIf op1OnBoth = False And op2OnBoth = True Then
                     If GetDistance(lObj1.EndPt, pPt2) < GetDistance(lObj1.EndPt, op2) Then
                         gObj2.EndPt = op2
                     Else
@@ -3255,11 +3255,11 @@ Module modGeometry
                     End If
                 End If
             Else
-                Valid1 = PointOnArc(gObj3, op1, 0.0002) And PointOnLine(lObj1, op1, 0.0002)
-                Valid2 = PointOnArc(gObj3, op2, 0.0002) And PointOnLine(lObj1, op2, 0.0002)
-                If Valid1 = False And Valid2 = False Then
+                op1OnBoth = PointOnArc(gObj3, op1, 0.0002) And PointOnLine(lObj1, op1, 0.0002)
+                op2OnBoth = PointOnArc(gObj3, op2, 0.0002) And PointOnLine(lObj1, op2, 0.0002)
+                If op1OnBoth = False And op2OnBoth = False Then
                     Return False
-                ElseIf Valid1 = True And Valid2 = False Then
+                ElseIf op1OnBoth = True And op2OnBoth = False Then
                     If GetDistance(gObj3.StartPt, gObj3.EndPt) = 0 Then Return False
                     If gObj3.Type = entType.CWArc Then
                         If GetSweepAngle2(gObj3, pPt2) < GetSweepAngle2(gObj3, op1) Then
@@ -3274,7 +3274,7 @@ Module modGeometry
                             gObj2.StartPt = op1
                         End If
                     End If
-                ElseIf Valid1 = False And Valid2 = True Then
+                ElseIf op1OnBoth = False And op2OnBoth = True Then
                     If GetDistance(gObj3.StartPt, gObj3.EndPt) = 0 Then Return False
                     If gObj3.Type = entType.CWArc Then
                         If GetSweepAngle2(gObj3, pPt2) < GetSweepAngle2(gObj3, op2) Then
@@ -3368,11 +3368,11 @@ Module modGeometry
             gObj4 = gObj2
             rInt = GetAAIntersect(gObj3, gObj4, op1, op2)
             If rInt <> 1 Then Return False
-            Valid1 = PointOnArc(gObj3, op1, 0.0002) And PointOnArc(gObj4, op1, 0.0002)
-            Valid2 = PointOnArc(gObj3, op2, 0.0002) And PointOnArc(gObj4, op2, 0.0002)
-            If Valid1 = False And Valid2 = False Then
+            op1OnBoth = PointOnArc(gObj3, op1, 0.0002) And PointOnArc(gObj4, op1, 0.0002)
+            op2OnBoth = PointOnArc(gObj3, op2, 0.0002) And PointOnArc(gObj4, op2, 0.0002)
+            If op1OnBoth = False And op2OnBoth = False Then
                 Return False
-            ElseIf Valid1 = True And Valid2 = False Then
+            ElseIf op1OnBoth = True And op2OnBoth = False Then
                 If GetDistance(gObj4.StartPt, gObj4.EndPt) = 0 Then Return False
                 If gObj4.Type = entType.CWArc Then
                     If GetSweepAngle2(gObj4, pPt2) < GetSweepAngle2(gObj4, op1) Then
@@ -3387,7 +3387,7 @@ Module modGeometry
                         gObj2.StartPt = op1
                     End If
                 End If
-            ElseIf Valid1 = False And Valid2 = True Then
+            ElseIf op1OnBoth = False And op2OnBoth = True Then
                 If GetDistance(gObj4.StartPt, gObj4.EndPt) = 0 Then Return False
                 If gObj4.Type = entType.CWArc Then
                     If GetSweepAngle2(gObj4, pPt2) < GetSweepAngle2(gObj4, op2) Then
@@ -3523,7 +3523,7 @@ Module modGeometry
                         lastSel = i
                     End If
                 Case entType.CWArc, entType.CCWArc
-                    FindPickArc(gFile(i), i, bFlip, selState, lastSel)
+                    WindowSelectArc(gFile(i), i, bFlip, selState, lastSel)
             End Select
         Next i
         Return lastSel
@@ -3536,7 +3536,7 @@ Module modGeometry
     ''' mode the first chord that touches selects the arc. The walk is split at angle 0 / 2*PI so
     ''' the angles stay in GetAngle's range.
     ''' </summary>
-    Private Sub FindPickArc(ByRef gObj As GeometryEntity, ByVal eCount As Integer, ByVal selCrossing As Boolean, ByVal selState As Boolean, ByRef LastSel As Integer)
+    Private Sub WindowSelectArc(ByRef gObj As GeometryEntity, ByVal gIndex As Integer, ByVal selCrossing As Boolean, ByVal selState As Boolean, ByRef LastSel As Integer)
 
         Dim sAngle As Double = GetAngle(gObj.Center, gObj.StartPt)
         Dim eAngle As Double = GetAngle(gObj.Center, gObj.EndPt)
@@ -3544,7 +3544,7 @@ Module modGeometry
         Dim StepAngle As Double
         Dim rInt As Integer
         Dim rObj As GeometryEntity
-        Dim arcLine As dPoint
+        Dim arcPt As dPoint
         Dim iPt1, iPt2 As dPoint
         Dim pRadius As Double = GetDistance(gObj.Center, gObj.StartPt)
         ' A zero radius would divide by zero below. 0.0021 keeps the ratio (0.0021 - 0.002) /
@@ -3560,14 +3560,14 @@ Module modGeometry
         If gObj.Type = entType.CWArc Then
             If sAngle <= eAngle Then
                 Do While dAngle >= 0
-                    arcLine.X = gObj.Center.X + Math.Cos(dAngle) * pRadius
-                    arcLine.Y = gObj.Center.Y + Math.Sin(dAngle) * pRadius
-                    rObj.EndPt = arcLine
+                    arcPt.X = gObj.Center.X + Math.Cos(dAngle) * pRadius
+                    arcPt.Y = gObj.Center.Y + Math.Sin(dAngle) * pRadius
+                    rObj.EndPt = arcPt
                     rInt = GetLBIntersect(rObj, iPt1, iPt2)
                     If selCrossing = False And rInt <> 3 Then Exit Sub
                     If selCrossing = True And rInt > 0 Then
                         gObj.Selected = selState
-                        LastSel = eCount
+                        LastSel = gIndex
                         Exit Sub
                     End If
                     rObj.StartPt = rObj.EndPt
@@ -3576,14 +3576,14 @@ Module modGeometry
                 dAngle = TwoPI
             End If
             Do While dAngle >= eAngle
-                arcLine.X = gObj.Center.X + Math.Cos(dAngle) * pRadius
-                arcLine.Y = gObj.Center.Y + Math.Sin(dAngle) * pRadius
-                rObj.EndPt = arcLine
+                arcPt.X = gObj.Center.X + Math.Cos(dAngle) * pRadius
+                arcPt.Y = gObj.Center.Y + Math.Sin(dAngle) * pRadius
+                rObj.EndPt = arcPt
                 rInt = GetLBIntersect(rObj, iPt1, iPt2)
                 If selCrossing = False And rInt <> 3 Then Exit Sub
                 If selCrossing = True And rInt > 0 Then
                     gObj.Selected = selState
-                    LastSel = eCount
+                    LastSel = gIndex
                     Exit Sub
                 End If
                 rObj.StartPt = rObj.EndPt
@@ -3592,14 +3592,14 @@ Module modGeometry
         Else
             If sAngle >= eAngle Then
                 Do While dAngle <= TwoPI
-                    arcLine.X = gObj.Center.X + Math.Cos(dAngle) * pRadius
-                    arcLine.Y = gObj.Center.Y + Math.Sin(dAngle) * pRadius
-                    rObj.EndPt = arcLine
+                    arcPt.X = gObj.Center.X + Math.Cos(dAngle) * pRadius
+                    arcPt.Y = gObj.Center.Y + Math.Sin(dAngle) * pRadius
+                    rObj.EndPt = arcPt
                     rInt = GetLBIntersect(rObj, iPt1, iPt2)
                     If selCrossing = False And rInt <> 3 Then Exit Sub
                     If selCrossing = True And rInt > 0 Then
                         gObj.Selected = selState
-                        LastSel = eCount
+                        LastSel = gIndex
                         Exit Sub
                     End If
                     rObj.StartPt = rObj.EndPt
@@ -3608,14 +3608,14 @@ Module modGeometry
                 dAngle = 0
             End If
             Do While dAngle <= eAngle
-                arcLine.X = gObj.Center.X + Math.Cos(dAngle) * pRadius
-                arcLine.Y = gObj.Center.Y + Math.Sin(dAngle) * pRadius
-                rObj.EndPt = arcLine
+                arcPt.X = gObj.Center.X + Math.Cos(dAngle) * pRadius
+                arcPt.Y = gObj.Center.Y + Math.Sin(dAngle) * pRadius
+                rObj.EndPt = arcPt
                 rInt = GetLBIntersect(rObj, iPt1, iPt2)
                 If selCrossing = False And rInt <> 3 Then Exit Sub
                 If selCrossing = True And rInt > 0 Then
                     gObj.Selected = selState
-                    LastSel = eCount
+                    LastSel = gIndex
                     Exit Sub
                 End If
                 rObj.StartPt = rObj.EndPt
@@ -3627,12 +3627,12 @@ Module modGeometry
         If selCrossing = True Then
             If rInt > 0 Then
                 gObj.Selected = selState
-                LastSel = eCount
+                LastSel = gIndex
             End If
         Else
             If rInt = 3 Then
                 gObj.Selected = selState
-                LastSel = eCount
+                LastSel = gIndex
             End If
         End If
 
