@@ -204,7 +204,7 @@ ErrorHandler:
             ' Query how to save unsaved changes
             MsgM = "The project has changed!" & vbCrLf
             MsgM = MsgM & "Do you want to save the project?"
-            MsgR = MsgBox(MsgM, MsgBoxStyle.OkCancel + MsgBoxStyle.AbortRetryIgnore + MsgBoxStyle.Exclamation + MsgBoxStyle.MsgBoxSetForeground, "StickFont")
+            MsgR = MsgBox(MsgM, MsgBoxStyle.YesNoCancel + MsgBoxStyle.Exclamation + MsgBoxStyle.MsgBoxSetForeground, "StickFont")
             If MsgR = vbYes Then
                 SaveProject()
             End If

@@ -46,12 +46,12 @@ Partial Public Class frmMain
             Else
                 MsgM = "Error writing file!"
                 MsgR = MsgBox(MsgM, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "StickFont")
-                MsgR = 2
+                MsgR = vbCancel
             End If
         End If
         Return
 ErrHandler:
-        MsgR = 2
+        MsgR = vbCancel
     End Sub
 
     Private Sub SaveShortcutsAs()
@@ -69,7 +69,7 @@ ErrHandler:
         End If
         Exit Sub
 ErrHandler:
-        MsgR = 2
+        MsgR = vbCancel
     End Sub
 
     Private Sub OpenShortcuts()
