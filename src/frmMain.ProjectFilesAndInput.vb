@@ -288,16 +288,16 @@ ErrHandler:
         AddToErrorLog(eStr)
     End Sub
 
-    Public Function LoadDXFFile(ByVal ast As String, Optional bInsert As Boolean = False) As Boolean
+    Public Function LoadDXFFile(ByVal fPath As String, Optional bInsert As Boolean = False) As Boolean
         Dim eStr As String
         On Error GoTo ErrHandler
-        If System.IO.File.Exists(ast) = False Then
+        If System.IO.File.Exists(fPath) = False Then
             Return False
         End If
         ' The binary check runs before ClearDrawing, so a rejected file leaves the current drawing
         ' intact.
-        If TestForBinaryDXF(ast) Then
-            MsgM = "The file """ & ast & """" & vbCrLf
+        If TestForBinaryDXF(fPath) Then
+            MsgM = "The file """ & fPath & """" & vbCrLf
             MsgM = MsgM & "is a binary DXF file and cannot be loaded by StickFont"
             MsgR = MsgBox(MsgM, MsgBoxStyle.Exclamation, "StickFont")
             Return False
@@ -307,14 +307,14 @@ ErrHandler:
             stMessage.Text = ""
         End If
         If CancelOperation = True Then Return False
-        LoadDXFLayer(ast, "", Not bInsert, True)
+        LoadDXFLayer(fPath, "", Not bInsert, True)
         ' A cancel after either pass clears the whole drawing, even when inserting.
         If CancelOperation = True Then
             ClearDrawing(VP, Pic1)
             stMessage.Text = ""
             Return False
         End If
-        LoadDXFLayer(ast, "", False, False)
+        LoadDXFLayer(fPath, "", False, False)
         ReDim DXFBlocks(0)
         ReDim DXFBlocks(0).BFile(0)
         If CancelOperation = True Then
@@ -545,12 +545,12 @@ ErrHandler:
         Dim bL As Boolean
         Dim bM As Boolean
         Dim bR As Boolean
-        Dim b1 As Boolean
-        Dim b2 As Boolean
-        Dim b3 As Boolean
+        Dim bShift As Boolean
+        Dim bCtrl As Boolean
+        Dim bAlt As Boolean
         Dim kStates As Integer
         bStates = ButtonStates(e, bL, bM, bR)
-        kStates = KeyStates(b1, b2, b3)
+        kStates = KeyStates(bShift, bCtrl, bAlt)
         ' Focus is taken so the key handlers of Pic1 receive keystrokes.
         Pic1.Focus()
         GetDrawingPos(e.X, e.Y, x, y)
@@ -582,14 +582,14 @@ ErrHandler:
             stMessage.Text = "Drag the mouse to pan"
             sBar.Refresh()
         ElseIf (bL = True) And (kStates = 0) Then
-            Dim vertlist As dPoint, indx As Integer
-            vertlist = ToPoint(x, y)
-            indx = FindPickObject(vertlist)
+            Dim PickPt As dPoint, indx As Integer
+            PickPt = ToPoint(x, y)
+            indx = FindPickObject(PickPt)
             ' Pressing on an unselected object starts no drag; selection is toggled on MouseUp.
             If indx > 0 Then
                 If TObjects(indx).Selected = True Then
                     Dragging = True
-                    DragStart = vertlist
+                    DragStart = PickPt
                     DragShift.X = 0
                     DragShift.Y = 0
                     DragObject = indx
@@ -611,15 +611,15 @@ ErrHandler:
         Dim bL As Boolean
         Dim bM As Boolean
         Dim bR As Boolean
-        Dim b1 As Boolean
-        Dim b2 As Boolean
-        Dim b3 As Boolean
+        Dim bShift As Boolean
+        Dim bCtrl As Boolean
+        Dim bAlt As Boolean
         Dim s1 As String
         Dim s2 As String
         Dim bStates As Integer
         Dim kStates As Integer
         bStates = ButtonStates(e, bL, bM, bR)
-        kStates = KeyStates(b1, b2, b3)
+        kStates = KeyStates(bShift, bCtrl, bAlt)
 
         ' Show coordinates
         If (LastMX = e.X) And (LastMY = e.Y) Then Exit Sub ' Status bar causes repaint of PBox1 so...    
@@ -654,9 +654,9 @@ ErrHandler:
         Dim bL As Boolean
         Dim bM As Boolean
         Dim bR As Boolean
-        Dim b1 As Boolean
-        Dim b2 As Boolean
-        Dim b3 As Boolean
+        Dim bShift As Boolean
+        Dim bCtrl As Boolean
+        Dim bAlt As Boolean
         Dim bStates As Integer
         Dim kStates As Integer
         Dim indx As Integer
@@ -665,7 +665,7 @@ ErrHandler:
         Dim newy As Double
 
         bStates = ButtonStates(e, bL, bM, bR)
-        kStates = KeyStates(b1, b2, b3)
+        kStates = KeyStates(bShift, bCtrl, bAlt)
 
 
         GetDrawingPos(e.X, e.Y, x, y)
