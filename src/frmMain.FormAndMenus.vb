@@ -381,8 +381,8 @@ ErrorHandler:
         Dim ObjCtr As Long
         Dim NewCtr As Long
         Dim UB As Long
-        Dim Counter As Long
-        Dim Counter2 As Long
+        Dim NewUB As Long
+        Dim DelCount As Long
 
         ' Eliminate all selected objects
         NewCtr = 1
@@ -411,15 +411,15 @@ ErrorHandler:
             SetEditFlag(True)
         End If
 
-        Counter = UBound(TObjects)
+        NewUB = UBound(TObjects)
         ' The deleted count is the drop in upper bound. For example, 5 objects with 2 selected go
         ' from a bound of 5 to 3, giving "Deleted 2 text objects".
-        Counter2 = UB - Counter
+        DelCount = UB - NewUB
 
-        If (Counter2) = 1 Then
+        If (DelCount) = 1 Then
             MsgM = "Deleted 1 text object"
         Else
-            MsgM = "Deleted " & (Counter2) & " text objects"
+            MsgM = "Deleted " & (DelCount) & " text objects"
         End If
         stMessage.Text = MsgM
         sBar.Refresh()
