@@ -6,7 +6,7 @@ Partial Public Class frmMain
     '--------------------------------------------------------------------------
     '   This handles all buttons and menu items in the View Menu
 
-    Private Sub ViewMenu_Click(bSender As Object, e As System.EventArgs) _
+    Private Sub ViewMenu_Click(sender As Object, e As System.EventArgs) _
         Handles mnuViewZoomWindow.Click, _
                 mnuViewZoomExtents.Click, _
                 mnuViewZoomSelected.Click, _
@@ -16,7 +16,7 @@ Partial Public Class frmMain
 
         ' Dispatch goes by the control's Name string with no Case Else. Renaming a menu item in
         ' the designer silently disables its action.
-        Select Case bSender.Name
+        Select Case sender.Name
 
             Case Is = "mnuViewZoomWindow"
                 MnuZoomWindow()
@@ -48,7 +48,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub MnuViewToolbar_Click(bSender As Object, e As EventArgs) _
+    Private Sub MnuViewToolbar_Click(sender As Object, e As EventArgs) _
         Handles tbViewZoomWindow.Click, _
                 tbViewZoomExtents.Click, _
                 tbViewZoomSelected.Click, _
@@ -57,7 +57,7 @@ Partial Public Class frmMain
                 tbViewPan.Click
 
         ' This mirrors ViewMenu_Click for the toolbar. The two lists must be kept in step.
-        Select Case bSender.Name
+        Select Case sender.Name
 
             Case Is = "tbViewZoomWindow"
                 MnuZoomWindow()
@@ -79,7 +79,7 @@ Partial Public Class frmMain
     '   This handles all buttons and menu items in the Help Menu
 
     '   Process the Help Menu clicks...
-    Private Sub HelpMenu_Click(bSender As Object, e As System.EventArgs) _
+    Private Sub HelpMenu_Click(sender As Object, e As System.EventArgs) _
         Handles mnuHelpStickFontHelp.Click, _
                 mnuHelpReleaseNotes.Click, _
                 mnuHelpAboutStickFont.Click, _
@@ -88,7 +88,7 @@ Partial Public Class frmMain
                     mnuHelpCheckInLicense.Click, _
                     mnuHelpLicenseManagerSettings.Click
 
-        Select Case bSender.Name
+        Select Case sender.Name
             Case Is = "mnuHelpStickFontHelp"
                 MnuHelpShowHelp()
             Case Is = "mnuHelpReleaseNotes"
