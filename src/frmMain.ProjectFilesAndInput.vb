@@ -622,7 +622,7 @@ ErrHandler:
         kStates = KeyStates(bShift, bCtrl, bAlt)
 
         ' Show coordinates
-        If (LastMX = e.X) And (LastMY = e.Y) Then Exit Sub ' Status bar causes repaint of PBox1 so...    
+        If (LastMX = e.X) And (LastMY = e.Y) Then Exit Sub ' Status bar causes repaint of Pic1 so...    
         GetDrawingPos(e.X, e.Y, x, y)
         MouseCurrentX = x
         MouseCurrentY = y
