@@ -65,66 +65,66 @@ Module modEvalExpression
     ''' </summary>
     Public Function DoCalc(ByVal ExpCalc As String, ByRef strResult As String) As Integer
         Dim ExpFlag As Boolean, dblResult As Double
-        Dim Lvl3 As Integer
-        Dim Lp2 As Integer, Lp1 As Integer, LppX As String, Lvl7 As String, A9 As String
+        Dim VarNum As Integer
+        Dim Lp As Integer, ExpStart As Integer, NewValue As String, ExpText As String, FC As String
         Dim CmdNum As Integer
         On Error GoTo TheError
         Dim LastResult As String = ""
-        Lp2 = 1 : Lp1 = 1 : Lvl7 = UCase(ExpCalc)
-        If Len(Lvl7) = 0 Then strResult = "" : Return 0
+        Lp = 1 : ExpStart = 1 : ExpText = UCase(ExpCalc)
+        If Len(ExpText) = 0 Then strResult = "" : Return 0
 MoreExps:
-        Lp1 = Lp2
-        If Lp2 <= Len(Lvl7) Then
-            CmdNum = ParseExp(Lvl7, Lp2)
+        ExpStart = Lp
+        If Lp <= Len(ExpText) Then
+            CmdNum = ParseExp(ExpText, Lp)
             If CmdNum = 0 Then dblResult = Evaluate(ExpFlag, CmdNum)
         Else
             strResult = LastResult : Return 0
         End If
         If CmdNum > 0 Then strResult = GetMsgString(CmdNum) : Return CmdNum
-        If Lp2 = Lp1 Then strResult = "Invalid character in expression" : Return 10
+        If Lp = ExpStart Then strResult = "Invalid character in expression" : Return 10
         If ExpFlag Then LastResult = "<empty>" Else LastResult = RegionalFormat(dblResult, lvf)
-        If Lp2 > Len(Lvl7) OrElse Mid(Lvl7, Lp2, 1) <> "=" Then GoTo MoreExps
+        If Lp > Len(ExpText) OrElse Mid(ExpText, Lp, 1) <> "=" Then GoTo MoreExps
         ' An "=" makes the expression just read an assignment target. Parsing restarts there and
         ' the text after "#" is evaluated as the variable number, so ##1=5 writes the variable
         ' whose number is held in #1.
-        Lp2 = Lp1
-        If Mid(Lvl7, Lp2, 1) <> "#" Then strResult = "Expected variable number" : Return 12
-        Lp2 += 1
-        A9 = Mid(Lvl7, Lp2, 1)
-        If InStr(1, "0123456789[#", A9) = 0 Then strResult = "Invalid variable number" : Return 4
+        Lp = ExpStart
+        If Mid(ExpText, Lp, 1) <> "#" Then strResult = "Expected variable number" : Return 12
+        Lp += 1
+        FC = Mid(ExpText, Lp, 1)
+        If InStr(1, "0123456789[#", FC) = 0 Then strResult = "Invalid variable number" : Return 4
         ' Storing the Double in an Integer rounds halves to even: #[2.5]=1 writes #2.
-        CmdNum = ParseExp(Lvl7, Lp2) : If CmdNum = 0 Then Lvl3 = Evaluate(ExpFlag, CmdNum) Else strResult = GetMsgString(CmdNum) : Return CmdNum
+        CmdNum = ParseExp(ExpText, Lp) : If CmdNum = 0 Then VarNum = Evaluate(ExpFlag, CmdNum) Else strResult = GetMsgString(CmdNum) : Return CmdNum
         If ExpFlag Then strResult = "Cannot assign variable #0" : Return 11
-        If Lp2 >= Len(Lvl7) Then strResult = "Expected new variable value" : Return 13
-        Lp2 += 1
-        CmdNum = ParseExp(Lvl7, Lp2)
+        If Lp >= Len(ExpText) Then strResult = "Expected new variable value" : Return 13
+        Lp += 1
+        CmdNum = ParseExp(ExpText, Lp)
         If CmdNum = 0 Then
-            LppX = RegionalFormat(Evaluate(ExpFlag, CmdNum), lvf)
+            NewValue = RegionalFormat(Evaluate(ExpFlag, CmdNum), lvf)
             If CmdNum > 0 Then strResult = GetMsgString(CmdNum) : Return CmdNum
         Else
             strResult = GetMsgString(CmdNum) : Return CmdNum
         End If
         ' A vacant value stores an empty string, so #1=#0 clears #1.
-        If ExpFlag Then LppX = ""
+        If ExpFlag Then NewValue = ""
         ' 1-99 are local to the fixture or current subprogram level, 100-999 common, 1000-5399
         ' system and 5400-99999 extended. Anything else fails.
-        If Lvl3 > 0 And Lvl3 < 100 Then
+        If VarNum > 0 And VarNum < 100 Then
             If FixActive Then
-                Fixp.LocVar(Lvl3) = LppX
+                Fixp.LocVar(VarNum) = NewValue
             Else
-                Subs(pLvl).LocVar(Lvl3) = LppX
+                Subs(pLvl).LocVar(VarNum) = NewValue
             End If
-        ElseIf Lvl3 > 99 And Lvl3 < 1000 Then
-            ComVar(Lvl3) = LppX
-        ElseIf Lvl3 >= 1000 And Lvl3 < 5400 Then
-            SysVar(Lvl3) = LppX
-        ElseIf Lvl3 >= 5400 And Lvl3 <= MAXVarNum Then
-            SetExtendedSysVar(Lvl3, LppX)
+        ElseIf VarNum > 99 And VarNum < 1000 Then
+            ComVar(VarNum) = NewValue
+        ElseIf VarNum >= 1000 And VarNum < 5400 Then
+            SysVar(VarNum) = NewValue
+        ElseIf VarNum >= 5400 And VarNum <= MAXVarNum Then
+            SetExtendedSysVar(VarNum, NewValue)
         Else
             strResult = "Invalid variable number" : Return 4
         End If
-        LastResult = LppX : If ExpFlag Then LastResult = "<empty>"
-        If Lp2 <= Len(Lvl7) Then GoTo MoreExps
+        LastResult = NewValue : If ExpFlag Then LastResult = "<empty>"
+        If Lp <= Len(ExpText) Then GoTo MoreExps
         strResult = LastResult
         Return 0
 TheError:
@@ -690,16 +690,16 @@ GoHome: If IsVariable Then
     ''' "FFFFFFFF".
     ''' </summary>
     Public Function Base10To16(ByVal Base10V As Double, ByVal Rlen As Integer) As String
-        Dim Lvl1 As String, Lvl2 As Integer, Lvl3 As Integer
-        Lvl1 = ""
+        Dim HexStr As String, Digit As Integer, Pwr As Integer
+        HexStr = ""
         If Base10V >= 16 ^ Rlen Then Return "0"
         If Base10V < 0 Then Base10V += 16 ^ Rlen
-        For Lvl3 = Rlen - 1 To 0 Step -1
-            Lvl2 = CInt(Fix(Base10V / 16 ^ Lvl3))
-            Lvl1 &= Mid("0123456789ABCDEF", Lvl2 + 1, 1)
-            Base10V -= Lvl2 * 16 ^ Lvl3
+        For Pwr = Rlen - 1 To 0 Step -1
+            Digit = CInt(Fix(Base10V / 16 ^ Pwr))
+            HexStr &= Mid("0123456789ABCDEF", Digit + 1, 1)
+            Base10V -= Digit * 16 ^ Pwr
         Next
-        Return Lvl1
+        Return HexStr
     End Function
 
     ''' <summary>
@@ -707,25 +707,25 @@ GoHome: If IsVariable Then
     ''' case: "&amp;H1F" gives 31.
     ''' </summary>
     Public Function Base16To10(ByVal iVal As String) As Double
-        Dim H1 As String, Lvl2 As Integer
+        Dim HexStr As String, Digit As Integer
         Base16To10 = 0
-        H1 = Replace(iVal, "&", "").ToUpper : H1 = Replace(H1, "H", "")
-        H1 = Replace(H1, "0X", "")
-        For Lvl3 As Integer = 0 To Len(H1) - 1
-            Lvl2 = InStr(1, "0123456789ABCDEF", Mid(H1, Len(H1) - Lvl3, 1), CompareMethod.Text) - 1
-            Base16To10 += Lvl2 * 16 ^ Lvl3
+        HexStr = Replace(iVal, "&", "").ToUpper : HexStr = Replace(HexStr, "H", "")
+        HexStr = Replace(HexStr, "0X", "")
+        For Pwr As Integer = 0 To Len(HexStr) - 1
+            Digit = InStr(1, "0123456789ABCDEF", Mid(HexStr, Len(HexStr) - Pwr, 1), CompareMethod.Text) - 1
+            Base16To10 += Digit * 16 ^ Pwr
         Next
     End Function
 
     ''' <summary>
     ''' Drops every character with code 32 or below and uppercases the rest.
     ''' </summary>
-    Public Function RemoveWhiteSpace(ByVal ast As String) As String
-        Dim wh As Integer, zt As String
+    Public Function RemoveWhiteSpace(ByVal InpStr As String) As String
+        Dim n As Integer, zt As String
         RemoveWhiteSpace = ""
-        For wh = 1 To Len(ast)
-            If AscW(Mid(ast, wh, 1)) > 32 Then
-                zt = ast.Substring(wh - 1, 1)
+        For n = 1 To Len(InpStr)
+            If AscW(Mid(InpStr, n, 1)) > 32 Then
+                zt = InpStr.Substring(n - 1, 1)
                 RemoveWhiteSpace &= zt.ToUpper
             End If
         Next
@@ -765,25 +765,25 @@ GoHome: If IsVariable Then
     ''' An existing number is updated, otherwise a slot is appended.
     ''' </summary>
     Public Sub AddExtendedSysVar(ByVal vNum As Integer, ByVal vVal As String)
-        Dim Lvl1 As Integer, Lvl2 As Integer
-        Lvl1 = UBound(XSysVarNum)
-        If Lvl1 = 0 Then
+        Dim LastIdx As Integer, n As Integer
+        LastIdx = UBound(XSysVarNum)
+        If LastIdx = 0 Then
             ReDim XSysVarNum(1) : ReDim XSysVarVal(1)
             XSysVarNum(1) = vNum : XSysVarVal(1) = vVal
             Return
         Else
-            For Lvl2 = 1 To Lvl1
-                If XSysVarNum(Lvl2) = vNum Then XSysVarVal(Lvl2) = vVal : Return
+            For n = 1 To LastIdx
+                If XSysVarNum(n) = vNum Then XSysVarVal(n) = vVal : Return
             Next
-            ReDim Preserve XSysVarNum(Lvl1 + 1) : ReDim Preserve XSysVarVal(Lvl1 + 1)
-            XSysVarNum(Lvl1 + 1) = vNum : XSysVarVal(Lvl1 + 1) = vVal
+            ReDim Preserve XSysVarNum(LastIdx + 1) : ReDim Preserve XSysVarVal(LastIdx + 1)
+            XSysVarNum(LastIdx + 1) = vNum : XSysVarVal(LastIdx + 1) = vVal
         End If
     End Sub
 
     Public Function GetExtendedSysVar(ByVal vNum As Integer) As String
         If UBound(XSysVarNum) = 0 Then Return ""
-        For Lvl1 As Integer = 1 To UBound(XSysVarNum)
-            If XSysVarNum(Lvl1) = vNum Then Return (XSysVarVal(Lvl1))
+        For n As Integer = 1 To UBound(XSysVarNum)
+            If XSysVarNum(n) = vNum Then Return (XSysVarVal(n))
         Next
         Return ""
     End Function
@@ -877,14 +877,14 @@ GoHome: If IsVariable Then
     ''' </summary>
     Public Function ExtractExpressionValue(ByVal strExp As String, ByRef resLp As Integer, ByVal resNeg As Boolean) As String
         Dim Lp As Integer
-        Dim vName As String
+        Dim ValText As String
 
         Dim n As Integer
 
         '   Evaluate the expression to extract the value
         Dim strExpVar As String = strExp
         ParseExp(strExpVar, 1)
-        vName = ""
+        ValText = ""
         ExtractExpressionValue = ""
         If NumOps = 0 Then
             Return ""
@@ -902,9 +902,9 @@ GoHome: If IsVariable Then
                     For n = Lp To LastOp
                         If ExpOp(n) = 1 And Mid(strExp, ExpLp(n), 1) <> "#" Then
                             If resNeg Then
-                                vName = "-" & CStr(ExpVal(n))
+                                ValText = "-" & CStr(ExpVal(n))
                             Else
-                                vName = CStr(ExpVal(n))
+                                ValText = CStr(ExpVal(n))
                             End If
                             resLp = ExpLp(n)
                             GoTo Got_Var2
@@ -919,12 +919,12 @@ Got_Var2:
             '   Check for single variable expression
             For Lp = 0 To LastOp
                 If ExpOp(Lp) = 1 And ExpNull(Lp) = False Then
-                    vName = CStr(ExpVal(Lp))
+                    ValText = CStr(ExpVal(Lp))
                     resLp = ExpLp(Lp)
                 End If
             Next
         End If
-        Return vName
+        Return ValText
     End Function
 
     ''' <summary>
