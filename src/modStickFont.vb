@@ -116,7 +116,7 @@ Private CharNextX As Double
     Public Function StringToGeometry(ByRef tObj As TextObject) As GeometryEntity()
 
         Dim mChar As String, ePoint As dPoint, eFile(0) As GeometryEntity, nFile(0) As GeometryEntity, gExt As modGeometry.dExtents
-        Dim mNdx As Integer, mCharAngle As Double, offSet As Double, mArad As Double, mExt As Double, txtScale As Double
+        Dim mNdx As Integer, mCharAngle As Double, offSet As Double, mArad As Double, mGlyphAngle As Double, txtScale As Double
         Dim vPt As dPoint, lineLen As Double, mVector As dVector, lineAng As Double, arcAng As Double, TempFile() As GeometryEntity
 
         On Error GoTo bye
@@ -198,15 +198,15 @@ Private CharNextX As Double
                 For mNdx = 1 To Len(tObj.Text)
                     Application.DoEvents()
                     If CancelOperation = True Then Exit For
-                    mExt = mCharAngle - 90
+                    mGlyphAngle = mCharAngle - 90
                     eFile = CharToGeometry(Mid(tObj.Text, mNdx, 1), tObj.Height)
                     ePoint.X = (Math.Cos((mCharAngle) * RadCnvt) * mArad)
                     ePoint.Y = (Math.Sin((mCharAngle) * RadCnvt) * mArad)
                     ' Stepping back half the width along the tangent centres the glyph on the ray
                     ' at mCharAngle.
-                    ePoint.X -= (Math.Cos((mExt) * RadCnvt) * (charWidth / 2))
-                    ePoint.Y -= (Math.Sin((mExt) * RadCnvt) * (charWidth / 2))
-                    TranslateChar(eFile, ePoint, mExt)
+                    ePoint.X -= (Math.Cos((mGlyphAngle) * RadCnvt) * (charWidth / 2))
+                    ePoint.Y -= (Math.Sin((mGlyphAngle) * RadCnvt) * (charWidth / 2))
+                    TranslateChar(eFile, ePoint, mGlyphAngle)
                     CopyGeometry(eFile, nFile)
                     ' The next angle starts from this glyph's left end, less the angle for the
                     ' advance charWidth × offSet. That angle comes from a triangle with two sides
@@ -264,15 +264,15 @@ Private CharNextX As Double
                 For mNdx = 1 To Len(tObj.Text)
                     Application.DoEvents()
                     If CancelOperation = True Then Exit For
-                    mExt = mCharAngle + 90
+                    mGlyphAngle = mCharAngle + 90
                     ' Only the first character is loaded here. Later ones come from the look-ahead
                     ' load at the end of each pass, which also sets charWidth.
                     If mNdx = 1 Then eFile = CharToGeometry(Mid(tObj.Text, mNdx, 1), tObj.Height)
                     mVector.Pt.X = (Math.Cos((mCharAngle) * RadCnvt) * mArad)
                     mVector.Pt.Y = (Math.Sin((mCharAngle) * RadCnvt) * mArad)
-                    ePoint.X = mVector.Pt.X + (Math.Cos((mExt - 180) * RadCnvt) * (charWidth / 2))
-                    ePoint.Y = mVector.Pt.Y + (Math.Sin((mExt - 180) * RadCnvt) * (charWidth / 2))
-                    TranslateChar(eFile, ePoint, mExt)
+                    ePoint.X = mVector.Pt.X + (Math.Cos((mGlyphAngle - 180) * RadCnvt) * (charWidth / 2))
+                    ePoint.Y = mVector.Pt.Y + (Math.Sin((mGlyphAngle - 180) * RadCnvt) * (charWidth / 2))
+                    TranslateChar(eFile, ePoint, mGlyphAngle)
                     CopyGeometry(eFile, nFile)
                     mCharAngle = (GetAngle(ePoint.X, ePoint.Y) / RadCnvt)
                     mCharAngle += (GetInsideAngle(mArad, mArad, (charWidth * offSet)) / RadCnvt)
@@ -607,16 +607,16 @@ bye:
     ''' missing from the file keep what an earlier load left.
     ''' </summary>
     Public Sub LoadCharacters(strFontPath As String)
-        Dim eNdx As Integer, fcLine As String, sChar As String, FN As String = "", lPath As String = ""
+        Dim eNdx As Integer, fcLine As String, sFile As String, FN As String = "", lPath As String = ""
         On Error GoTo bye
         CheckFontFolders()
         If Not System.IO.File.Exists(strFontPath) Then
             FN = GetFName(strFontPath).ToLower
             FN = Replace(FN, ".chr", "")
             For Each sFolder As String In CurCFG.FontFolders
-                sChar = sFolder & IO.Path.DirectorySeparatorChar & FN & ".chr"
-                If Not System.IO.File.Exists(sChar) Then Continue For
-                lPath = sChar
+                sFile = sFolder & IO.Path.DirectorySeparatorChar & FN & ".chr"
+                If Not System.IO.File.Exists(sFile) Then Continue For
+                lPath = sFile
                 Exit For
             Next
             If lPath = "" Then lPath = IO.Path.Combine(AppPath, "Fonts", "default.chr")
