@@ -81,21 +81,21 @@ MoreExps:
             strResult = LastResult : Return 0
         End If
         If CmdNum > 0 Then strResult = GetMsgString(CmdNum) : Return CmdNum
-        If Lp = ExpStart Then strResult = "Invalid character in expression" : Return 10
+        If Lp = ExpStart Then strResult = "Invalid character in expression" : Return ExpErr.Invalid_Character_in_Expression
         If ExpFlag Then LastResult = "<empty>" Else LastResult = RegionalFormat(dblResult, lvf)
         If Lp > Len(ExpText) OrElse Mid(ExpText, Lp, 1) <> "=" Then GoTo MoreExps
         ' An "=" makes the expression just read an assignment target. Parsing restarts there and
         ' the text after "#" is evaluated as the variable number, so ##1=5 writes the variable
         ' whose number is held in #1.
         Lp = ExpStart
-        If Mid(ExpText, Lp, 1) <> "#" Then strResult = "Expected variable number" : Return 12
+        If Mid(ExpText, Lp, 1) <> "#" Then strResult = "Expected variable number" : Return ExpErr.Expected_Variable_Number
         Lp += 1
         FC = Mid(ExpText, Lp, 1)
-        If InStr(1, "0123456789[#", FC) = 0 Then strResult = "Invalid variable number" : Return 4
+        If InStr(1, "0123456789[#", FC) = 0 Then strResult = "Invalid variable number" : Return ExpErr.Invalid_Variable_Number
         ' Storing the Double in an Integer rounds halves to even: #[2.5]=1 writes #2.
         CmdNum = ParseExp(ExpText, Lp) : If CmdNum = 0 Then VarNum = Evaluate(ExpFlag, CmdNum) Else strResult = GetMsgString(CmdNum) : Return CmdNum
-        If ExpFlag Then strResult = "Cannot assign variable #0" : Return 11
-        If Lp >= Len(ExpText) Then strResult = "Expected new variable value" : Return 13
+        If ExpFlag Then strResult = "Cannot assign variable #0" : Return ExpErr.Cannot_Assign_Variable_0
+        If Lp >= Len(ExpText) Then strResult = "Expected new variable value" : Return ExpErr.Expected_Expression
         Lp += 1
         CmdNum = ParseExp(ExpText, Lp)
         If CmdNum = 0 Then
@@ -121,7 +121,7 @@ MoreExps:
         ElseIf VarNum >= 5400 And VarNum <= MAXVarNum Then
             SetExtendedSysVar(VarNum, NewValue)
         Else
-            strResult = "Invalid variable number" : Return 4
+            strResult = "Invalid variable number" : Return ExpErr.Invalid_Variable_Number
         End If
         LastResult = NewValue : If ExpFlag Then LastResult = "<empty>"
         If Lp <= Len(ExpText) Then GoTo MoreExps
@@ -164,7 +164,7 @@ Alpha_Exp: ExpLp(OpCode) = Lp
                 ExpOp(OpCode) = 2 : ExpVal(OpCode) = 0 : Lp += 1 : OpenParenCount += 1 : GoTo Alpha_Exp_
             Case "]" : ExpOp(OpCode) = 3 : ExpVal(OpCode) = 0 : Lp += 1 : ClosedParenCount += 1
                 ' A surplus "]" fails at once; an unclosed "[" is caught at Done.
-                If ClosedParenCount > OpenParenCount Then ErrCode = 2 : GoTo ParseExit Else GoTo Alpha_Exp_
+                If ClosedParenCount > OpenParenCount Then ErrCode = ExpErr.Grouping_Mismatch : GoTo ParseExit Else GoTo Alpha_Exp_
             ' A leading sign gets a zero operand, so -5 becomes 0 - 5. Both slots get the same
             ' ExpLp, which ExtractExpressionValue uses to detect negation.
             Case "+" : OpCode1 = 41 : If OpCode = 0 Then ExpOp(OpCode) = 1 : ExpVal(OpCode) = 0 : ExpLp(OpCode) = Lp : OpCode += 1 : GoTo DoneOperator
@@ -235,7 +235,7 @@ Alpha_Exp: ExpLp(OpCode) = Lp
                         Lp += FC2.Length
                         GoTo Alpha_Exp_
                     End If
-                    ErrCode = 1 : GoTo ParseExit
+                    ErrCode = ExpErr.Expression_Sytax_Error : GoTo ParseExit
                 Else
                     If FC = "#" Then
                         ' A "#" right after a value or "]" starts the next expression, which lets
@@ -259,7 +259,7 @@ Alpha_Exp: ExpLp(OpCode) = Lp
                         ' consumed, DoCalc reports an invalid character.
                         GoTo Done
                     End If
-                    ErrCode = 1 : GoTo ParseExit
+                    ErrCode = ExpErr.Expression_Sytax_Error : GoTo ParseExit
                 End If
         End Select
 DoneOperator:
@@ -271,10 +271,10 @@ DoneOperator:
 DoneOperator2: ExpOp(OpCode) = OpCode1 : Lp += FC2.Length : OpCode += 1 : ExpOp(OpCode) = 2
         ExpLp(OpCode) = Lp : OpenParenCount += 1
         If Lp <= iString.Length AndAlso iString.Substring(Lp - 1, 1) = "[" Then Lp += 1 : GoTo Alpha_Exp_
-        ErrCode = 1 : GoTo ParseExit
+        ErrCode = ExpErr.Expression_Sytax_Error : GoTo ParseExit
 Done:
         NumOps = OpCode : LastOp = OpCode - 1
-        If OpenParenCount <> ClosedParenCount Then ErrCode = 2
+        If OpenParenCount <> ClosedParenCount Then ErrCode = ExpErr.Grouping_Mismatch
 ParseExit:
         ExpStr = Mid(iString, LdLp, Lp - LdLp)
         Return ErrCode
@@ -289,7 +289,7 @@ ParseExit:
         Evaluate = 0 : IsNull2 = False
         If NumOps = 0 Then Evaluate = 0 : Exit Function
         If ATANPresent And PREFS.FanucATAN Then
-            If Not CheckATANFormat() Then errCode = 15 : Return 0
+            If Not CheckATANFormat() Then errCode = ExpErr.ATAN_Format_Error : Return 0
             LastOp = NumOps - 1
         End If
         Do
@@ -349,7 +349,7 @@ oAgain:
                                 ElseIf v2 = -1 Then
                                     Evaluate = 180
                                 ElseIf v2 < -1 Or v2 > 1 Then
-                                    errCode = 18 : Return 0
+                                    errCode = ExpErr.Operand_Out_Of_Range : Return 0
                                 Else
                                     ' acos(x) = atan(-x/sqrt(1-x^2)) + 90 in degrees; -1 and 1 are
                                     ' handled above because the root is zero there. Example: 0
@@ -362,12 +362,12 @@ oAgain:
                                 ElseIf v2 = -1 Then
                                     Evaluate = -90
                                 ElseIf v2 < -1 Or v2 > 1 Then
-                                    errCode = 18 : Return 0
+                                    errCode = ExpErr.Operand_Out_Of_Range : Return 0
                                 Else
                                     ' Example: 0.5 gives 30.
                                     Evaluate = Atan(v2 / Math.Sqrt(-v2 * v2 + 1)) * Rad2Deg
                                 End If
-                            Case 16 : If v2 < 0 Then errCode = 5 : Return 0 Else Evaluate = Math.Sqrt(v2)
+                            Case 16 : If v2 < 0 Then errCode = ExpErr.Sqr_Operand_Is_Negative : Return 0 Else Evaluate = Math.Sqrt(v2)
                             Case 17 : Evaluate = Math.Abs(v2)
                             ' BIN reads the hexadecimal digits of the value as decimal: 18 is hex
                             ' 12, so BIN[18] gives 12.
@@ -387,7 +387,7 @@ oAgain:
                                     Evaluate = Int(v2)
                                 End If
                             ' Zero passes the check; Math.Log(0) is negative infinity.
-                            Case 23 : If v2 < 0 Then errCode = 6 : Return 0 Else Evaluate = Math.Log(v2)
+                            Case 23 : If v2 < 0 Then errCode = ExpErr.LN_Operand_Is_Negative : Return 0 Else Evaluate = Math.Log(v2)
                             Case 24 : Evaluate = Math.Exp(v2)
 
                             ' Stacked indirection such as ##1 gives 29 followed by 29; the outer
@@ -412,7 +412,7 @@ oAgain:
                                     ElseIf v2 >= 5400 And v2 <= MAXVarNum Then
                                         sLoc = GetExtendedSysVar(v2)
                                     Else
-                                        errCode = 4 : Return 0
+                                        errCode = ExpErr.Invalid_Variable_Number : Return 0
                                     End If
                                     If sLoc = "" Then IsNull2 = True
                                     Evaluate = Val(sLoc)
@@ -429,7 +429,7 @@ oAgain:
                                 If ATANPresent And PREFS.FanucATAN Then
                                     If n1 > 2 Then
                                         If ExpOp(n1 - 3) = 14 And ExpOp(n1 - 2) = 2 And ExpOp(n1 - 1) = 1 And ExpOp(n1 + 1) = 1 And ExpOp(n1 + 2) = 3 Then
-                                            If v1 = 0 And v2 = 0 Then errCode = 15 : Return 0
+                                            If v1 = 0 And v2 = 0 Then errCode = ExpErr.ATAN_Format_Error : Return 0
                                             If v1 = 0 And v2 > 0 Then
                                                 AtanOp = 0 : Evaluate = 0
                                             ElseIf v1 > 0 And v2 > 0 Then
@@ -448,20 +448,20 @@ oAgain:
                                                 AtanOp = 7 : Evaluate = v1 / v2
                                             End If
                                         Else
-                                            If v2 = 0 Then errCode = 7 : Return 0
+                                            If v2 = 0 Then errCode = ExpErr.Division_by_Zero : Return 0
                                             Evaluate = v1 / v2
                                         End If
                                     Else
-                                        If v2 = 0 Then errCode = 7 : Return 0
+                                        If v2 = 0 Then errCode = ExpErr.Division_by_Zero : Return 0
                                         Evaluate = v1 / v2
                                     End If
                                 Else
-                                    If v2 = 0 Then errCode = 7 : Return 0
+                                    If v2 = 0 Then errCode = ExpErr.Division_by_Zero : Return 0
                                     Evaluate = v1 / v2
                                 End If
 
                             ' Mod keeps the sign of the dividend: -7 MOD 3 gives -1.
-                            Case 34 : If v2 = 0 Then errCode = 8 : Return 0 Else Evaluate = v1 Mod v2
+                            Case 34 : If v2 = 0 Then errCode = ExpErr.MOD_Division_by_Zero : Return 0 Else Evaluate = v1 Mod v2
                             ' CLng rounds halves to even before the bitwise step; 6 AND 3 gives 2.
                             Case 35 : Evaluate = CLng(v1) And CLng(v2)
                             Case 41 : Evaluate = v1 + v2
@@ -525,7 +525,7 @@ oAgain:
             ' Goes back to the single-value exit at the top of the loop.
             If NumOps = 1 Then Continue Do
             ' A value directly before "[" has no operator between them.
-            If b1 > 1 Then If ExpOp(b1 - 2) = 1 Then errCode = 3 : Return 0
+            If b1 > 1 Then If ExpOp(b1 - 2) = 1 Then errCode = ExpErr.Missing_Operator : Return 0
             If b1 > 0 Then
                 ' The group's single value overwrites the "[" slot, then the value slot and the
                 ' "]" are removed.
@@ -537,7 +537,7 @@ oAgain:
             Else
                 ' More than one token left with no bracket group to remove, such as two adjacent
                 ' values, is a syntax error.
-                errCode = 1 : Return 0
+                errCode = ExpErr.Expression_Sytax_Error : Return 0
             End If
         Loop
     End Function
