@@ -202,7 +202,6 @@ Public Class FrmTextSettings
     Private Function GetIndexFromFontName(fPath As String) As Integer
         Dim Font_Renamed As String
         Dim I As Long
-        Dim Temp As String
 
         If fPath = "" Then
             ' A null string was passed in. Use the default
@@ -210,10 +209,8 @@ Public Class FrmTextSettings
             Exit Function
         End If
 
-        Temp = GetFName(fPath)
-
         'Get rid of the extension so we don't have to match it
-        Font_Renamed = Temp.ToLower
+        Font_Renamed = GetFName(fPath).ToLower
         ' Replace removes every ".chr" in the name, not just a trailing one. For example,
         ' "Script.CHR" lowercases to "script.chr" and then becomes "script".
         Font_Renamed = Replace(Font_Renamed, ".chr", "")

@@ -721,12 +721,11 @@ GoHome: If IsVariable Then
     ''' Drops every character with code 32 or below and uppercases the rest.
     ''' </summary>
     Public Function RemoveWhiteSpace(ByVal InpStr As String) As String
-        Dim n As Integer, zt As String
+        Dim n As Integer
         RemoveWhiteSpace = ""
         For n = 1 To Len(InpStr)
             If AscW(Mid(InpStr, n, 1)) > 32 Then
-                zt = InpStr.Substring(n - 1, 1)
-                RemoveWhiteSpace &= zt.ToUpper
+                RemoveWhiteSpace &= InpStr.Substring(n - 1, 1).ToUpper
             End If
         Next
     End Function
@@ -882,8 +881,7 @@ GoHome: If IsVariable Then
         Dim n As Integer
 
         '   Evaluate the expression to extract the value
-        Dim strExpVar As String = strExp
-        ParseExp(strExpVar, 1)
+        ParseExp(strExp, 1)
         ValText = ""
         ExtractExpressionValue = ""
         If NumOps = 0 Then
