@@ -60,7 +60,7 @@ Public Class FrmColorPicker
         On Error GoTo Err
 
         Dim sA() As String
-        Dim A1() As Integer
+        Dim CustColors() As Integer
         Dim ColorDlgBox As ColorDialog
         Dim i As Integer, s As String
 
@@ -68,10 +68,10 @@ Public Class FrmColorPicker
 
         sA = Split(s, ",")
 
-        ReDim A1(UBound(sA))
+        ReDim CustColors(UBound(sA))
 
         For i = 0 To UBound(sA)
-            A1(i) = Val(sA(i))
+            CustColors(i) = Val(sA(i))
         Next i
 
         ColorDlgBox = New ColorDialog
@@ -79,7 +79,7 @@ Public Class FrmColorPicker
         ColorDlgBox.Color = lblColor.BackColor
 
         ' An empty setting splits into one element, so the dialog keeps its own defaults.
-        If s <> "" Then ColorDlgBox.CustomColors = A1
+        If s <> "" Then ColorDlgBox.CustomColors = CustColors
 
         If ColorDlgBox.ShowDialog() = DialogResult.OK Then
             lblColor.BackColor = ColorDlgBox.Color
@@ -94,14 +94,14 @@ Public Class FrmColorPicker
 
         End If
 
-        A1 = ColorDlgBox.CustomColors
+        CustColors = ColorDlgBox.CustomColors
         ColorDlgBox.Dispose()
 
         s = ""
 
-        For i = 0 To UBound(A1)
-            s = s & A1(i)
-            If i < UBound(A1) Then s = s & ","
+        For i = 0 To UBound(CustColors)
+            s = s & CustColors(i)
+            If i < UBound(CustColors) Then s = s & ","
         Next i
 
         SaveSetting("StickFont.v3", "Preferences_Colors", "Custom Colors", s)

@@ -135,17 +135,17 @@ Public Class FrmPrintPreview
         pVP.pxHeight = picPreview.Height
 
         Dim dblRatio As Double
-        Dim AppPx As Single = pVP.Width
-        Dim RepPx As Single = pVP.Height
+        Dim vpWidth As Single = pVP.Width
+        Dim vpHeight As Single = pVP.Height
 
-        If AppPx / RepPx < pVP.pxWidth / pVP.pxHeight Then
+        If vpWidth / vpHeight < pVP.pxWidth / pVP.pxHeight Then
             dblRatio = picPreview.Width / picPreview.Height
-            pVP.Height = RepPx
-            pVP.Width = RepPx * dblRatio
+            pVP.Height = vpHeight
+            pVP.Width = vpHeight * dblRatio
         Else
             dblRatio = picPreview.Height / picPreview.Width
-            pVP.Width = AppPx
-            pVP.Height = AppPx * dblRatio
+            pVP.Width = vpWidth
+            pVP.Height = vpWidth * dblRatio
         End If
 
         pVP.Left = pVP.CP.X - pVP.Width * 0.5

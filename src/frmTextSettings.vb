@@ -200,7 +200,7 @@ Public Class FrmTextSettings
     End Sub
 
     Private Function GetIndexFromFontName(fPath As String) As Integer
-        Dim Font_Renamed As String
+        Dim FontBaseName As String
         Dim I As Long
 
         If fPath = "" Then
@@ -210,14 +210,14 @@ Public Class FrmTextSettings
         End If
 
         'Get rid of the extension so we don't have to match it
-        Font_Renamed = GetFName(fPath).ToLower
+        FontBaseName = GetFName(fPath).ToLower
         ' Replace removes every ".chr" in the name, not just a trailing one. For example,
         ' "Script.CHR" lowercases to "script.chr" and then becomes "script".
-        Font_Renamed = Replace(Font_Renamed, ".chr", "")
+        FontBaseName = Replace(FontBaseName, ".chr", "")
 
         'Return index of matching name
         For I = 1 To UBound(FontFiles)
-            If FontFiles(CInt(I)).ToLower = Font_Renamed Then
+            If FontFiles(CInt(I)).ToLower = FontBaseName Then
                 GetIndexFromFontName = CInt(I)
                 Exit Function
             End If
@@ -565,11 +565,11 @@ Public Class FrmTextSettings
 
     Public Sub UpdateLabels()
         'Change X label if arc is selected
-        Dim G As Boolean = chkTextOnArc.Checked
+        Dim bOnArc As Boolean = chkTextOnArc.Checked
 
         ' On an arc, the X and Y fields give the arc centre and the angle gives the start angle.
         ' Direction and radius apply only then, so they are disabled otherwise.
-        If G Then
+        If bOnArc Then
             lblXLocation.Text = "Text X Center"
             lblYLocation.Text = "Text Y Center"
             lblTextAngle.Text = "Text Start Angle"
@@ -579,9 +579,9 @@ Public Class FrmTextSettings
             lblTextAngle.Text = "Text At Angle"
         End If
 
-        chkArcCCW.Enabled = G
-        txtArcRadius.Enabled = G
-        lblArcRadius.Enabled = G
+        chkArcCCW.Enabled = bOnArc
+        txtArcRadius.Enabled = bOnArc
+        lblArcRadius.Enabled = bOnArc
 
     End Sub
 
