@@ -613,7 +613,7 @@ Public Class FrmTextSettings
                         Case "ARCCCW" : .CCWArc = newValue
                         ' Alignment ignores newValue and reads the shared tAlign, which the caller
                         ' sets just before.
-                        Case "ALIGN" : .Alignment = Val(tAlign)
+                        Case "ALIGN" : .Alignment = tAlign
                         Case "MIRROR" : .Mirror = Val(newValue)
                         Case "SPACING" : .Spacing = Val(newValue)
                         Case "WSCALING" : .Scaling = Val(newValue)
