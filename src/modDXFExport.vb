@@ -154,8 +154,8 @@ Module modDXFExport
                             PrintLine(fNum, Hex(DXFHandle))
                             ' Dividing by pi/180 converts radians to the degrees DXF arcs use,
                             ' e.g. 1.5708 becomes 90.
-                            sa = GetAngle(tFile.Center, tFile.StartPt) / 0.0174532925199433
-                            ea = GetAngle(tFile.Center, tFile.EndPt) / 0.0174532925199433
+                            sa = GetAngle(tFile.Center, tFile.StartPt) / RadCnvt
+                            ea = GetAngle(tFile.Center, tFile.EndPt) / RadCnvt
                             PrintLine(fNum, " 10")
                             PrintLine(fNum, RegionalFormat(tFile.Center.X, mFormat))
                             PrintLine(fNum, " 20")

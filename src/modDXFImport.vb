@@ -648,9 +648,9 @@ Re_Fire:
                                     ' Ellipse start and end are parameters in radians. Dividing by
                                     ' pi/180 turns them into degrees for the 3-degree stepping in
                                     ' ProcessEntity.
-                                    ELStart = Val(GrData) / 0.0174532925199433
+                                    ELStart = Val(GrData) / RadCnvt
                                 Case 42     'end angle
-                                    ELEnd = Val(GrData) / 0.0174532925199433
+                                    ELEnd = Val(GrData) / RadCnvt
                                 Case Else
                             End Select
 
@@ -941,10 +941,10 @@ ErrOut:
                 'Slow version but the speed does not matter because it cycles thru the code only once.
                 ELMajor = GetDistance(ELCenter, ELMajorEnd)
                 ELMinor = ELMajor * ELRatio
-                ELAngle = GetAngle(ELCenter, ELMajorEnd) / 0.0174532925199433
+                ELAngle = GetAngle(ELCenter, ELMajorEnd) / RadCnvt
                 gObj.StartPt = ELMajorEnd
-                ELPoint.X = Cos(ELStart * 0.0174532925199433) * ELMajor
-                ELPoint.Y = Sin(ELStart * 0.0174532925199433) * ELMajor * ELRatio
+                ELPoint.X = Cos(ELStart * RadCnvt) * ELMajor
+                ELPoint.Y = Sin(ELStart * RadCnvt) * ELMajor * ELRatio
                 ELPoint = RotatePoint(ZeroPt, ELPoint, ELAngle)
                 gObj.Type = EntType.Feed
                 gObj.StartPt.X = ELCenter.X + ELPoint.X
@@ -953,8 +953,8 @@ ErrOut:
                 ' ELEnd below ELStart is reached past 360 degrees.
                 If ELEnd < ELStart Then ELEnd = ELEnd + 360
                 For ELStep = ELStart To ELEnd Step 3
-                    ELPoint.X = Cos(ELStep * 0.0174532925199433) * ELMajor
-                    ELPoint.Y = Sin(ELStep * 0.0174532925199433) * ELMajor * ELRatio
+                    ELPoint.X = Cos(ELStep * RadCnvt) * ELMajor
+                    ELPoint.Y = Sin(ELStep * RadCnvt) * ELMajor * ELRatio
                     ELPoint = RotatePoint(ZeroPt, ELPoint, ELAngle)
                     gObj.EndPt.X = ELCenter.X + ELPoint.X
                     gObj.EndPt.Y = ELCenter.Y + ELPoint.Y
@@ -966,8 +966,8 @@ ErrOut:
                 ' at 12, so a last chord to 10 is added.
                 If ELStep <> ELEnd + 3 Then
                     ELStep = ELEnd
-                    ELPoint.X = Cos(ELStep * 0.0174532925199433) * ELMajor
-                    ELPoint.Y = Sin(ELStep * 0.0174532925199433) * ELMajor * ELRatio
+                    ELPoint.X = Cos(ELStep * RadCnvt) * ELMajor
+                    ELPoint.Y = Sin(ELStep * RadCnvt) * ELMajor * ELRatio
                     ELPoint = RotatePoint(ZeroPt, ELPoint, ELAngle)
                     gObj.EndPt.X = ELCenter.X + ELPoint.X
                     gObj.EndPt.Y = ELCenter.Y + ELPoint.Y
@@ -1127,8 +1127,8 @@ ErrOut:
     Private Function GetArcStartEndP(ByVal iArc As GeometryEntity) As GeometryEntity
         ' StartPt.X and StartPt.Y hold the start and end angles in degrees and EndPt.X holds the
         ' radius, as filled in for ARC.
-        Dim XStartAng = iArc.StartPt.X * 0.0174532925199433
-        Dim YEndAng = iArc.StartPt.Y * 0.0174532925199433
+        Dim XStartAng = iArc.StartPt.X * RadCnvt
+        Dim YEndAng = iArc.StartPt.Y * RadCnvt
         Dim rad = iArc.EndPt.X
         GetArcStartEndP = iArc
         With GetArcStartEndP
