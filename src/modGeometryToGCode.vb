@@ -222,7 +222,7 @@ Module modGeometryToGCode
             ' half is written by the end-point move below.
             If (e.Type = entType.CWArc Or e.Type = entType.CCWArc) And PosT.CenterAsR = True Then
                 If GetDistance(e.StartPt, e.EndPt) = 0 Then
-                    ArcPt = GetPointOnCircle(e, GetAngle(e.Center, e.StartPt) + 3.14159265358979)
+                    ArcPt = GetPointOnCircle(e, GetAngle(e.Center, e.StartPt) + PI)
                     If PosT.IncrementalOutput = True Then
                         DecimalPathX = RegionalFormat(ArcPt.X - EndPt2.X, vF)
                         DecimalPathY = RegionalFormat(ArcPt.Y - EndPt2.Y, vF)
@@ -235,7 +235,7 @@ Module modGeometryToGCode
                     End If
                     ' A sweep above pi gives a negative R, which selects the longer of the two
                     ' arcs through the same end points.
-                    If GetSweepAngle(e) > 3.14159265358979 Then
+                    If GetSweepAngle(e) > PI Then
                         PtString = PtString & "R-"
                     Else
                         PtString = PtString & "R"
@@ -265,7 +265,7 @@ Module modGeometryToGCode
                 End If
                 If e.Type = entType.CWArc Or e.Type = entType.CCWArc Then
                     If PosT.CenterAsR = True Then
-                        If GetSweepAngle(e) > 3.14159265358979 Then
+                        If GetSweepAngle(e) > PI Then
                             PtString = PtString & "R-"
                         Else
                             PtString = PtString & "R"
@@ -472,7 +472,7 @@ lError:
                 ' Any type whose numeric value is above 1 takes the arc branches here.
                 If (CInt(e.Type) > 1) And PosT.CenterAsR = True Then
                     If GetDistance(e.StartPt, e.EndPt) = 0 Then
-                        c = GetPointOnCircle(e, GetAngle(e.Center, e.StartPt) + 3.14159265358979)
+                        c = GetPointOnCircle(e, GetAngle(e.Center, e.StartPt) + PI)
                         If PosT.IncrementalOutput = True Then
                             DecimalPathX = RegionalFormat(c.X - StartPt.X, vF)
                             DecimalPathY = RegionalFormat(c.Y - StartPt.Y, vF)
@@ -483,7 +483,7 @@ lError:
                             tString = tString & "X" & RegionalFormat(c.X, vF)
                             tString = tString & "Y" & RegionalFormat(c.Y, vF)
                         End If
-                        If GetSweepAngle(e) > 3.14159265358979 Then
+                        If GetSweepAngle(e) > PI Then
                             tString = tString & "R-" & RegionalFormat(GetDistance(e.Center, e.StartPt), vF)
                         Else
                             tString = tString & "R" & RegionalFormat(GetDistance(e.Center, e.StartPt), vF)
@@ -508,7 +508,7 @@ lError:
                 End If
                 If CInt(e.Type) > 1 Then
                     If PosT.CenterAsR = True Then
-                        If GetSweepAngle(e) > 3.14159265358979 Then
+                        If GetSweepAngle(e) > PI Then
                             tString = tString & "R-" & RegionalFormat(GetDistance(e.Center, e.StartPt), vF)
                         Else
                             tString = tString & "R" & RegionalFormat(GetDistance(e.Center, e.StartPt), vF)
