@@ -92,7 +92,7 @@ Module modGeometryToGCode
 
     Public Function GeometryToGCode(iFile() As GeometryEntity) As String
         Dim i As Integer, FeedRate As Single, StartPt As dPoint, ArcPt As dPoint, EndString As String, PtString As String
-        Dim aStr1 As String, EndPt2 As dPoint, DecimalPathX As String, DecimalPathY As String, e As GeometryEntity
+        Dim aStr1 As String, ToolPt As dPoint, DecimalPathX As String, DecimalPathY As String, e As GeometryEntity
         Dim dRate = 100.0
         Dim sw = New Stopwatch
         sw.Start()
@@ -103,7 +103,7 @@ Module modGeometryToGCode
         StartPt.X = -999999
         StartPt.Y = -999999
         StartPt.Z = -999999
-        EndPt2 = ToolPos
+        ToolPt = ToolPos
         DecimalPathY = ""
         DecimalPathX = ""
         ' With Decimals 4 the format becomes "#####0.0###": at least one and at most four decimal
@@ -142,29 +142,29 @@ Module modGeometryToGCode
                 If PosT.ThreeAxisOutput = True Then
                     If PosT.IncrementalOutput = True Then
                         ' In incremental mode each delta is taken from the formatted text, and
-                        ' that rounded value is added to EndPt2. Rounding error is then absorbed
+                        ' that rounded value is added to ToolPt. Rounding error is then absorbed
                         ' by the next delta instead of building up over many moves.
-                        aStr1 = RegionalFormat(GLayer.ZRetract - EndPt2.Z, vF)
+                        aStr1 = RegionalFormat(GLayer.ZRetract - ToolPt.Z, vF)
                         PtString = PtString & "G00Z" & aStr1 & vbCrLf
-                        EndPt2.Z = EndPt2.Z + Val(aStr1)
-                        DecimalPathX = RegionalFormat(e.StartPt.X - EndPt2.X, vF)
-                        DecimalPathY = RegionalFormat(e.StartPt.Y - EndPt2.Y, vF)
+                        ToolPt.Z = ToolPt.Z + Val(aStr1)
+                        DecimalPathX = RegionalFormat(e.StartPt.X - ToolPt.X, vF)
+                        DecimalPathY = RegionalFormat(e.StartPt.Y - ToolPt.Y, vF)
                         AddBlockNum(PtString)
                         PtString = PtString & "X" & DecimalPathX & "Y" & DecimalPathY & vbCrLf
-                        EndPt2.X = EndPt2.X + Val(DecimalPathX)
-                        EndPt2.Y = EndPt2.Y + Val(DecimalPathY)
+                        ToolPt.X = ToolPt.X + Val(DecimalPathX)
+                        ToolPt.Y = ToolPt.Y + Val(DecimalPathY)
                         ' The approach height is used only when it lies strictly between depth and
                         ' retract. Equal values skip that move.
                         If GLayer.ZApproach < GLayer.ZRetract And GLayer.ZApproach > GLayer.ZDepth Then
-                            aStr1 = RegionalFormat(GLayer.ZApproach - EndPt2.Z, vF)
+                            aStr1 = RegionalFormat(GLayer.ZApproach - ToolPt.Z, vF)
                             AddBlockNum(PtString)
                             PtString = PtString & "Z" & aStr1 & vbCrLf
-                            EndPt2.Z = EndPt2.Z + Val(aStr1)
+                            ToolPt.Z = ToolPt.Z + Val(aStr1)
                         End If
-                        aStr1 = RegionalFormat(GLayer.ZDepth - EndPt2.Z, vF)
+                        aStr1 = RegionalFormat(GLayer.ZDepth - ToolPt.Z, vF)
                         AddBlockNum(PtString)
                         PtString = PtString & "G01Z" & aStr1
-                        EndPt2.Z = EndPt2.Z + Val(aStr1)
+                        ToolPt.Z = ToolPt.Z + Val(aStr1)
                     Else
                         PtString = PtString & "G00Z" & RegionalFormat(GLayer.ZRetract, vF) & vbCrLf
                         AddBlockNum(PtString)
@@ -186,11 +186,11 @@ Module modGeometryToGCode
                     ' In the user's start and end codes, ^M stands for a line break.
                     PtString = PtString & Replace(PosT.CutEndCode, "^M", vbCrLf)
                     If PosT.IncrementalOutput = True Then
-                        DecimalPathX = RegionalFormat(e.StartPt.X - EndPt2.X, vF)
-                        DecimalPathY = RegionalFormat(e.StartPt.Y - EndPt2.Y, vF)
+                        DecimalPathX = RegionalFormat(e.StartPt.X - ToolPt.X, vF)
+                        DecimalPathY = RegionalFormat(e.StartPt.Y - ToolPt.Y, vF)
                         PtString = PtString & "G00X" & DecimalPathX & "Y" & DecimalPathY & vbCrLf
-                        EndPt2.X = EndPt2.X + Val(DecimalPathX)
-                        EndPt2.Y = EndPt2.Y + Val(DecimalPathY)
+                        ToolPt.X = ToolPt.X + Val(DecimalPathX)
+                        ToolPt.Y = ToolPt.Y + Val(DecimalPathY)
                     Else
                         PtString = PtString & "G00X" & RegionalFormat(e.StartPt.X, vF)
                         PtString = PtString & "Y" & RegionalFormat(e.StartPt.Y, vF) & vbCrLf
@@ -224,11 +224,11 @@ Module modGeometryToGCode
                 If GetDistance(e.StartPt, e.EndPt) = 0 Then
                     ArcPt = GetPointOnCircle(e, GetAngle(e.Center, e.StartPt) + PI)
                     If PosT.IncrementalOutput = True Then
-                        DecimalPathX = RegionalFormat(ArcPt.X - EndPt2.X, vF)
-                        DecimalPathY = RegionalFormat(ArcPt.Y - EndPt2.Y, vF)
+                        DecimalPathX = RegionalFormat(ArcPt.X - ToolPt.X, vF)
+                        DecimalPathY = RegionalFormat(ArcPt.Y - ToolPt.Y, vF)
                         PtString = PtString & "X" & DecimalPathX & "Y" & DecimalPathY
-                        EndPt2.X = EndPt2.X + Val(DecimalPathX)
-                        EndPt2.Y = EndPt2.Y + Val(DecimalPathY)
+                        ToolPt.X = ToolPt.X + Val(DecimalPathX)
+                        ToolPt.Y = ToolPt.Y + Val(DecimalPathY)
                     Else
                         PtString = PtString & "X" & RegionalFormat(ArcPt.X, vF)
                         PtString = PtString & "Y" & RegionalFormat(ArcPt.Y, vF)
@@ -254,11 +254,11 @@ Module modGeometryToGCode
             If e.Type = entType.Point Then
             Else
                 If PosT.IncrementalOutput = True Then
-                    DecimalPathX = RegionalFormat(e.EndPt.X - EndPt2.X, vF)
-                    DecimalPathY = RegionalFormat(e.EndPt.Y - EndPt2.Y, vF)
+                    DecimalPathX = RegionalFormat(e.EndPt.X - ToolPt.X, vF)
+                    DecimalPathY = RegionalFormat(e.EndPt.Y - ToolPt.Y, vF)
                     PtString = PtString & "X" & DecimalPathX & "Y" & DecimalPathY
-                    EndPt2.X = EndPt2.X + Val(DecimalPathX)
-                    EndPt2.Y = EndPt2.Y + Val(DecimalPathY)
+                    ToolPt.X = ToolPt.X + Val(DecimalPathX)
+                    ToolPt.Y = ToolPt.Y + Val(DecimalPathY)
                 Else
                     PtString = PtString & "X" & RegionalFormat(e.EndPt.X, vF)
                     PtString = PtString & "Y" & RegionalFormat(e.EndPt.Y, vF)
@@ -296,14 +296,14 @@ Module modGeometryToGCode
         Next i
         If PosT.ThreeAxisOutput = True Then
             If PosT.IncrementalOutput = True Then
-                aStr1 = RegionalFormat(GLayer.ZRetract - EndPt2.Z, vF)
+                aStr1 = RegionalFormat(GLayer.ZRetract - ToolPt.Z, vF)
                 PrintLine(fnum, BlockNum() & "G00Z" & aStr1)
-                EndPt2.Z = EndPt2.Z + Val(aStr1)
+                ToolPt.Z = ToolPt.Z + Val(aStr1)
             Else
                 PrintLine(fnum, BlockNum() & "G00Z" & RegionalFormat(GLayer.ZRetract, vF))
             End If
         End If
-        ToolPos = EndPt2
+        ToolPos = ToolPt
         FileClose(fnum)
         EndString = File.ReadAllText(fPath)
         File.Delete(fPath)
@@ -365,11 +365,11 @@ lError:
     ''' </summary>
     Public Function GeometryToGCodeMultipleZStep(pFile() As GeometryEntity) As String
         On Error GoTo lError
-        ' StartPt here is the tool position the machine has been told, starting where the chain
+        ' ToolPt here is the tool position the machine has been told, starting where the chain
         ' before left it (ToolPos). Incremental deltas are measured from it.
-        Dim i As Integer, StartPt As dPoint, FeedRate As Single
-        Dim TFeedR As LayerData, e As GeometryEntity, c As dPoint, EndPt2 As dPoint, CurrentGCode As Single = 0
-        StartPt = ToolPos
+        Dim i As Integer, ToolPt As dPoint, FeedRate As Single
+        Dim TFeedR As LayerData, e As GeometryEntity, c As dPoint, LastEndPt As dPoint, CurrentGCode As Single = 0
+        ToolPt = ToolPos
         Dim DecimalPathX As String, DecimalPathY As String, workString As String
         Dim EndString As String = "", tString As String = ""
         vF = "#####0.0"
@@ -384,9 +384,9 @@ lError:
         ' 0.1 and ZDepth -0.25 the passes run at -0.1, -0.2 and -0.25.
         TFeedR.ZDepth = GLayer.ZTop - GLayer.ZStep
         If TFeedR.ZDepth < GLayer.ZDepth Then TFeedR.ZDepth = GLayer.ZDepth
-        EndPt2.X = -999999
-        EndPt2.Y = -999999
-        EndPt2.Z = -999999
+        LastEndPt.X = -999999
+        LastEndPt.Y = -999999
+        LastEndPt.Z = -999999
         Do
             For i = 1 To UBound(pFile)
                 e = pFile(i)
@@ -402,50 +402,50 @@ lError:
                 End If
                 tString = ""
                 AddBlockNum(tString)
-                ' EndPt2 carries the last end point across passes. For a closed chain the last end
+                ' LastEndPt carries the last end point across passes. For a closed chain the last end
                 ' meets the first start, so the next pass neither retracts nor repositions; the
                 ' tool just feeds down at the check below.
-                If GetDistance(EndPt2, e.StartPt) > 0.0001 Then
+                If GetDistance(LastEndPt, e.StartPt) > 0.0001 Then
                     If PosT.IncrementalOutput = True Then
-                        workString = RegionalFormat(TFeedR.ZRetract - StartPt.Z, vF)
+                        workString = RegionalFormat(TFeedR.ZRetract - ToolPt.Z, vF)
                         tString = tString & "G00Z" & workString & vbCrLf
-                        StartPt.Z = StartPt.Z + Val(workString)
+                        ToolPt.Z = ToolPt.Z + Val(workString)
                         CurrentGCode = 0
-                        DecimalPathX = RegionalFormat(e.StartPt.X - StartPt.X, vF)
-                        DecimalPathY = RegionalFormat(e.StartPt.Y - StartPt.Y, vF)
+                        DecimalPathX = RegionalFormat(e.StartPt.X - ToolPt.X, vF)
+                        DecimalPathY = RegionalFormat(e.StartPt.Y - ToolPt.Y, vF)
                         AddBlockNum(tString)
                         tString = tString & "X" & DecimalPathX & "Y" & DecimalPathY & vbCrLf
-                        StartPt.X = StartPt.X + Val(DecimalPathX)
-                        StartPt.Y = StartPt.Y + Val(DecimalPathY)
+                        ToolPt.X = ToolPt.X + Val(DecimalPathX)
+                        ToolPt.Y = ToolPt.Y + Val(DecimalPathY)
                         If TFeedR.ZApproach < TFeedR.ZRetract And TFeedR.ZApproach > TFeedR.ZDepth Then
-                            workString = RegionalFormat(TFeedR.ZApproach - StartPt.Z, vF)
+                            workString = RegionalFormat(TFeedR.ZApproach - ToolPt.Z, vF)
                             AddBlockNum(tString)
                             tString = tString & "Z" & workString & vbCrLf
-                            StartPt.Z = StartPt.Z + Val(workString)
+                            ToolPt.Z = ToolPt.Z + Val(workString)
                         End If
                     Else
                         tString = tString & "G00Z" & RegionalFormat(TFeedR.ZRetract, vF) & vbCrLf
-                        StartPt.Z = TFeedR.ZRetract
+                        ToolPt.Z = TFeedR.ZRetract
                         CurrentGCode = 0 : AddBlockNum(tString)
                         tString = tString & "X" & RegionalFormat(e.StartPt.X, vF)
                         tString = tString & "Y" & RegionalFormat(e.StartPt.Y, vF) & vbCrLf
                         If TFeedR.ZApproach < TFeedR.ZRetract And TFeedR.ZApproach > TFeedR.ZDepth Then
                             AddBlockNum(tString)
                             tString = tString & "Z" & RegionalFormat(TFeedR.ZApproach, vF) & vbCrLf
-                            StartPt.Z = TFeedR.ZApproach
+                            ToolPt.Z = TFeedR.ZApproach
                         End If
                     End If
                 End If
                 ' This plunge covers both the first entry after an approach and the step down
                 ' between passes on a closed chain. A gap under 0.001 is treated as already at
                 ' depth.
-                If Math.Abs(StartPt.Z - TFeedR.ZDepth) > 0.001 Then
+                If Math.Abs(ToolPt.Z - TFeedR.ZDepth) > 0.001 Then
                     If PosT.IncrementalOutput = True Then
-                        workString = RegionalFormat(TFeedR.ZDepth - StartPt.Z, vF)
+                        workString = RegionalFormat(TFeedR.ZDepth - ToolPt.Z, vF)
                         AddBlockNum(tString)
                         If CurrentGCode <> 1 Then tString = tString & "G01" : CurrentGCode = 1
                         tString = tString & "Z" & workString
-                        StartPt.Z = StartPt.Z + Val(workString)
+                        ToolPt.Z = ToolPt.Z + Val(workString)
                         FeedRate = TFeedR.PlungeR
                         tString = tString & "F" & RegionalFormat(FeedRate, vF) & vbCrLf
                         AddBlockNum(tString)
@@ -453,7 +453,7 @@ lError:
                         AddBlockNum(tString)
                         If CurrentGCode <> 1 Then tString = tString & "G01" : CurrentGCode = 1
                         tString = tString & "Z" & RegionalFormat(TFeedR.ZDepth, vF)
-                        StartPt.Z = TFeedR.ZDepth
+                        ToolPt.Z = TFeedR.ZDepth
                         FeedRate = TFeedR.PlungeR
                         tString = tString & "F" & RegionalFormat(FeedRate, vF) & vbCrLf
                         AddBlockNum(tString)
@@ -474,11 +474,11 @@ lError:
                     If GetDistance(e.StartPt, e.EndPt) = 0 Then
                         c = GetPointOnCircle(e, GetAngle(e.Center, e.StartPt) + PI)
                         If PosT.IncrementalOutput = True Then
-                            DecimalPathX = RegionalFormat(c.X - StartPt.X, vF)
-                            DecimalPathY = RegionalFormat(c.Y - StartPt.Y, vF)
+                            DecimalPathX = RegionalFormat(c.X - ToolPt.X, vF)
+                            DecimalPathY = RegionalFormat(c.Y - ToolPt.Y, vF)
                             tString = tString & "X" & DecimalPathX & "Y" & DecimalPathY
-                            StartPt.X = StartPt.X + Val(DecimalPathX)
-                            StartPt.Y = StartPt.Y + Val(DecimalPathY)
+                            ToolPt.X = ToolPt.X + Val(DecimalPathX)
+                            ToolPt.Y = ToolPt.Y + Val(DecimalPathY)
                         Else
                             tString = tString & "X" & RegionalFormat(c.X, vF)
                             tString = tString & "Y" & RegionalFormat(c.Y, vF)
@@ -497,11 +497,11 @@ lError:
                     End If
                 End If
                 If PosT.IncrementalOutput = True Then
-                    DecimalPathX = RegionalFormat(e.EndPt.X - StartPt.X, vF)
-                    DecimalPathY = RegionalFormat(e.EndPt.Y - StartPt.Y, vF)
+                    DecimalPathX = RegionalFormat(e.EndPt.X - ToolPt.X, vF)
+                    DecimalPathY = RegionalFormat(e.EndPt.Y - ToolPt.Y, vF)
                     tString = tString & "X" & DecimalPathX & "Y" & DecimalPathY
-                    StartPt.X = StartPt.X + Val(DecimalPathX)
-                    StartPt.Y = StartPt.Y + Val(DecimalPathY)
+                    ToolPt.X = ToolPt.X + Val(DecimalPathX)
+                    ToolPt.Y = ToolPt.Y + Val(DecimalPathY)
                 Else
                     tString = tString & "X" & RegionalFormat(e.EndPt.X, vF)
                     tString = tString & "Y" & RegionalFormat(e.EndPt.Y, vF)
@@ -529,7 +529,7 @@ lError:
                     FeedRate = TFeedR.FeedR
                     tString = tString & "F" & RegionalFormat(FeedRate, vF)
                 End If
-                EndPt2 = e.EndPt
+                LastEndPt = e.EndPt
                 PrintLine(fnum, tString)
                 tString = ""
             Next i
@@ -541,13 +541,13 @@ lError:
             If TFeedR.ZDepth < GLayer.ZDepth Then TFeedR.ZDepth = GLayer.ZDepth
         Loop
         If PosT.IncrementalOutput = True Then
-            workString = RegionalFormat(TFeedR.ZRetract - StartPt.Z, vF)
+            workString = RegionalFormat(TFeedR.ZRetract - ToolPt.Z, vF)
             PrintLine(fnum, BlockNum() & "G00Z" & workString)
-            StartPt.Z = StartPt.Z + Val(workString)
+            ToolPt.Z = ToolPt.Z + Val(workString)
         Else
             PrintLine(fnum, BlockNum() & "G00Z" & RegionalFormat(TFeedR.ZRetract, vF))
         End If
-        ToolPos = StartPt
+        ToolPos = ToolPt
         FileClose(fnum)
         EndString = File.ReadAllText(fPath)
         File.Delete(fPath)
