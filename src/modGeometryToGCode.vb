@@ -359,7 +359,7 @@ lError:
     End Function
 
     ''' <summary>
-    ''' Cuts one continuous chain at every depth before the caller moves on. TFeedR is a copy of the
+    ''' Cuts one continuous chain at every depth before the caller moves on. PassLayer is a copy of the
     ''' layer settings whose ZDepth holds the current pass depth, so GLayer.ZDepth stays the final
     ''' depth.
     ''' </summary>
@@ -368,7 +368,7 @@ lError:
         ' ToolPt here is the tool position the machine has been told, starting where the chain
         ' before left it (ToolPos). Incremental deltas are measured from it.
         Dim i As Integer, ToolPt As dPoint, FeedRate As Single
-        Dim TFeedR As LayerData, e As GeometryEntity, c As dPoint, LastEndPt As dPoint, CurrentGCode As Single = 0
+        Dim PassLayer As LayerData, e As GeometryEntity, c As dPoint, LastEndPt As dPoint, CurrentGCode As Single = 0
         ToolPt = ToolPos
         Dim DecimalPathX As String, DecimalPathY As String, workString As String
         Dim EndString As String = "", tString As String = ""
@@ -379,11 +379,11 @@ lError:
         Dim fPath As String = Path.GetTempFileName
         Dim fnum As Integer = FreeFile()
         FileOpen(fnum, fPath, OpenMode.Output)
-        TFeedR = GLayer
+        PassLayer = GLayer
         ' The first pass is one step below ZTop, clamped to the final depth. With ZTop 0, ZStep
         ' 0.1 and ZDepth -0.25 the passes run at -0.1, -0.2 and -0.25.
-        TFeedR.ZDepth = GLayer.ZTop - GLayer.ZStep
-        If TFeedR.ZDepth < GLayer.ZDepth Then TFeedR.ZDepth = GLayer.ZDepth
+        PassLayer.ZDepth = GLayer.ZTop - GLayer.ZStep
+        If PassLayer.ZDepth < GLayer.ZDepth Then PassLayer.ZDepth = GLayer.ZDepth
         LastEndPt.X = -999999
         LastEndPt.Y = -999999
         LastEndPt.Z = -999999
@@ -407,7 +407,7 @@ lError:
                 ' tool just feeds down at the check below.
                 If GetDistance(LastEndPt, e.StartPt) > 0.0001 Then
                     If PosT.IncrementalOutput = True Then
-                        workString = RegionalFormat(TFeedR.ZRetract - ToolPt.Z, vF)
+                        workString = RegionalFormat(PassLayer.ZRetract - ToolPt.Z, vF)
                         tString = tString & "G00Z" & workString & vbCrLf
                         ToolPt.Z = ToolPt.Z + Val(workString)
                         CurrentGCode = 0
@@ -417,44 +417,44 @@ lError:
                         tString = tString & "X" & DecimalPathX & "Y" & DecimalPathY & vbCrLf
                         ToolPt.X = ToolPt.X + Val(DecimalPathX)
                         ToolPt.Y = ToolPt.Y + Val(DecimalPathY)
-                        If TFeedR.ZApproach < TFeedR.ZRetract And TFeedR.ZApproach > TFeedR.ZDepth Then
-                            workString = RegionalFormat(TFeedR.ZApproach - ToolPt.Z, vF)
+                        If PassLayer.ZApproach < PassLayer.ZRetract And PassLayer.ZApproach > PassLayer.ZDepth Then
+                            workString = RegionalFormat(PassLayer.ZApproach - ToolPt.Z, vF)
                             AddBlockNum(tString)
                             tString = tString & "Z" & workString & vbCrLf
                             ToolPt.Z = ToolPt.Z + Val(workString)
                         End If
                     Else
-                        tString = tString & "G00Z" & RegionalFormat(TFeedR.ZRetract, vF) & vbCrLf
-                        ToolPt.Z = TFeedR.ZRetract
+                        tString = tString & "G00Z" & RegionalFormat(PassLayer.ZRetract, vF) & vbCrLf
+                        ToolPt.Z = PassLayer.ZRetract
                         CurrentGCode = 0 : AddBlockNum(tString)
                         tString = tString & "X" & RegionalFormat(e.StartPt.X, vF)
                         tString = tString & "Y" & RegionalFormat(e.StartPt.Y, vF) & vbCrLf
-                        If TFeedR.ZApproach < TFeedR.ZRetract And TFeedR.ZApproach > TFeedR.ZDepth Then
+                        If PassLayer.ZApproach < PassLayer.ZRetract And PassLayer.ZApproach > PassLayer.ZDepth Then
                             AddBlockNum(tString)
-                            tString = tString & "Z" & RegionalFormat(TFeedR.ZApproach, vF) & vbCrLf
-                            ToolPt.Z = TFeedR.ZApproach
+                            tString = tString & "Z" & RegionalFormat(PassLayer.ZApproach, vF) & vbCrLf
+                            ToolPt.Z = PassLayer.ZApproach
                         End If
                     End If
                 End If
                 ' This plunge covers both the first entry after an approach and the step down
                 ' between passes on a closed chain. A gap under 0.001 is treated as already at
                 ' depth.
-                If Math.Abs(ToolPt.Z - TFeedR.ZDepth) > 0.001 Then
+                If Math.Abs(ToolPt.Z - PassLayer.ZDepth) > 0.001 Then
                     If PosT.IncrementalOutput = True Then
-                        workString = RegionalFormat(TFeedR.ZDepth - ToolPt.Z, vF)
+                        workString = RegionalFormat(PassLayer.ZDepth - ToolPt.Z, vF)
                         AddBlockNum(tString)
                         If CurrentGCode <> 1 Then tString = tString & "G01" : CurrentGCode = 1
                         tString = tString & "Z" & workString
                         ToolPt.Z = ToolPt.Z + Val(workString)
-                        FeedRate = TFeedR.PlungeR
+                        FeedRate = PassLayer.PlungeR
                         tString = tString & "F" & RegionalFormat(FeedRate, vF) & vbCrLf
                         AddBlockNum(tString)
                     Else
                         AddBlockNum(tString)
                         If CurrentGCode <> 1 Then tString = tString & "G01" : CurrentGCode = 1
-                        tString = tString & "Z" & RegionalFormat(TFeedR.ZDepth, vF)
-                        ToolPt.Z = TFeedR.ZDepth
-                        FeedRate = TFeedR.PlungeR
+                        tString = tString & "Z" & RegionalFormat(PassLayer.ZDepth, vF)
+                        ToolPt.Z = PassLayer.ZDepth
+                        FeedRate = PassLayer.PlungeR
                         tString = tString & "F" & RegionalFormat(FeedRate, vF) & vbCrLf
                         AddBlockNum(tString)
                     End If
@@ -525,8 +525,8 @@ lError:
                         End If
                     End If
                 End If
-                If FeedRate <> TFeedR.FeedR Then
-                    FeedRate = TFeedR.FeedR
+                If FeedRate <> PassLayer.FeedR Then
+                    FeedRate = PassLayer.FeedR
                     tString = tString & "F" & RegionalFormat(FeedRate, vF)
                 End If
                 LastEndPt = e.EndPt
@@ -536,16 +536,16 @@ lError:
             ' The loop ends only after a pass at the final depth. It relies on ZStep being above
             ' zero, which SaveProjectAsGCode has ValidateGCodeSettings check for three-axis
             ' output; with a zero step the pass depth never reaches ZDepth.
-            If TFeedR.ZDepth <= GLayer.ZDepth Then Exit Do
-            TFeedR.ZDepth = TFeedR.ZDepth - GLayer.ZStep
-            If TFeedR.ZDepth < GLayer.ZDepth Then TFeedR.ZDepth = GLayer.ZDepth
+            If PassLayer.ZDepth <= GLayer.ZDepth Then Exit Do
+            PassLayer.ZDepth = PassLayer.ZDepth - GLayer.ZStep
+            If PassLayer.ZDepth < GLayer.ZDepth Then PassLayer.ZDepth = GLayer.ZDepth
         Loop
         If PosT.IncrementalOutput = True Then
-            workString = RegionalFormat(TFeedR.ZRetract - ToolPt.Z, vF)
+            workString = RegionalFormat(PassLayer.ZRetract - ToolPt.Z, vF)
             PrintLine(fnum, BlockNum() & "G00Z" & workString)
             ToolPt.Z = ToolPt.Z + Val(workString)
         Else
-            PrintLine(fnum, BlockNum() & "G00Z" & RegionalFormat(TFeedR.ZRetract, vF))
+            PrintLine(fnum, BlockNum() & "G00Z" & RegionalFormat(PassLayer.ZRetract, vF))
         End If
         ToolPos = ToolPt
         FileClose(fnum)
