@@ -26,7 +26,7 @@ Module modGeometryToGCode
         End If
         dProgressVal = 0
         CancelOperation = False
-        Dim u As Integer, ao As String, Layer As Integer = 0, lNum As Integer, fnum As Integer = FreeFile(), sCode As String
+        Dim u As Integer, sComment As String, Layer As Integer = 0, lNum As Integer, fnum As Integer = FreeFile(), sCode As String
         Dim dRate = 100.0!
         Dim sw = New Stopwatch
         sw.Start()
@@ -61,16 +61,16 @@ Module modGeometryToGCode
                         ' Line breaks become ^M and parentheses square brackets, so the text stays
                         ' inside one comment line. It is cut to 100 characters, and the star rows
                         ' match its length.
-                        ao = Replace(Replace(Replace(TObjects(u).Text, vbCrLf, "^M"), "(", "["), ")", "]")
-                        If ao.Length > 100 Then ao = ao.Substring(0, 100)
+                        sComment = Replace(Replace(Replace(TObjects(u).Text, vbCrLf, "^M"), "(", "["), ")", "]")
+                        If sComment.Length > 100 Then sComment = sComment.Substring(0, 100)
                         ' Print adds no line break, so the block number lands on the same line as
                         ' the comment that follows.
                         If PosT.NumComments = True Then Print(fnum, BlockNum)
-                        PrintLine(fnum, "( " & StrDup(ao.Length, "*") & " )")
+                        PrintLine(fnum, "( " & StrDup(sComment.Length, "*") & " )")
                         If PosT.NumComments = True Then Print(fnum, BlockNum)
-                        PrintLine(fnum, "( " & ao & " )")
+                        PrintLine(fnum, "( " & sComment & " )")
                         If PosT.NumComments = True Then Print(fnum, BlockNum)
-                        PrintLine(fnum, "( " & StrDup(ao.Length, "*") & " )")
+                        PrintLine(fnum, "( " & StrDup(sComment.Length, "*") & " )")
                         If GLayer.EnableZStep = True And PosT.ThreeAxisOutput = True Then
                             sCode = GeometryToGCodeZStep(TObjects(u).gFile)
                         Else
@@ -607,27 +607,27 @@ lError:
     ''' mode), and the answer is then False.
     ''' </summary>
     Public Function ValidateGCodeSettings(iLayer As Integer) As Boolean
-        Dim gList As LayerData = DXFLayers(iLayer).GSettings
+        Dim lSettings As LayerData = DXFLayers(iLayer).GSettings
         If PosT.ThreeAxisOutput = True Then
-            If gList.ZDepth > gList.ZApproach Then GoTo Err1
-            If gList.ZDepth > gList.ZRetract Then GoTo Err1
-            If gList.ZApproach > gList.ZRetract Then GoTo Err1
-            If gList.EnableZStep = True Then
-                If gList.ZStep <= 0 Then
+            If lSettings.ZDepth > lSettings.ZApproach Then GoTo Err1
+            If lSettings.ZDepth > lSettings.ZRetract Then GoTo Err1
+            If lSettings.ZApproach > lSettings.ZRetract Then GoTo Err1
+            If lSettings.EnableZStep = True Then
+                If lSettings.ZStep <= 0 Then
                     If QuietConvert = False Then MsgBox("Z Step value must be greater than zero", MsgBoxStyle.Exclamation, "StickFont")
                     Return False
                 End If
-                If gList.ZTop > gList.ZApproach Then GoTo Err1
-                If gList.ZTop > gList.ZRetract Then GoTo Err1
+                If lSettings.ZTop > lSettings.ZApproach Then GoTo Err1
+                If lSettings.ZTop > lSettings.ZRetract Then GoTo Err1
             End If
-            If gList.PlungeR <= 0 Then
+            If lSettings.PlungeR <= 0 Then
                 If QuietConvert = False Then MsgBox("The plunge rate must be greater than zero", MsgBoxStyle.Exclamation, "StickFont")
                 Return False
             End If
         End If
         ' Feed rate is checked in every mode, while plunge rate is checked only for three-axis
         ' output.
-        If gList.FeedR <= 0 Then
+        If lSettings.FeedR <= 0 Then
             If QuietConvert = False Then MsgBox("The feedrate must be greater than zero", MsgBoxStyle.Exclamation, "StickFont")
             Return False
         End If
