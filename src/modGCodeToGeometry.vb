@@ -319,28 +319,28 @@ DoErr:
     Public Function RemoveComments(ast As String) As String
         Dim sText As String = ast
         Dim sResult As String = ""
-        Dim ToKeep As Boolean
+        Dim InComment As Boolean
         Dim SOpen As Short
         Dim SClose As Short
         Dim i As Short = 1
         While i <= Len(sText)
             Dim sChar As String = Mid(sText, i, 1)
             If sChar = "(" Then
-                If Not ToKeep Then
+                If Not InComment Then
                     SOpen = 1 'Reset open count for this string
                     SClose = 0 'and close count
-                    ToKeep = True 'Start of string to keep
+                    InComment = True 'Start of string to drop
                 Else
                     SOpen += 1 'Add to nested open counter
                 End If
             End If
 
             i = i + 1 'Move to next character
-            If Not ToKeep Then sResult += sChar
+            If Not InComment Then sResult += sChar
 
             If sChar = ")" Then
                 SClose += 1 'Add to nested close counter
-                If SClose = SOpen Then ToKeep = False
+                If SClose = SOpen Then InComment = False
             End If
         End While
         Return sResult
