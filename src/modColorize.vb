@@ -120,7 +120,7 @@ Module modColorize
     Public Function ColorizeLine(ByVal ast As String) As String
         Dim bst, tstr As String
         Dim pos1 As Integer
-        Dim ftmp, fx As Integer
+        Dim ftmp, lastColor As Integer
         Dim CastChar As String
         Dim InBrackets As Boolean
 
@@ -160,7 +160,7 @@ NextChar:
                 ' Longer words are tried first, so a word such as WHILE is not split into WH and a
                 ' variable.
                 tstr = tstr & "\cf29 " & Mid(ast, pos1, 5)
-                fx = 29
+                lastColor = 29
                 pos1 = pos1 + 5
                 GoTo NextChar
             End If
@@ -168,7 +168,7 @@ NextChar:
             '4 character reserved words
             If InStr(1, "GOTO|THEN|ATAN|ACOS|ASIN|SQRT", Mid(bst, pos1, 4)) Then
                 tstr = tstr & "\cf29 " & Mid(ast, pos1, 4)
-                fx = 29
+                lastColor = 29
                 pos1 = pos1 + 4
                 GoTo NextChar
             End If
@@ -176,7 +176,7 @@ NextChar:
             ' 3 character reserved words
             If InStr(1, "END|XOR|MOD|AND|SIN|COS|TAN|ATN|SQR|ABS|BIN|BCD|RND|FIX|FUP|EXP", Mid(bst, pos1, 3)) Then
                 tstr = tstr & "\cf29 " & Mid(ast, pos1, 3)
-                fx = 29
+                lastColor = 29
                 pos1 = pos1 + 3
                 GoTo NextChar
             End If
@@ -185,7 +185,7 @@ NextChar:
             ' 2 character reserved words
             If InStr(1, "IF|DO|OR|LN|TH|WH", Mid(bst, pos1, 2)) Then
                 tstr = tstr & "\cf29 " & Mid(ast, pos1, 2)
-                fx = 29
+                lastColor = 29
                 pos1 = pos1 + 2
                 GoTo NextChar
             End If
@@ -193,19 +193,19 @@ NextChar:
             ' Comparators
             If InStr(1, "EQ|NE|LT|GT|LE|GE", Mid(bst, pos1, 2)) Then
                 If ftmp <> 28 Then tstr = (tstr & "\cf28 " & Mid(ast, pos1, 2))
-                fx = 28
+                lastColor = 28
                 pos1 = pos1 + 2
                 GoTo NextChar
             End If
 
             ' Ok, must be a variable name then
             If Not InBrackets Then
-                ' A is 65, so letters map to colors 1 to 26. fx holds the last color emitted, so a
+                ' A is 65, so letters map to colors 1 to 26. lastColor holds the last color emitted, so a
                 ' run of the same letter gets only one \cf.
                 ftmp = AscW(CastChar) - 64
-                If ftmp <> fx Then
+                If ftmp <> lastColor Then
                     tstr = tstr & "\cf" & ftmp & " "
-                    fx = ftmp
+                    lastColor = ftmp
                 End If
                 tstr = tstr & Mid(ast, pos1, 1)
                 pos1 = pos1 + 1
@@ -216,7 +216,7 @@ NextChar:
         If Not InBrackets Then
             If CastChar = "(" Then
                 tstr = tstr & "\cf27 "
-                fx = 27
+                lastColor = 27
                 InBrackets = True
                 GoTo AddCast
             End If
@@ -230,7 +230,7 @@ NextChar:
 
             If CastChar = "#" Or CastChar = "[" Or CastChar = "]" Then
                 If ftmp <> 28 Then tstr = tstr & "\cf28 "
-                fx = 28
+                lastColor = 28
                 GoTo AddCast
             End If
 
@@ -239,9 +239,9 @@ NextChar:
                 ' whatever color is current.
                 Case 33, 34, 36 To 39, 44, 58 To 60, 62 To 64, 92, 95, 96, 124, 126
                     ftmp = 30
-                    If ftmp <> fx Then
+                    If ftmp <> lastColor Then
                         tstr = tstr & "\cf30 "
-                        fx = ftmp
+                        lastColor = ftmp
                     End If
             End Select
         End If
