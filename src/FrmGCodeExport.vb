@@ -395,7 +395,7 @@ Public Class FrmGCodeExport
         Dim strArray() As String
         Dim strHeader As String
         Dim i As Integer
-        Dim icolor As Integer
+        Dim iLinesDone As Integer
         Dim FileNum As Integer
         Dim TempFile As String
         Dim iLineNumber As Integer
@@ -461,8 +461,8 @@ Public Class FrmGCodeExport
             ' The +2 counts a CRLF per line, so the percentage is only an estimate. It is updated
             ' once every 200 lines.
             charCount = charCount + strArray(i).Length + 2
-            icolor = icolor + 1
-            If icolor Mod 200 = 0 Then
+            iLinesDone = iLinesDone + 1
+            If iLinesDone Mod 200 = 0 Then
                 iPercent = CInt(Fix((charCount / NumChars) * 100))
                 frmMain.stMessage.Text = "Coloring Program...  " & iPercent & "%"
                 frmMain.sBar.Refresh()
