@@ -26,7 +26,7 @@ Module modGeometryToGCode
         End If
         dProgressVal = 0
         CancelOperation = False
-        Dim u As Integer, ao As String, Layer As Integer = 0, lNum As Integer, fnum As Integer = FreeFile(), sCode As String
+        Dim u As Integer, sComment As String, Layer As Integer = 0, lNum As Integer, fnum As Integer = FreeFile(), sCode As String
         Dim dRate = 100.0!
         Dim sw = New Stopwatch
         sw.Start()
@@ -61,16 +61,16 @@ Module modGeometryToGCode
                         ' Line breaks become ^M and parentheses square brackets, so the text stays
                         ' inside one comment line. It is cut to 100 characters, and the star rows
                         ' match its length.
-                        ao = Replace(Replace(Replace(TObjects(u).Text, vbCrLf, "^M"), "(", "["), ")", "]")
-                        If ao.Length > 100 Then ao = ao.Substring(0, 100)
+                        sComment = Replace(Replace(Replace(TObjects(u).Text, vbCrLf, "^M"), "(", "["), ")", "]")
+                        If sComment.Length > 100 Then sComment = sComment.Substring(0, 100)
                         ' Print adds no line break, so the block number lands on the same line as
                         ' the comment that follows.
                         If PosT.NumComments = True Then Print(fnum, BlockNum)
-                        PrintLine(fnum, "( " & StrDup(ao.Length, "*") & " )")
+                        PrintLine(fnum, "( " & StrDup(sComment.Length, "*") & " )")
                         If PosT.NumComments = True Then Print(fnum, BlockNum)
-                        PrintLine(fnum, "( " & ao & " )")
+                        PrintLine(fnum, "( " & sComment & " )")
                         If PosT.NumComments = True Then Print(fnum, BlockNum)
-                        PrintLine(fnum, "( " & StrDup(ao.Length, "*") & " )")
+                        PrintLine(fnum, "( " & StrDup(sComment.Length, "*") & " )")
                         If GLayer.EnableZStep = True And PosT.ThreeAxisOutput = True Then
                             sCode = GeometryToGCodeZStep(TObjects(u).gFile)
                         Else
@@ -92,7 +92,7 @@ Module modGeometryToGCode
 
     Public Function GeometryToGCode(iFile() As GeometryEntity) As String
         Dim i As Integer, FeedRate As Single, StartPt As dPoint, ArcPt As dPoint, EndString As String, PtString As String
-        Dim aStr1 As String, EndPt2 As dPoint, DecimalPathX As String, DecimalPathY As String, e As GeometryEntity
+        Dim aStr1 As String, ToolPt As dPoint, DecimalPathX As String, DecimalPathY As String, e As GeometryEntity
         Dim dRate = 100.0
         Dim sw = New Stopwatch
         sw.Start()
@@ -103,7 +103,7 @@ Module modGeometryToGCode
         StartPt.X = -999999
         StartPt.Y = -999999
         StartPt.Z = -999999
-        EndPt2 = ToolPos
+        ToolPt = ToolPos
         DecimalPathY = ""
         DecimalPathX = ""
         ' With Decimals 4 the format becomes "#####0.0###": at least one and at most four decimal
@@ -142,29 +142,29 @@ Module modGeometryToGCode
                 If PosT.ThreeAxisOutput = True Then
                     If PosT.IncrementalOutput = True Then
                         ' In incremental mode each delta is taken from the formatted text, and
-                        ' that rounded value is added to EndPt2. Rounding error is then absorbed
+                        ' that rounded value is added to ToolPt. Rounding error is then absorbed
                         ' by the next delta instead of building up over many moves.
-                        aStr1 = RegionalFormat(GLayer.ZRetract - EndPt2.Z, vF)
+                        aStr1 = RegionalFormat(GLayer.ZRetract - ToolPt.Z, vF)
                         PtString = PtString & "G00Z" & aStr1 & vbCrLf
-                        EndPt2.Z = EndPt2.Z + Val(aStr1)
-                        DecimalPathX = RegionalFormat(e.StartPt.X - EndPt2.X, vF)
-                        DecimalPathY = RegionalFormat(e.StartPt.Y - EndPt2.Y, vF)
+                        ToolPt.Z = ToolPt.Z + Val(aStr1)
+                        DecimalPathX = RegionalFormat(e.StartPt.X - ToolPt.X, vF)
+                        DecimalPathY = RegionalFormat(e.StartPt.Y - ToolPt.Y, vF)
                         AddBlockNum(PtString)
                         PtString = PtString & "X" & DecimalPathX & "Y" & DecimalPathY & vbCrLf
-                        EndPt2.X = EndPt2.X + Val(DecimalPathX)
-                        EndPt2.Y = EndPt2.Y + Val(DecimalPathY)
+                        ToolPt.X = ToolPt.X + Val(DecimalPathX)
+                        ToolPt.Y = ToolPt.Y + Val(DecimalPathY)
                         ' The approach height is used only when it lies strictly between depth and
                         ' retract. Equal values skip that move.
                         If GLayer.ZApproach < GLayer.ZRetract And GLayer.ZApproach > GLayer.ZDepth Then
-                            aStr1 = RegionalFormat(GLayer.ZApproach - EndPt2.Z, vF)
+                            aStr1 = RegionalFormat(GLayer.ZApproach - ToolPt.Z, vF)
                             AddBlockNum(PtString)
                             PtString = PtString & "Z" & aStr1 & vbCrLf
-                            EndPt2.Z = EndPt2.Z + Val(aStr1)
+                            ToolPt.Z = ToolPt.Z + Val(aStr1)
                         End If
-                        aStr1 = RegionalFormat(GLayer.ZDepth - EndPt2.Z, vF)
+                        aStr1 = RegionalFormat(GLayer.ZDepth - ToolPt.Z, vF)
                         AddBlockNum(PtString)
                         PtString = PtString & "G01Z" & aStr1
-                        EndPt2.Z = EndPt2.Z + Val(aStr1)
+                        ToolPt.Z = ToolPt.Z + Val(aStr1)
                     Else
                         PtString = PtString & "G00Z" & RegionalFormat(GLayer.ZRetract, vF) & vbCrLf
                         AddBlockNum(PtString)
@@ -186,11 +186,11 @@ Module modGeometryToGCode
                     ' In the user's start and end codes, ^M stands for a line break.
                     PtString = PtString & Replace(PosT.CutEndCode, "^M", vbCrLf)
                     If PosT.IncrementalOutput = True Then
-                        DecimalPathX = RegionalFormat(e.StartPt.X - EndPt2.X, vF)
-                        DecimalPathY = RegionalFormat(e.StartPt.Y - EndPt2.Y, vF)
+                        DecimalPathX = RegionalFormat(e.StartPt.X - ToolPt.X, vF)
+                        DecimalPathY = RegionalFormat(e.StartPt.Y - ToolPt.Y, vF)
                         PtString = PtString & "G00X" & DecimalPathX & "Y" & DecimalPathY & vbCrLf
-                        EndPt2.X = EndPt2.X + Val(DecimalPathX)
-                        EndPt2.Y = EndPt2.Y + Val(DecimalPathY)
+                        ToolPt.X = ToolPt.X + Val(DecimalPathX)
+                        ToolPt.Y = ToolPt.Y + Val(DecimalPathY)
                     Else
                         PtString = PtString & "G00X" & RegionalFormat(e.StartPt.X, vF)
                         PtString = PtString & "Y" & RegionalFormat(e.StartPt.Y, vF) & vbCrLf
@@ -222,20 +222,20 @@ Module modGeometryToGCode
             ' half is written by the end-point move below.
             If (e.Type = entType.CWArc Or e.Type = entType.CCWArc) And PosT.CenterAsR = True Then
                 If GetDistance(e.StartPt, e.EndPt) = 0 Then
-                    ArcPt = GetPointOnCircle(e, GetAngle(e.Center, e.StartPt) + 3.14159265358979)
+                    ArcPt = GetPointOnCircle(e, GetAngle(e.Center, e.StartPt) + PI)
                     If PosT.IncrementalOutput = True Then
-                        DecimalPathX = RegionalFormat(ArcPt.X - EndPt2.X, vF)
-                        DecimalPathY = RegionalFormat(ArcPt.Y - EndPt2.Y, vF)
+                        DecimalPathX = RegionalFormat(ArcPt.X - ToolPt.X, vF)
+                        DecimalPathY = RegionalFormat(ArcPt.Y - ToolPt.Y, vF)
                         PtString = PtString & "X" & DecimalPathX & "Y" & DecimalPathY
-                        EndPt2.X = EndPt2.X + Val(DecimalPathX)
-                        EndPt2.Y = EndPt2.Y + Val(DecimalPathY)
+                        ToolPt.X = ToolPt.X + Val(DecimalPathX)
+                        ToolPt.Y = ToolPt.Y + Val(DecimalPathY)
                     Else
                         PtString = PtString & "X" & RegionalFormat(ArcPt.X, vF)
                         PtString = PtString & "Y" & RegionalFormat(ArcPt.Y, vF)
                     End If
                     ' A sweep above pi gives a negative R, which selects the longer of the two
                     ' arcs through the same end points.
-                    If GetSweepAngle(e) > 3.14159265358979 Then
+                    If GetSweepAngle(e) > PI Then
                         PtString = PtString & "R-"
                     Else
                         PtString = PtString & "R"
@@ -254,18 +254,18 @@ Module modGeometryToGCode
             If e.Type = entType.Point Then
             Else
                 If PosT.IncrementalOutput = True Then
-                    DecimalPathX = RegionalFormat(e.EndPt.X - EndPt2.X, vF)
-                    DecimalPathY = RegionalFormat(e.EndPt.Y - EndPt2.Y, vF)
+                    DecimalPathX = RegionalFormat(e.EndPt.X - ToolPt.X, vF)
+                    DecimalPathY = RegionalFormat(e.EndPt.Y - ToolPt.Y, vF)
                     PtString = PtString & "X" & DecimalPathX & "Y" & DecimalPathY
-                    EndPt2.X = EndPt2.X + Val(DecimalPathX)
-                    EndPt2.Y = EndPt2.Y + Val(DecimalPathY)
+                    ToolPt.X = ToolPt.X + Val(DecimalPathX)
+                    ToolPt.Y = ToolPt.Y + Val(DecimalPathY)
                 Else
                     PtString = PtString & "X" & RegionalFormat(e.EndPt.X, vF)
                     PtString = PtString & "Y" & RegionalFormat(e.EndPt.Y, vF)
                 End If
                 If e.Type = entType.CWArc Or e.Type = entType.CCWArc Then
                     If PosT.CenterAsR = True Then
-                        If GetSweepAngle(e) > 3.14159265358979 Then
+                        If GetSweepAngle(e) > PI Then
                             PtString = PtString & "R-"
                         Else
                             PtString = PtString & "R"
@@ -296,14 +296,14 @@ Module modGeometryToGCode
         Next i
         If PosT.ThreeAxisOutput = True Then
             If PosT.IncrementalOutput = True Then
-                aStr1 = RegionalFormat(GLayer.ZRetract - EndPt2.Z, vF)
+                aStr1 = RegionalFormat(GLayer.ZRetract - ToolPt.Z, vF)
                 PrintLine(fnum, BlockNum() & "G00Z" & aStr1)
-                EndPt2.Z = EndPt2.Z + Val(aStr1)
+                ToolPt.Z = ToolPt.Z + Val(aStr1)
             Else
                 PrintLine(fnum, BlockNum() & "G00Z" & RegionalFormat(GLayer.ZRetract, vF))
             End If
         End If
-        ToolPos = EndPt2
+        ToolPos = ToolPt
         FileClose(fnum)
         EndString = File.ReadAllText(fPath)
         File.Delete(fPath)
@@ -359,17 +359,17 @@ lError:
     End Function
 
     ''' <summary>
-    ''' Cuts one continuous chain at every depth before the caller moves on. TFeedR is a copy of the
+    ''' Cuts one continuous chain at every depth before the caller moves on. PassLayer is a copy of the
     ''' layer settings whose ZDepth holds the current pass depth, so GLayer.ZDepth stays the final
     ''' depth.
     ''' </summary>
     Public Function GeometryToGCodeMultipleZStep(pFile() As GeometryEntity) As String
         On Error GoTo lError
-        ' StartPt here is the tool position the machine has been told, starting where the chain
+        ' ToolPt here is the tool position the machine has been told, starting where the chain
         ' before left it (ToolPos). Incremental deltas are measured from it.
-        Dim i As Integer, StartPt As dPoint, FeedRate As Single
-        Dim TFeedR As LayerData, e As GeometryEntity, c As dPoint, EndPt2 As dPoint, CurrentGCode As Single = 0
-        StartPt = ToolPos
+        Dim i As Integer, ToolPt As dPoint, FeedRate As Single
+        Dim PassLayer As LayerData, e As GeometryEntity, c As dPoint, LastEndPt As dPoint, CurrentGCode As Single = 0
+        ToolPt = ToolPos
         Dim DecimalPathX As String, DecimalPathY As String, workString As String
         Dim EndString As String = "", tString As String = ""
         vF = "#####0.0"
@@ -379,14 +379,14 @@ lError:
         Dim fPath As String = Path.GetTempFileName
         Dim fnum As Integer = FreeFile()
         FileOpen(fnum, fPath, OpenMode.Output)
-        TFeedR = GLayer
+        PassLayer = GLayer
         ' The first pass is one step below ZTop, clamped to the final depth. With ZTop 0, ZStep
         ' 0.1 and ZDepth -0.25 the passes run at -0.1, -0.2 and -0.25.
-        TFeedR.ZDepth = GLayer.ZTop - GLayer.ZStep
-        If TFeedR.ZDepth < GLayer.ZDepth Then TFeedR.ZDepth = GLayer.ZDepth
-        EndPt2.X = -999999
-        EndPt2.Y = -999999
-        EndPt2.Z = -999999
+        PassLayer.ZDepth = GLayer.ZTop - GLayer.ZStep
+        If PassLayer.ZDepth < GLayer.ZDepth Then PassLayer.ZDepth = GLayer.ZDepth
+        LastEndPt.X = -999999
+        LastEndPt.Y = -999999
+        LastEndPt.Z = -999999
         Do
             For i = 1 To UBound(pFile)
                 e = pFile(i)
@@ -402,59 +402,59 @@ lError:
                 End If
                 tString = ""
                 AddBlockNum(tString)
-                ' EndPt2 carries the last end point across passes. For a closed chain the last end
+                ' LastEndPt carries the last end point across passes. For a closed chain the last end
                 ' meets the first start, so the next pass neither retracts nor repositions; the
                 ' tool just feeds down at the check below.
-                If GetDistance(EndPt2, e.StartPt) > 0.0001 Then
+                If GetDistance(LastEndPt, e.StartPt) > 0.0001 Then
                     If PosT.IncrementalOutput = True Then
-                        workString = RegionalFormat(TFeedR.ZRetract - StartPt.Z, vF)
+                        workString = RegionalFormat(PassLayer.ZRetract - ToolPt.Z, vF)
                         tString = tString & "G00Z" & workString & vbCrLf
-                        StartPt.Z = StartPt.Z + Val(workString)
+                        ToolPt.Z = ToolPt.Z + Val(workString)
                         CurrentGCode = 0
-                        DecimalPathX = RegionalFormat(e.StartPt.X - StartPt.X, vF)
-                        DecimalPathY = RegionalFormat(e.StartPt.Y - StartPt.Y, vF)
+                        DecimalPathX = RegionalFormat(e.StartPt.X - ToolPt.X, vF)
+                        DecimalPathY = RegionalFormat(e.StartPt.Y - ToolPt.Y, vF)
                         AddBlockNum(tString)
                         tString = tString & "X" & DecimalPathX & "Y" & DecimalPathY & vbCrLf
-                        StartPt.X = StartPt.X + Val(DecimalPathX)
-                        StartPt.Y = StartPt.Y + Val(DecimalPathY)
-                        If TFeedR.ZApproach < TFeedR.ZRetract And TFeedR.ZApproach > TFeedR.ZDepth Then
-                            workString = RegionalFormat(TFeedR.ZApproach - StartPt.Z, vF)
+                        ToolPt.X = ToolPt.X + Val(DecimalPathX)
+                        ToolPt.Y = ToolPt.Y + Val(DecimalPathY)
+                        If PassLayer.ZApproach < PassLayer.ZRetract And PassLayer.ZApproach > PassLayer.ZDepth Then
+                            workString = RegionalFormat(PassLayer.ZApproach - ToolPt.Z, vF)
                             AddBlockNum(tString)
                             tString = tString & "Z" & workString & vbCrLf
-                            StartPt.Z = StartPt.Z + Val(workString)
+                            ToolPt.Z = ToolPt.Z + Val(workString)
                         End If
                     Else
-                        tString = tString & "G00Z" & RegionalFormat(TFeedR.ZRetract, vF) & vbCrLf
-                        StartPt.Z = TFeedR.ZRetract
+                        tString = tString & "G00Z" & RegionalFormat(PassLayer.ZRetract, vF) & vbCrLf
+                        ToolPt.Z = PassLayer.ZRetract
                         CurrentGCode = 0 : AddBlockNum(tString)
                         tString = tString & "X" & RegionalFormat(e.StartPt.X, vF)
                         tString = tString & "Y" & RegionalFormat(e.StartPt.Y, vF) & vbCrLf
-                        If TFeedR.ZApproach < TFeedR.ZRetract And TFeedR.ZApproach > TFeedR.ZDepth Then
+                        If PassLayer.ZApproach < PassLayer.ZRetract And PassLayer.ZApproach > PassLayer.ZDepth Then
                             AddBlockNum(tString)
-                            tString = tString & "Z" & RegionalFormat(TFeedR.ZApproach, vF) & vbCrLf
-                            StartPt.Z = TFeedR.ZApproach
+                            tString = tString & "Z" & RegionalFormat(PassLayer.ZApproach, vF) & vbCrLf
+                            ToolPt.Z = PassLayer.ZApproach
                         End If
                     End If
                 End If
                 ' This plunge covers both the first entry after an approach and the step down
                 ' between passes on a closed chain. A gap under 0.001 is treated as already at
                 ' depth.
-                If Math.Abs(StartPt.Z - TFeedR.ZDepth) > 0.001 Then
+                If Math.Abs(ToolPt.Z - PassLayer.ZDepth) > 0.001 Then
                     If PosT.IncrementalOutput = True Then
-                        workString = RegionalFormat(TFeedR.ZDepth - StartPt.Z, vF)
+                        workString = RegionalFormat(PassLayer.ZDepth - ToolPt.Z, vF)
                         AddBlockNum(tString)
                         If CurrentGCode <> 1 Then tString = tString & "G01" : CurrentGCode = 1
                         tString = tString & "Z" & workString
-                        StartPt.Z = StartPt.Z + Val(workString)
-                        FeedRate = TFeedR.PlungeR
+                        ToolPt.Z = ToolPt.Z + Val(workString)
+                        FeedRate = PassLayer.PlungeR
                         tString = tString & "F" & RegionalFormat(FeedRate, vF) & vbCrLf
                         AddBlockNum(tString)
                     Else
                         AddBlockNum(tString)
                         If CurrentGCode <> 1 Then tString = tString & "G01" : CurrentGCode = 1
-                        tString = tString & "Z" & RegionalFormat(TFeedR.ZDepth, vF)
-                        StartPt.Z = TFeedR.ZDepth
-                        FeedRate = TFeedR.PlungeR
+                        tString = tString & "Z" & RegionalFormat(PassLayer.ZDepth, vF)
+                        ToolPt.Z = PassLayer.ZDepth
+                        FeedRate = PassLayer.PlungeR
                         tString = tString & "F" & RegionalFormat(FeedRate, vF) & vbCrLf
                         AddBlockNum(tString)
                     End If
@@ -472,18 +472,18 @@ lError:
                 ' Any type whose numeric value is above 1 takes the arc branches here.
                 If (CInt(e.Type) > 1) And PosT.CenterAsR = True Then
                     If GetDistance(e.StartPt, e.EndPt) = 0 Then
-                        c = GetPointOnCircle(e, GetAngle(e.Center, e.StartPt) + 3.14159265358979)
+                        c = GetPointOnCircle(e, GetAngle(e.Center, e.StartPt) + PI)
                         If PosT.IncrementalOutput = True Then
-                            DecimalPathX = RegionalFormat(c.X - StartPt.X, vF)
-                            DecimalPathY = RegionalFormat(c.Y - StartPt.Y, vF)
+                            DecimalPathX = RegionalFormat(c.X - ToolPt.X, vF)
+                            DecimalPathY = RegionalFormat(c.Y - ToolPt.Y, vF)
                             tString = tString & "X" & DecimalPathX & "Y" & DecimalPathY
-                            StartPt.X = StartPt.X + Val(DecimalPathX)
-                            StartPt.Y = StartPt.Y + Val(DecimalPathY)
+                            ToolPt.X = ToolPt.X + Val(DecimalPathX)
+                            ToolPt.Y = ToolPt.Y + Val(DecimalPathY)
                         Else
                             tString = tString & "X" & RegionalFormat(c.X, vF)
                             tString = tString & "Y" & RegionalFormat(c.Y, vF)
                         End If
-                        If GetSweepAngle(e) > 3.14159265358979 Then
+                        If GetSweepAngle(e) > PI Then
                             tString = tString & "R-" & RegionalFormat(GetDistance(e.Center, e.StartPt), vF)
                         Else
                             tString = tString & "R" & RegionalFormat(GetDistance(e.Center, e.StartPt), vF)
@@ -497,18 +497,18 @@ lError:
                     End If
                 End If
                 If PosT.IncrementalOutput = True Then
-                    DecimalPathX = RegionalFormat(e.EndPt.X - StartPt.X, vF)
-                    DecimalPathY = RegionalFormat(e.EndPt.Y - StartPt.Y, vF)
+                    DecimalPathX = RegionalFormat(e.EndPt.X - ToolPt.X, vF)
+                    DecimalPathY = RegionalFormat(e.EndPt.Y - ToolPt.Y, vF)
                     tString = tString & "X" & DecimalPathX & "Y" & DecimalPathY
-                    StartPt.X = StartPt.X + Val(DecimalPathX)
-                    StartPt.Y = StartPt.Y + Val(DecimalPathY)
+                    ToolPt.X = ToolPt.X + Val(DecimalPathX)
+                    ToolPt.Y = ToolPt.Y + Val(DecimalPathY)
                 Else
                     tString = tString & "X" & RegionalFormat(e.EndPt.X, vF)
                     tString = tString & "Y" & RegionalFormat(e.EndPt.Y, vF)
                 End If
                 If CInt(e.Type) > 1 Then
                     If PosT.CenterAsR = True Then
-                        If GetSweepAngle(e) > 3.14159265358979 Then
+                        If GetSweepAngle(e) > PI Then
                             tString = tString & "R-" & RegionalFormat(GetDistance(e.Center, e.StartPt), vF)
                         Else
                             tString = tString & "R" & RegionalFormat(GetDistance(e.Center, e.StartPt), vF)
@@ -525,29 +525,29 @@ lError:
                         End If
                     End If
                 End If
-                If FeedRate <> TFeedR.FeedR Then
-                    FeedRate = TFeedR.FeedR
+                If FeedRate <> PassLayer.FeedR Then
+                    FeedRate = PassLayer.FeedR
                     tString = tString & "F" & RegionalFormat(FeedRate, vF)
                 End If
-                EndPt2 = e.EndPt
+                LastEndPt = e.EndPt
                 PrintLine(fnum, tString)
                 tString = ""
             Next i
             ' The loop ends only after a pass at the final depth. It relies on ZStep being above
             ' zero, which SaveProjectAsGCode has ValidateGCodeSettings check for three-axis
             ' output; with a zero step the pass depth never reaches ZDepth.
-            If TFeedR.ZDepth <= GLayer.ZDepth Then Exit Do
-            TFeedR.ZDepth = TFeedR.ZDepth - GLayer.ZStep
-            If TFeedR.ZDepth < GLayer.ZDepth Then TFeedR.ZDepth = GLayer.ZDepth
+            If PassLayer.ZDepth <= GLayer.ZDepth Then Exit Do
+            PassLayer.ZDepth = PassLayer.ZDepth - GLayer.ZStep
+            If PassLayer.ZDepth < GLayer.ZDepth Then PassLayer.ZDepth = GLayer.ZDepth
         Loop
         If PosT.IncrementalOutput = True Then
-            workString = RegionalFormat(TFeedR.ZRetract - StartPt.Z, vF)
+            workString = RegionalFormat(PassLayer.ZRetract - ToolPt.Z, vF)
             PrintLine(fnum, BlockNum() & "G00Z" & workString)
-            StartPt.Z = StartPt.Z + Val(workString)
+            ToolPt.Z = ToolPt.Z + Val(workString)
         Else
-            PrintLine(fnum, BlockNum() & "G00Z" & RegionalFormat(TFeedR.ZRetract, vF))
+            PrintLine(fnum, BlockNum() & "G00Z" & RegionalFormat(PassLayer.ZRetract, vF))
         End If
-        ToolPos = StartPt
+        ToolPos = ToolPt
         FileClose(fnum)
         EndString = File.ReadAllText(fPath)
         File.Delete(fPath)
@@ -607,27 +607,27 @@ lError:
     ''' mode), and the answer is then False.
     ''' </summary>
     Public Function ValidateGCodeSettings(iLayer As Integer) As Boolean
-        Dim gList As LayerData = DXFLayers(iLayer).GSettings
+        Dim lSettings As LayerData = DXFLayers(iLayer).GSettings
         If PosT.ThreeAxisOutput = True Then
-            If gList.ZDepth > gList.ZApproach Then GoTo Err1
-            If gList.ZDepth > gList.ZRetract Then GoTo Err1
-            If gList.ZApproach > gList.ZRetract Then GoTo Err1
-            If gList.EnableZStep = True Then
-                If gList.ZStep <= 0 Then
+            If lSettings.ZDepth > lSettings.ZApproach Then GoTo Err1
+            If lSettings.ZDepth > lSettings.ZRetract Then GoTo Err1
+            If lSettings.ZApproach > lSettings.ZRetract Then GoTo Err1
+            If lSettings.EnableZStep = True Then
+                If lSettings.ZStep <= 0 Then
                     If QuietConvert = False Then MsgBox("Z Step value must be greater than zero", MsgBoxStyle.Exclamation, "StickFont")
                     Return False
                 End If
-                If gList.ZTop > gList.ZApproach Then GoTo Err1
-                If gList.ZTop > gList.ZRetract Then GoTo Err1
+                If lSettings.ZTop > lSettings.ZApproach Then GoTo Err1
+                If lSettings.ZTop > lSettings.ZRetract Then GoTo Err1
             End If
-            If gList.PlungeR <= 0 Then
+            If lSettings.PlungeR <= 0 Then
                 If QuietConvert = False Then MsgBox("The plunge rate must be greater than zero", MsgBoxStyle.Exclamation, "StickFont")
                 Return False
             End If
         End If
         ' Feed rate is checked in every mode, while plunge rate is checked only for three-axis
         ' output.
-        If gList.FeedR <= 0 Then
+        If lSettings.FeedR <= 0 Then
             If QuietConvert = False Then MsgBox("The feedrate must be greater than zero", MsgBoxStyle.Exclamation, "StickFont")
             Return False
         End If
