@@ -125,7 +125,7 @@ ErrHandler:
         ' Tangent of the half angle; the constant converts degrees to radians. For a 90° bit tan
         ' 45° = 1, so radius 0.5 gives depth -0.5. For 60°, tan 30° ≈ 0.577 and the same radius
         ' gives about -0.866.
-        Dim dHalfAngle As Double = Math.Tan(ToolAngle * 0.0174532925199433 * 0.5)
+        Dim dHalfAngle As Double = Math.Tan(ToolAngle * RadCnvt * 0.5)
         Dim bFirstObj As Boolean = True, gObj As GeometryEntity
         Dim dPrevPt As dPoint = New dPoint(0, 0, 0)
         Dim jFile(0) As GeometryEntity, nEnts As Integer = 0
@@ -414,13 +414,13 @@ ErrHandler:
         If Not IsGoodProfile(iFile) Then Return GiftWrapResult.FAIL
         For n = 1 To UBound(iFile)
             If n < UBound(iFile) Then
-                m = (GetAngle(iFile(n).EndPt, iFile(n + 1).EndPt) - GetAngle(iFile(n).EndPt, iFile(n).StartPt)) / 0.0174532925199433
+                m = (GetAngle(iFile(n).EndPt, iFile(n + 1).EndPt) - GetAngle(iFile(n).EndPt, iFile(n).StartPt)) / RadCnvt
                 If m < 0 Then m += 360
                 CCW_Ang += m
                 CW_Ang += (360 - m)
             Else
                 ' The last vertex joins to the end of entity 1, treating the chain as closed.
-                m = (GetAngle(iFile(n).EndPt, iFile(1).EndPt) - GetAngle(iFile(n).EndPt, iFile(n).StartPt)) / 0.0174532925199433
+                m = (GetAngle(iFile(n).EndPt, iFile(1).EndPt) - GetAngle(iFile(n).EndPt, iFile(n).StartPt)) / RadCnvt
                 If m < 0 Then m += 360
                 CCW_Ang += m
                 CW_Ang += (360 - m)
@@ -933,7 +933,7 @@ ErrHandler:
         ' Step angle for chord height h is 2·acos((R - h)/R). For R = 1 and h = 0.01, acos(0.99) ≈
         ' 0.1415, giving steps of about 0.283 rad, about 22 per full turn.
         dAngleIncr = Math.Abs(2 * ArcCosine(((dRadius - dAngleIncr) / dRadius)))
-        If dAngleIncr = 0 Then dAngleIncr = 0.0174532925199433 '1 degree
+        If dAngleIncr = 0 Then dAngleIncr = RadCnvt '1 degree
         ' The first feed starts exactly at the arc start; the first computed point is one step in.
         gObj.EndPt = iObj.StartPt
         If gObj.Type = entType.CWArc Then
@@ -951,7 +951,7 @@ ErrHandler:
                     iFile(nObjIndex).Type = entType.Feed
                     dAngle -= dAngleIncr
                 Loop
-                dAngle += 6.28318530717959
+                dAngle += TwoPI
             End If
             Do While Not dAngle < dEndAngle
                 gObj.StartPt = gObj.EndPt
@@ -970,7 +970,7 @@ ErrHandler:
             ' Counter-clockwise mirror: a sweep passing 2π walks up to 2π, then carries on from 0.
             ' Equal angles again give a full circle.
             If dStartAngle >= dEndAngle Then
-                Do While Not dAngle > 6.28318530717959
+                Do While Not dAngle > TwoPI
                     gObj.StartPt = gObj.EndPt
                     gObj.EndPt.X = gObj.Center.X + Math.Cos(dAngle) * dRadius
                     gObj.EndPt.Y = gObj.Center.Y + Math.Sin(dAngle) * dRadius
@@ -982,7 +982,7 @@ ErrHandler:
                     iFile(nObjIndex).Type = entType.Feed
                     dAngle += dAngleIncr
                 Loop
-                dAngle -= 6.28318530717959
+                dAngle -= TwoPI
             End If
             Do While Not dAngle > dEndAngle
                 gObj.StartPt = gObj.EndPt
@@ -1091,7 +1091,7 @@ ErrHandler:
         Randomize()
 
         For n = 1 To 3
-            dA = Rnd() * 6.28318530717959
+            dA = Rnd() * TwoPI
             gTestLine.EndPt.X = gTestLine.StartPt.X + Math.Cos(dA) * 999999
             gTestLine.EndPt.Y = gTestLine.StartPt.Y + Math.Sin(dA) * 999999
             ' And 1 tests the crossing count for odd.
