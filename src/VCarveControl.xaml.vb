@@ -158,9 +158,9 @@ Partial Public Class VCarveControl
             ' Start directions point 90° right of the direction of travel for side 2 and 90° left
             ' for side 3. Any other side value leaves dDir as it was.
             If CurCFG.VCarveWhichSide = 2 Then
-                curVec.dDir = pAng - (1.5707963267949)
+                curVec.dDir = pAng - hPI
             ElseIf CurCFG.VCarveWhichSide = 3 Then
-                curVec.dDir = pAng + (1.5707963267949)
+                curVec.dDir = pAng + hPI
             End If
             'does current entity connect to profile start ?
             If ai < UBound(iFile) Then
@@ -244,13 +244,13 @@ Partial Public Class VCarveControl
                 If CurCFG.VCarveWhichSide = 2 Then
                     'convex arc
                     For nAng = pAng1 To pAng2 Step pDir
-                        curVec.dDir = nAng - (1.5707963267949)
+                        curVec.dDir = nAng - hPI
                         AddVector(pFile, curVec, pNdx)
                     Next
                 Else
                     'concave arc
                     For nAng = pAng1 To pAng2 Step pDir
-                        curVec.dDir = nAng + (1.5707963267949)
+                        curVec.dDir = nAng + hPI
                         AddVector(pFile, curVec, pNdx)
                     Next
                 End If
@@ -279,10 +279,10 @@ Partial Public Class VCarveControl
         bisL2.EndPt = GetPointAtAngle(iPt, iAngle, rMax)
         If profileDir = 2 Then
             'convex arc in 'iAngle' direction
-            bisL1.EndPt = GetPointAtAngle(iPt, iAngle + (1.5707963267949), rMax)
+            bisL1.EndPt = GetPointAtAngle(iPt, iAngle + hPI, rMax)
         ElseIf profileDir = 3 Then
             'concave arc in 'iAngle' direction
-            bisL1.EndPt = GetPointAtAngle(iPt, iAngle - (1.5707963267949), rMax)
+            bisL1.EndPt = GetPointAtAngle(iPt, iAngle - hPI, rMax)
         End If
         ' Start and end are the same point on the circle, which PointOnArc reads as a full circle.
         Dim oArc As New GeometryEntity(entType.CWArc, ToPoint(bisL2.EndPt.X + rMin, bisL2.EndPt.Y), ToPoint(bisL2.EndPt.X + rMin, bisL2.EndPt.Y), bisL2.EndPt)
