@@ -100,7 +100,7 @@ Partial Public Class VCarveControl
             End If
             ' gType 4 vectors mark a break between outline groups. They become a point entity at
             ' ZeroPt in the results rather than a fitted circle.
-            If pFile(i).gType = 4 Then
+            If pFile(i).gType = entType.Point Then
                 AddObject(rFile, New GeometryEntity(entType.Point, ZeroPt, Nothing, Nothing), c)
             Else
                 Dim tArc As GeometryEntity = FitCircleInsideProfile(iFile, pFile(i).Pt, pFile(i).dDir, CurCFG.VCarveWhichSide)
@@ -146,7 +146,7 @@ Partial Public Class VCarveControl
             If ai > 1 And GetDistance(curEnt.EndPt, iFile(ai).StartPt) > 0.0001 Then
                 'new pattern group
                 AddVector(pFile, pFile(cInd), pNdx)
-                AddVector(pFile, New dVector(4, ZeroPt, 0), pNdx)
+                AddVector(pFile, New dVector(entType.Point, ZeroPt, 0), pNdx)
                 sInd = ai
                 cInd = pNdx + 1
             End If
