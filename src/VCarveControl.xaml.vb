@@ -118,7 +118,7 @@ Partial Public Class VCarveControl
         Dim endEnt As GeometryEntity
         Dim curVec As New dVector(0, ZeroPt, 0)
         Dim pAng, eLen, eStep As Double, nAng As Double
-        Dim [eNum], ai As Integer
+        Dim nSteps, ai As Integer
         Dim pLen As Double
         Dim pStep As Double = CurCFG.VCarveStepLength
         Dim sInd As Integer = 1
@@ -178,8 +178,8 @@ Partial Public Class VCarveControl
             End If
             'position pattern start points along current profile entity
             'based on 'pStep' distance
-            [eNum] = Math.Truncate(pLen / pStep)
-            eStep = pLen / ([eNum] + 1)
+            nSteps = Math.Truncate(pLen / pStep)
+            eStep = pLen / (nSteps + 1)
             If pLen < pStep Then
                 'add pattern start point at center of line
                 curVec.Pt = curEnt.MidPoint
