@@ -289,8 +289,8 @@ Partial Public Class VCarveControl
         Dim Pt1 As New dPoint, Pt2 As New dPoint
         Dim bLine1 As GeometryEntity, bLine2 As GeometryEntity 'generated line objects
         Dim bistPt As dPoint
-        Dim minObj As GeometryEntity
-        Dim ccStep As Double
+        Dim bestArc As GeometryEntity
+        Dim bestRadius As Double
         For i = 1 To UBound(iFile)
             'test whether entity can cross/touch current arc
             If (GetDistance(iFile(i).StartPt, oArc.Center) - oArc.Radius) < -0.00001 Then
@@ -335,9 +335,9 @@ Partial Public Class VCarveControl
                             oArc.StartPt = ToPoint(bistPt.X + rMin, bistPt.Y)
                             oArc.EndPt = oArc.StartPt
                             If TestArc(ObjList, oArc) Then
-                                If oArc.Radius() > ccStep Then
-                                    minObj = oArc
-                                    ccStep = oArc.Radius()
+                                If oArc.Radius() > bestRadius Then
+                                    bestArc = oArc
+                                    bestRadius = oArc.Radius()
                                 End If
                             End If
                         End If
@@ -352,9 +352,9 @@ Partial Public Class VCarveControl
                             oArc.StartPt = ToPoint(bistPt.X + rMin, bistPt.Y)
                             oArc.EndPt = oArc.StartPt
                             If TestArc(ObjList, oArc) Then
-                                If oArc.Radius() > ccStep Then
-                                    minObj = oArc
-                                    ccStep = rMin
+                                If oArc.Radius() > bestRadius Then
+                                    bestArc = oArc
+                                    bestRadius = rMin
                                 End If
                             End If
                         End If
@@ -373,9 +373,9 @@ Partial Public Class VCarveControl
                             oArc.StartPt = ToPoint(midPt.X + rMin, midPt.Y)
                             oArc.EndPt = oArc.StartPt
                             If TestArc(ObjList, oArc) Then
-                                If oArc.Radius() > ccStep Then
-                                    minObj = oArc
-                                    ccStep = oArc.Radius
+                                If oArc.Radius() > bestRadius Then
+                                    bestArc = oArc
+                                    bestRadius = oArc.Radius
                                 End If
                             End If
                         End If
@@ -399,16 +399,16 @@ Partial Public Class VCarveControl
                         oArc.StartPt = ToPoint(bistPt.X + rMin, bistPt.Y)
                         oArc.EndPt = oArc.StartPt
                         If TestArc(ObjList, oArc) Then
-                            If oArc.Radius > ccStep Then
-                                minObj = oArc
-                                ccStep = oArc.Radius
+                            If oArc.Radius > bestRadius Then
+                                bestArc = oArc
+                                bestRadius = oArc.Radius
                             End If
                         End If
                     End If
                 End If
             End If
         Next
-        Return minObj
+        Return bestArc
     End Function
     ''' <summary>
     ''' Rejects the circle if any entity end point lies more than 0.00001 inside it, or if any
