@@ -681,13 +681,11 @@ Partial Public Class VCarveControl
     End Function
     Private Function MidPoint(sPt As dPoint, ePt As dPoint) As dPoint
         'return half way point between two supplied Pts
-        Dim hPt As dPoint = ToPoint((sPt.X + ePt.X) / 2, (sPt.Y + ePt.Y) / 2)
-        Return hPt
+        Return ToPoint((sPt.X + ePt.X) / 2, (sPt.Y + ePt.Y) / 2)
     End Function
     Private Function ToPoint(X As Double, Y As Double) As dPoint
         'return a new dPoint object with the supplied XY ordinates
-        Dim hPt As New dPoint(X, Y, 0)
-        Return hPt
+        Return New dPoint(X, Y, 0)
     End Function
     ''' <summary>
     ''' pDist is measured from StartPt, and values past the length give points beyond EndPt.
@@ -701,7 +699,6 @@ Partial Public Class VCarveControl
     End Function
     Private Function GetPointAtAngle(iPt As dPoint, iAngle As Double, iLength As Double) As dPoint
         'return a point based on iPt, iAngle and iLength values
-        Dim oPt = ToPoint(iPt.X + (Math.Cos(iAngle) * iLength), iPt.Y + Math.Sin(iAngle) * iLength)
-        Return oPt
+        Return ToPoint(iPt.X + (Math.Cos(iAngle) * iLength), iPt.Y + Math.Sin(iAngle) * iLength)
     End Function
 End Class
