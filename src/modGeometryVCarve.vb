@@ -40,9 +40,9 @@ Module modGeometryVCarve
         ' UBound 0 means only the unused slot 0 came back: prFile1 had no entities.
         If ChainCount = 0 Then Exit Sub
         MergeChains(ChainList)
-        Dim ABC(ChainCount) As VCarveControl
-        Dim nADone As Integer = 0
-        Dim pADone As Integer = 0
+        Dim CarveTasks(ChainCount) As VCarveControl
+        Dim nConverting As Integer = 0
+        Dim nStarted As Integer = 0
         Dim gIndex As Integer = 0
         Dim SW As Stopwatch, BW As Stopwatch
         Dim DoneFlag As Boolean = False
@@ -57,16 +57,16 @@ Module modGeometryVCarve
             ' Chains emptied by MergeChains keep only slot 0 (Length 1) and are skipped, so task
             ' numbers need not match chain numbers.
             If ChainList(n).gFile.Length > 1 Then
-                pADone += 1
-                ABC(pADone) = New VCarveControl
-                ABC(pADone).ToolDiameter = CurCFG.VCarveToolDiameter
-                ABC(pADone).StepLength = CurCFG.VCarveStepLength
-                ABC(pADone).ProfileData = ChainList(n).gFile
-                ABC(pADone).StartTask()
+                nStarted += 1
+                CarveTasks(nStarted) = New VCarveControl
+                CarveTasks(nStarted).ToolDiameter = CurCFG.VCarveToolDiameter
+                CarveTasks(nStarted).StepLength = CurCFG.VCarveStepLength
+                CarveTasks(nStarted).ProfileData = ChainList(n).gFile
+                CarveTasks(nStarted).StartTask()
             End If
         Next
-        ' From here ChainCount is the number of tasks started, which is how ABC is indexed.
-        ChainCount = pADone
+        ' From here ChainCount is the number of tasks started, which is how CarveTasks is indexed.
+        ChainCount = nStarted
         ' Every task is polled in a tight loop. The form is refreshed at most every 100 ms, and
         ' progress is the average of the task values.
         Do
@@ -78,8 +78,8 @@ Module modGeometryVCarve
             DoneFlag = True ' Check for thread terminations
             fProgress = 0
             For n = 1 To ChainCount
-                If ABC(n).TaskIsRunning Then DoneFlag = False
-                fProgress += ABC(n).TaskProgress
+                If CarveTasks(n).TaskIsRunning Then DoneFlag = False
+                fProgress += CarveTasks(n).TaskProgress
             Next n
             fProgress /= ChainCount
         Loop Until DoneFlag = True
@@ -87,8 +87,8 @@ Module modGeometryVCarve
         ' After a cancel nothing is added to gFile.
         If Not CancelOperation Then
             For n = 1 To ChainCount
-                nADone = n
-                bnFile = CalculateVCarveDepths(ABC(n).ResultData, CurCFG.VCarveToolAngle)
+                nConverting = n
+                bnFile = CalculateVCarveDepths(CarveTasks(n).ResultData, CurCFG.VCarveToolAngle)
                 RemoveCoLinear(bnFile, 0.0002)
                 CopyGeometry(bnFile, gFile)
             Next
@@ -101,8 +101,8 @@ Module modGeometryVCarve
 ErrHandler:
         frmProgress.Close()
         If Not CancelOperation And DoneFlag Then
-            For n = nADone + 1 To ChainCount
-                bnFile = CalculateVCarveDepths(ABC(n).ResultData, CurCFG.VCarveToolAngle)
+            For n = nConverting + 1 To ChainCount
+                bnFile = CalculateVCarveDepths(CarveTasks(n).ResultData, CurCFG.VCarveToolAngle)
                 RemoveCoLinear(bnFile, 0.0002)
                 CopyGeometry(bnFile, gFile)
             Next
