@@ -125,7 +125,7 @@ ErrHandler:
         ' Tangent of the half angle; the constant converts degrees to radians. For a 90° bit tan
         ' 45° = 1, so radius 0.5 gives depth -0.5. For 60°, tan 30° ≈ 0.577 and the same radius
         ' gives about -0.866.
-        Dim dHalfAngle As Double = Math.Tan(ToolAngle * RadCnvt * 0.5)
+        Dim dTanHalfAngle As Double = Math.Tan(ToolAngle * RadCnvt * 0.5)
         Dim bFirstObj As Boolean = True, gObj As GeometryEntity
         Dim dPrevPt As dPoint = New dPoint(0, 0, 0)
         Dim jFile(0) As GeometryEntity, nEnts As Integer = 0
@@ -143,7 +143,7 @@ ErrHandler:
                     ' Any tool type other than 0 or 1 leaves Z as Center's Z here, and dDepth at
                     ' its last value (0 at first).
                     If CurCFG.VCarveToolType = 0 Then 'V-Bit
-                        dPrevPt.Z = -(gObj.Radius / dHalfAngle)
+                        dPrevPt.Z = -(gObj.Radius / dTanHalfAngle)
                     ElseIf CurCFG.VCarveToolType = 1 Then 'Ball-nose
                         ' A sphere of radius R is r wide at depth R - sqrt(R² - r²). With R =
                         ' 0.125 and r = 0.1, sqrt(0.005625) = 0.075, so the depth is -0.05. When r
@@ -154,7 +154,7 @@ ErrHandler:
                     bFirstObj = False
                 Else 'Calculate cutter depth for this object end point
                     If CurCFG.VCarveToolType = 0 Then 'V-Bit
-                        dDepth = -(gObj.Radius() / dHalfAngle)
+                        dDepth = -(gObj.Radius() / dTanHalfAngle)
                     ElseIf CurCFG.VCarveToolType = 1 Then 'Ball-nose
                         dDepth = -(dRadius - Math.Sqrt(dRadius ^ 2 - gObj.Radius ^ 2))
                         If Double.IsNaN(dDepth) Then dDepth = -dRadius
