@@ -1077,7 +1077,7 @@ ErrHandler:
         ' Test if the specified point is inside the perimeter defined in iFile
         ' Looks like straight line test is successful as long as we have a fairly curvy
         ' profile.  Otherwise, the SweepAngle tests fail.
-        Dim n As Integer, gTestPtIndex As Double
+        Dim n As Integer, dInsideCount As Double
         Dim dA As Double
         Dim gTestLine As New GeometryEntity(entType.Feed, iPt, iPt)
 
@@ -1095,9 +1095,9 @@ ErrHandler:
             gTestLine.EndPt.X = gTestLine.StartPt.X + Math.Cos(dA) * 999999
             gTestLine.EndPt.Y = gTestLine.StartPt.Y + Math.Sin(dA) * 999999
             ' And 1 tests the crossing count for odd.
-            If NumProfileIntersections(gTestLine, iFile) And 1 Then gTestPtIndex += 1
+            If NumProfileIntersections(gTestLine, iFile) And 1 Then dInsideCount += 1
         Next
-        If (gTestPtIndex / 3) >= 0.5 Then
+        If (dInsideCount / 3) >= 0.5 Then
             Return True
         Else
             Return False
