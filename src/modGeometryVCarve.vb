@@ -1162,23 +1162,23 @@ ErrHandler:
     ''' with one (GetProfileIntersections treats 2 as a tangent touch). A candidate counts only if
     ''' it lies on both entities within tolerance.
     ''' </summary>
-    Public Function NumProfileIntersections(gObj As GeometryEntity, GFile() As GeometryEntity) As Integer
+    Public Function NumProfileIntersections(gObj As GeometryEntity, iFile() As GeometryEntity) As Integer
         'This function will return the number of intersections between the profile and object gObj
         Dim pPt2 As dPoint, pPt1 As dPoint
         Dim gLine1 As GeometryEntity, gLine2 As GeometryEntity
         Dim gArc1 As GeometryEntity, gArc2 As GeometryEntity
         Dim nSects As Integer = 0, n As Integer, nIntersects As Integer = 0
 
-        If UBound(GFile) < 1 Then Return 0
+        If UBound(iFile) < 1 Then Return 0
 
         Select Case gObj.Type
             Case entType.Feed, entType.Rapid
                 gLine1 = gObj
-                For n = 1 To UBound(GFile)
-                    Select Case GFile(n).Type
+                For n = 1 To UBound(iFile)
+                    Select Case iFile(n).Type
                         Case entType.Feed, entType.Rapid
                             'Test if line intersects the selected profile
-                            gLine2 = GFile(n)
+                            gLine2 = iFile(n)
                             ' Segments whose ends lie on one side of gLine1 are skipped before any
                             ' crossing is computed.
                             If Not (IsLeft(gLine1, gLine2.StartPt) = IsLeft(gLine1, gLine2.EndPt)) Then
@@ -1186,7 +1186,7 @@ ErrHandler:
                                 If PointOnLine(gLine1, pPt2, 0.0001) And PointOnLine(gLine2, pPt2, 0.0001) Then nIntersects += 1
                             End If
                         Case entType.CWArc, entType.CCWArc
-                            gArc1 = GFile(n)
+                            gArc1 = iFile(n)
                             nSects = GetLAIntersect(gLine1, gArc1, pPt2, pPt1)
                             If nSects = 1 Then
                                 If PointOnLine(gLine1, pPt2, 0.0002) And PointOnArc(gArc1, pPt2, 0.0002) Then nIntersects += 1
@@ -1200,11 +1200,11 @@ ErrHandler:
                 Next
             Case entType.CWArc, entType.CCWArc
                 gArc1 = gObj
-                For n = 1 To UBound(GFile)
-                    Select Case GFile(n).Type
+                For n = 1 To UBound(iFile)
+                    Select Case iFile(n).Type
                         ' With an arc as gObj, Rapid entities in the profile are not tested.
                         Case entType.Feed
-                            gLine1 = GFile(n)
+                            gLine1 = iFile(n)
                             nSects = GetLAIntersect(gLine1, gArc1, pPt2, pPt1)
                             If nSects = 1 Then
                                 If PointOnLine(gLine1, pPt2, 0.0002) And PointOnArc(gArc1, pPt2, 0.0002) Then nIntersects += 1
@@ -1215,7 +1215,7 @@ ErrHandler:
                                 End If
                             End If
                         Case entType.CWArc, entType.CCWArc
-                            gArc2 = GFile(n)
+                            gArc2 = iFile(n)
                             nSects = GetAAIntersect(gArc1, gArc2, pPt2, pPt1)
                             If nSects = 1 Then
                                 If PointOnArc(gArc1, pPt2, 0.0002) And PointOnArc(gArc2, pPt2, 0.0002) Then   'make sure Pt1 is on both arcs
