@@ -510,7 +510,7 @@ ErrHandler:
     ''' </summary>
     Public Sub ChainGeometry_Thread()
         Dim n As Integer, m As Integer, nDelta As Integer, bRevFlag As Boolean
-        Dim tpObj As GeometryEntity, [cObj] As GeometryEntity, fObj As GeometryEntity
+        Dim tpObj As GeometryEntity, candObj As GeometryEntity, fObj As GeometryEntity
         Dim spObj As GeometryEntity, bIndex As Integer, bFile() As GeometryEntity, dDist As Double
         Dim sDist As Double, sIndex As Integer, nObjs As Integer, tFile() As GeometryEntity
         Dim ddDist As Double, eDist As Double, eIndex As Integer
@@ -593,27 +593,27 @@ ErrHandler:
                 deDist = 1.0#
                 deIndex = -1
                 For m = myStartIndex To myEndIndex  'Search the object list for the matching object start/end point
-                    [cObj] = gFile(m)
-                    If Not [cObj].Selected Then
+                    candObj = gFile(m)
+                    If Not candObj.Selected Then
                         'Check for joining to the chain start
-                        dDist = GetDistance(spObj.StartPt, [cObj].StartPt)
+                        dDist = GetDistance(spObj.StartPt, candObj.StartPt)
                         If dDist < sDist Or sIndex < 0 Then
                             sDist = dDist
                             sIndex = m
                         End If
-                        dDist = GetDistance(spObj.StartPt, [cObj].EndPt)
+                        dDist = GetDistance(spObj.StartPt, candObj.EndPt)
                         If dDist < eDist Or eIndex < 0 Then
                             eDist = dDist
                             eIndex = m
                         End If
 
                         'Check for joining to the chain end
-                        dDist = GetDistance(tpObj.EndPt, [cObj].StartPt)
+                        dDist = GetDistance(tpObj.EndPt, candObj.StartPt)
                         If dDist < ddDist Or ddIndex < 0 Then
                             ddDist = dDist
                             ddIndex = m
                         End If
-                        dDist = GetDistance(tpObj.EndPt, [cObj].EndPt)
+                        dDist = GetDistance(tpObj.EndPt, candObj.EndPt)
                         If dDist < deDist Or deIndex < 0 Then
                             deDist = dDist
                             deIndex = m
