@@ -1630,15 +1630,15 @@ ErrHandler:
     ''' </summary>
     Public Sub SplitProfiles(ByRef iFile() As GeometryEntity, ByRef jFile() As GeometryEntity)
         'For each object in iFile, split any other objects that fall within its bounds.
-        Dim n As Integer, m As Integer, nTemp As dPoint, jTemp As dPoint, nObj As GeometryEntity
-        Dim sGeoCount As Integer, jFilegCount As Integer
+        Dim n As Integer, m As Integer, pPt1 As dPoint, pPt2 As dPoint, nObj As GeometryEntity
+        Dim iStartCount As Integer, jStartCount As Integer
         Dim refDuration As Single = 100
         Dim SW As Stopwatch
         SW = Stopwatch.StartNew()
 
         If Not IsGoodProfile(iFile) Or Not IsGoodProfile(jFile) Then Exit Sub
-        sGeoCount = UBound(iFile)
-        jFilegCount = UBound(jFile)
+        iStartCount = UBound(iFile)
+        jStartCount = UBound(jFile)
         For n = 1 To UBound(iFile)
             iFile(n).Selected = False
         Next
@@ -1651,26 +1651,26 @@ ErrHandler:
         n = 1
         Do
             For m = 1 To UBound(jFile)
-                Select Case NumObjectIntersections(iFile(n), jFile(m), nTemp, jTemp)
+                Select Case NumObjectIntersections(iFile(n), jFile(m), pPt1, pPt2)
                     Case 1
-                        If GetDistance(iFile(n).StartPt, nTemp) > 0.0001 And GetDistance(iFile(n).EndPt, nTemp) > 0.0001 Then
+                        If GetDistance(iFile(n).StartPt, pPt1) > 0.0001 And GetDistance(iFile(n).EndPt, pPt1) > 0.0001 Then
                             SplitTwoObjects(iFile(n), jFile(m), nObj)
                             InsertObject(iFile, nObj, n)
                         End If
                     Case 2  'Two intersections between iFile(n) and jFile(m)
-                        If GetDistance(iFile(n).StartPt, nTemp) < 0.0001 Then
-                            If GetDistance(iFile(n).EndPt, nTemp) > 0.0001 And GetDistance(iFile(n).EndPt, jTemp) > 0.0001 Then
+                        If GetDistance(iFile(n).StartPt, pPt1) < 0.0001 Then
+                            If GetDistance(iFile(n).EndPt, pPt1) > 0.0001 And GetDistance(iFile(n).EndPt, pPt2) > 0.0001 Then
                                 SplitTwoObjects(iFile(n), jFile(m), nObj)
                                 InsertObject(iFile, nObj, n)
                             End If
-                        ElseIf GetDistance(iFile(n).StartPt, jTemp) < 0.0001 Then
-                            If GetDistance(iFile(n).EndPt, nTemp) > 0.0001 And GetDistance(iFile(n).EndPt, jTemp) > 0.0001 Then
+                        ElseIf GetDistance(iFile(n).StartPt, pPt2) < 0.0001 Then
+                            If GetDistance(iFile(n).EndPt, pPt1) > 0.0001 And GetDistance(iFile(n).EndPt, pPt2) > 0.0001 Then
                                 SplitTwoObjects(iFile(n), jFile(m), nObj)
                                 InsertObject(iFile, nObj, n)
                             End If
                         Else
-                            If GetDistance(iFile(n).StartPt, nTemp) > 0.0001 And GetDistance(iFile(n).StartPt, jTemp) > 0.0001 Then
-                                If GetDistance(iFile(n).EndPt, nTemp) > 0.0001 And GetDistance(iFile(n).EndPt, jTemp) > 0.0001 Then
+                            If GetDistance(iFile(n).StartPt, pPt1) > 0.0001 And GetDistance(iFile(n).StartPt, pPt2) > 0.0001 Then
+                                If GetDistance(iFile(n).EndPt, pPt1) > 0.0001 And GetDistance(iFile(n).EndPt, pPt2) > 0.0001 Then
                                     SplitTwoObjects(iFile(n), jFile(m), nObj)
                                     InsertObject(iFile, nObj, n)
                                 End If
@@ -1681,7 +1681,7 @@ ErrHandler:
             n += 1
             If n > UBound(iFile) Then Exit Do
             ' Passing five times the starting count stops the pass, bounding repeated splitting.
-            If UBound(iFile) > sGeoCount * 5 Then
+            If UBound(iFile) > iStartCount * 5 Then
                 Exit Do
             End If
             If SW.ElapsedMilliseconds > refDuration Then
@@ -1692,14 +1692,14 @@ ErrHandler:
         m = 1
         Do
             For n = 1 To UBound(iFile)
-                Select Case NumObjectIntersections(jFile(m), iFile(n), nTemp, jTemp)
+                Select Case NumObjectIntersections(jFile(m), iFile(n), pPt1, pPt2)
                     Case 1
-                        If GetDistance(jFile(m).EndPt, nTemp) > 0.0001 And GetDistance(jFile(m).StartPt, nTemp) > 0.0001 Then
+                        If GetDistance(jFile(m).EndPt, pPt1) > 0.0001 And GetDistance(jFile(m).StartPt, pPt1) > 0.0001 Then
                             SplitTwoObjects(jFile(m), iFile(n), nObj)
                             InsertObject(jFile, nObj, m)
                         End If
                     Case 2  'Two intersections between iFile(n) and jFile(m)
-                        If GetDistance(jFile(m).EndPt, nTemp) > 0.0001 And GetDistance(jFile(m).EndPt, jTemp) > 0.0001 Then
+                        If GetDistance(jFile(m).EndPt, pPt1) > 0.0001 And GetDistance(jFile(m).EndPt, pPt2) > 0.0001 Then
                             SplitTwoObjects(jFile(m), iFile(n), nObj)
                             InsertObject(jFile, nObj, m)
                         End If
@@ -1707,7 +1707,7 @@ ErrHandler:
             Next
             m += 1
             If m > UBound(jFile) Then Exit Do
-            If UBound(jFile) > jFilegCount * 5 Then
+            If UBound(jFile) > jStartCount * 5 Then
                 Exit Do
             End If
             If SW.ElapsedMilliseconds > refDuration Then
