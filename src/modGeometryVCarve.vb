@@ -24,20 +24,20 @@ Module modGeometryVCarve
     Private myStartIndex As Integer, myEndIndex As Integer
     Private mySelectState As Boolean
     Public MaxJoinDistance As Double
-    Public prFile1() As GeometryEntity
+    Public VCarveProfile() As GeometryEntity
     Public tPath() As GeometryEntity
 
     ''' <summary>
-    ''' Splits prFile1 into chains and folds each first-level inner chain into its container. It
+    ''' Splits VCarveProfile into chains and folds each first-level inner chain into its container. It
     ''' then runs one VCarveControl task per non-empty chain at once, waits for all of them, and
     ''' turns each result into depth-set feeds appended to gFile.
     ''' </summary>
     Public Sub GenerateVCarvePoints()
         On Error GoTo ErrHandler
         Dim ChainList() As ChainArrayStruct
-        ChainList = SeperateChains(prFile1)
+        ChainList = SeperateChains(VCarveProfile)
         Dim ChainCount As Integer = UBound(ChainList)
-        ' UBound 0 means only the unused slot 0 came back: prFile1 had no entities.
+        ' UBound 0 means only the unused slot 0 came back: VCarveProfile had no entities.
         If ChainCount = 0 Then Exit Sub
         MergeChains(ChainList)
         Dim CarveTasks(ChainCount) As VCarveControl
