@@ -621,16 +621,15 @@ ExitDraw:
                 Y = (gObj.StartPt.Y + gObj.EndPt.Y) / 2                             'part of an arc or circle
             Case entType.CWArc, entType.CCWArc
                 If gObj.Type = entType.CWArc Then                                   'find angle of end point halfway around
-                    ' Radius receives an angle here: the start angle moved half the sweep in the
-                    ' arc's direction. vAngle below receives the distance from Center, and
-                    ' together they give the arc's midpoint.
-                    Radius = GetAngle(gObj.Center, gObj.StartPt) - GetSweepAngle(gObj) / 2   'return is from center to start point
+                    ' vAngle is the start angle moved half the sweep in the arc's direction.
+                    ' With Radius, the distance from Center below, it gives the arc's midpoint.
+                    vAngle = GetAngle(gObj.Center, gObj.StartPt) - GetSweepAngle(gObj) / 2   'return is from center to start point
                 Else
-                    Radius = GetAngle(gObj.Center, gObj.StartPt) + GetSweepAngle(gObj) / 2   'return is from center to start point
+                    vAngle = GetAngle(gObj.Center, gObj.StartPt) + GetSweepAngle(gObj) / 2   'return is from center to start point
                 End If
-                vAngle = GetDistance(gObj.Center, gObj.StartPt)                      'returns distance from center to start point
-                X = gObj.Center.X + Math.Cos(Radius) * vAngle                        'return to center point around angle
-                Y = gObj.Center.Y + Math.Sin(Radius) * vAngle
+                Radius = GetDistance(gObj.Center, gObj.StartPt)                      'returns distance from center to start point
+                X = gObj.Center.X + Math.Cos(vAngle) * Radius                        'return to center point around angle
+                Y = gObj.Center.Y + Math.Sin(vAngle) * Radius
                 ' rx1 and ry1 become a point one radius away along the tangent, behind the
                 ' direction of travel. The angle from this point to the midpoint is therefore the
                 ' travel direction.
