@@ -1150,10 +1150,10 @@ ExitDraw:
         ' 2 as GrTranslate requires.
         VP.CP.X = CSng((gExtents.mP.X + gExtents.pP.X) / 2)                         'set viewport center from scaled extents
         VP.CP.Y = CSng((gExtents.mP.Y + gExtents.pP.Y) / 2)                         'set viewport center from scaled extents
-        VP.Left = CSng(VP.CP.X - VP.Width / 2)                                      'set viewport left and top coords
-        VP.Right = CSng(VP.Left + VP.Width)                                         'set viewport right edge coord
-        VP.Top = CSng(VP.CP.Y - VP.Height / 2)
-        VP.Bottom = CSng(VP.Top + VP.Height)
+        VP.Left = VP.CP.X - VP.Width / 2                                            'set viewport left and top coords
+        VP.Right = VP.Left + VP.Width                                               'set viewport right edge coord
+        VP.Top = VP.CP.Y - VP.Height / 2
+        VP.Bottom = VP.Top + VP.Height
         VP.Scale = CSng(tS)                                                         'set viewport scale
 
         ' Geometry units per pixel, the reciprocal of Scale.
