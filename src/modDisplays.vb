@@ -137,7 +137,7 @@ Module modDisplays
                 fHeight = "352"
             Case "frmlayers"
                 fLeft = "10"
-                fTop = CStr(356)
+                fTop = "356"
                 fWidth = "339"
                 ' On a 1080-pixel-high primary screen this gives 1080 - 396 = 684.
                 fHeight = CStr(yMax - (326 + 70))
