@@ -100,7 +100,7 @@ Partial Public Class VCarveControl
             End If
             ' gType 4 vectors mark a break between outline groups. They become a point entity at
             ' ZeroPt in the results rather than a fitted circle.
-            If pFile(i).gType = 4 Then
+            If pFile(i).gType = entType.Point Then
                 AddObject(rFile, New GeometryEntity(entType.Point, ZeroPt, Nothing, Nothing), c)
             Else
                 Dim tArc As GeometryEntity = FitCircleInsideProfile(iFile, pFile(i).Pt, pFile(i).dDir, CurCFG.VCarveWhichSide)
@@ -118,7 +118,7 @@ Partial Public Class VCarveControl
         Dim endEnt As GeometryEntity
         Dim curVec As New dVector(0, ZeroPt, 0)
         Dim pAng, eLen, eStep As Double, nAng As Double
-        Dim [eNum], ai As Integer
+        Dim nSteps, ai As Integer
         Dim pLen As Double
         Dim pStep As Double = CurCFG.VCarveStepLength
         Dim sInd As Integer = 1
@@ -146,7 +146,7 @@ Partial Public Class VCarveControl
             If ai > 1 And GetDistance(curEnt.EndPt, iFile(ai).StartPt) > 0.0001 Then
                 'new pattern group
                 AddVector(pFile, pFile(cInd), pNdx)
-                AddVector(pFile, New dVector(4, ZeroPt, 0), pNdx)
+                AddVector(pFile, New dVector(entType.Point, ZeroPt, 0), pNdx)
                 sInd = ai
                 cInd = pNdx + 1
             End If
@@ -158,9 +158,9 @@ Partial Public Class VCarveControl
             ' Start directions point 90° right of the direction of travel for side 2 and 90° left
             ' for side 3. Any other side value leaves dDir as it was.
             If CurCFG.VCarveWhichSide = 2 Then
-                curVec.dDir = pAng - (1.5707963267949)
+                curVec.dDir = pAng - hPI
             ElseIf CurCFG.VCarveWhichSide = 3 Then
-                curVec.dDir = pAng + (1.5707963267949)
+                curVec.dDir = pAng + hPI
             End If
             'does current entity connect to profile start ?
             If ai < UBound(iFile) Then
@@ -178,8 +178,8 @@ Partial Public Class VCarveControl
             End If
             'position pattern start points along current profile entity
             'based on 'pStep' distance
-            [eNum] = Math.Truncate(pLen / pStep)
-            eStep = pLen / ([eNum] + 1)
+            nSteps = Math.Truncate(pLen / pStep)
+            eStep = pLen / (nSteps + 1)
             If pLen < pStep Then
                 'add pattern start point at center of line
                 curVec.Pt = curEnt.MidPoint
@@ -244,13 +244,13 @@ Partial Public Class VCarveControl
                 If CurCFG.VCarveWhichSide = 2 Then
                     'convex arc
                     For nAng = pAng1 To pAng2 Step pDir
-                        curVec.dDir = nAng - (1.5707963267949)
+                        curVec.dDir = nAng - hPI
                         AddVector(pFile, curVec, pNdx)
                     Next
                 Else
                     'concave arc
                     For nAng = pAng1 To pAng2 Step pDir
-                        curVec.dDir = nAng + (1.5707963267949)
+                        curVec.dDir = nAng + hPI
                         AddVector(pFile, curVec, pNdx)
                     Next
                 End If
@@ -279,18 +279,18 @@ Partial Public Class VCarveControl
         bisL2.EndPt = GetPointAtAngle(iPt, iAngle, rMax)
         If profileDir = 2 Then
             'convex arc in 'iAngle' direction
-            bisL1.EndPt = GetPointAtAngle(iPt, iAngle + (1.5707963267949), rMax)
+            bisL1.EndPt = GetPointAtAngle(iPt, iAngle + hPI, rMax)
         ElseIf profileDir = 3 Then
             'concave arc in 'iAngle' direction
-            bisL1.EndPt = GetPointAtAngle(iPt, iAngle - (1.5707963267949), rMax)
+            bisL1.EndPt = GetPointAtAngle(iPt, iAngle - hPI, rMax)
         End If
         ' Start and end are the same point on the circle, which PointOnArc reads as a full circle.
         Dim oArc As New GeometryEntity(entType.CWArc, ToPoint(bisL2.EndPt.X + rMin, bisL2.EndPt.Y), ToPoint(bisL2.EndPt.X + rMin, bisL2.EndPt.Y), bisL2.EndPt)
         Dim Pt1 As New dPoint, Pt2 As New dPoint
         Dim bLine1 As GeometryEntity, bLine2 As GeometryEntity 'generated line objects
         Dim bistPt As dPoint
-        Dim minObj As GeometryEntity
-        Dim ccStep As Double
+        Dim bestArc As GeometryEntity
+        Dim bestRadius As Double
         For i = 1 To UBound(iFile)
             'test whether entity can cross/touch current arc
             If (GetDistance(iFile(i).StartPt, oArc.Center) - oArc.Radius) < -0.00001 Then
@@ -335,9 +335,9 @@ Partial Public Class VCarveControl
                             oArc.StartPt = ToPoint(bistPt.X + rMin, bistPt.Y)
                             oArc.EndPt = oArc.StartPt
                             If TestArc(ObjList, oArc) Then
-                                If oArc.Radius() > ccStep Then
-                                    minObj = oArc
-                                    ccStep = oArc.Radius()
+                                If oArc.Radius() > bestRadius Then
+                                    bestArc = oArc
+                                    bestRadius = oArc.Radius()
                                 End If
                             End If
                         End If
@@ -352,9 +352,9 @@ Partial Public Class VCarveControl
                             oArc.StartPt = ToPoint(bistPt.X + rMin, bistPt.Y)
                             oArc.EndPt = oArc.StartPt
                             If TestArc(ObjList, oArc) Then
-                                If oArc.Radius() > ccStep Then
-                                    minObj = oArc
-                                    ccStep = rMin
+                                If oArc.Radius() > bestRadius Then
+                                    bestArc = oArc
+                                    bestRadius = rMin
                                 End If
                             End If
                         End If
@@ -373,9 +373,9 @@ Partial Public Class VCarveControl
                             oArc.StartPt = ToPoint(midPt.X + rMin, midPt.Y)
                             oArc.EndPt = oArc.StartPt
                             If TestArc(ObjList, oArc) Then
-                                If oArc.Radius() > ccStep Then
-                                    minObj = oArc
-                                    ccStep = oArc.Radius
+                                If oArc.Radius() > bestRadius Then
+                                    bestArc = oArc
+                                    bestRadius = oArc.Radius
                                 End If
                             End If
                         End If
@@ -399,16 +399,16 @@ Partial Public Class VCarveControl
                         oArc.StartPt = ToPoint(bistPt.X + rMin, bistPt.Y)
                         oArc.EndPt = oArc.StartPt
                         If TestArc(ObjList, oArc) Then
-                            If oArc.Radius > ccStep Then
-                                minObj = oArc
-                                ccStep = oArc.Radius
+                            If oArc.Radius > bestRadius Then
+                                bestArc = oArc
+                                bestRadius = oArc.Radius
                             End If
                         End If
                     End If
                 End If
             End If
         Next
-        Return minObj
+        Return bestArc
     End Function
     ''' <summary>
     ''' Rejects the circle if any entity end point lies more than 0.00001 inside it, or if any
@@ -681,13 +681,11 @@ Partial Public Class VCarveControl
     End Function
     Private Function MidPoint(sPt As dPoint, ePt As dPoint) As dPoint
         'return half way point between two supplied Pts
-        Dim hPt As dPoint = ToPoint((sPt.X + ePt.X) / 2, (sPt.Y + ePt.Y) / 2)
-        Return hPt
+        Return ToPoint((sPt.X + ePt.X) / 2, (sPt.Y + ePt.Y) / 2)
     End Function
     Private Function ToPoint(X As Double, Y As Double) As dPoint
         'return a new dPoint object with the supplied XY ordinates
-        Dim hPt As New dPoint(X, Y, 0)
-        Return hPt
+        Return New dPoint(X, Y, 0)
     End Function
     ''' <summary>
     ''' pDist is measured from StartPt, and values past the length give points beyond EndPt.
@@ -701,7 +699,6 @@ Partial Public Class VCarveControl
     End Function
     Private Function GetPointAtAngle(iPt As dPoint, iAngle As Double, iLength As Double) As dPoint
         'return a point based on iPt, iAngle and iLength values
-        Dim oPt = ToPoint(iPt.X + (Math.Cos(iAngle) * iLength), iPt.Y + Math.Sin(iAngle) * iLength)
-        Return oPt
+        Return ToPoint(iPt.X + (Math.Cos(iAngle) * iLength), iPt.Y + Math.Sin(iAngle) * iLength)
     End Function
 End Class

@@ -24,25 +24,25 @@ Module modGeometryVCarve
     Private myStartIndex As Integer, myEndIndex As Integer
     Private mySelectState As Boolean
     Public MaxJoinDistance As Double
-    Public prFile1() As GeometryEntity
+    Public VCarveProfile() As GeometryEntity
     Public tPath() As GeometryEntity
 
     ''' <summary>
-    ''' Splits prFile1 into chains and folds each first-level inner chain into its container. It
+    ''' Splits VCarveProfile into chains and folds each first-level inner chain into its container. It
     ''' then runs one VCarveControl task per non-empty chain at once, waits for all of them, and
     ''' turns each result into depth-set feeds appended to gFile.
     ''' </summary>
     Public Sub GenerateVCarvePoints()
         On Error GoTo ErrHandler
         Dim ChainList() As ChainArrayStruct
-        ChainList = SeperateChains(prFile1)
+        ChainList = SeperateChains(VCarveProfile)
         Dim ChainCount As Integer = UBound(ChainList)
-        ' UBound 0 means only the unused slot 0 came back: prFile1 had no entities.
+        ' UBound 0 means only the unused slot 0 came back: VCarveProfile had no entities.
         If ChainCount = 0 Then Exit Sub
         MergeChains(ChainList)
-        Dim ABC(ChainCount) As VCarveControl
-        Dim nADone As Integer = 0
-        Dim pADone As Integer = 0
+        Dim CarveTasks(ChainCount) As VCarveControl
+        Dim nConverting As Integer = 0
+        Dim nStarted As Integer = 0
         Dim gIndex As Integer = 0
         Dim SW As Stopwatch, BW As Stopwatch
         Dim DoneFlag As Boolean = False
@@ -57,16 +57,16 @@ Module modGeometryVCarve
             ' Chains emptied by MergeChains keep only slot 0 (Length 1) and are skipped, so task
             ' numbers need not match chain numbers.
             If ChainList(n).gFile.Length > 1 Then
-                pADone += 1
-                ABC(pADone) = New VCarveControl
-                ABC(pADone).ToolDiameter = CurCFG.VCarveToolDiameter
-                ABC(pADone).StepLength = CurCFG.VCarveStepLength
-                ABC(pADone).ProfileData = ChainList(n).gFile
-                ABC(pADone).StartTask()
+                nStarted += 1
+                CarveTasks(nStarted) = New VCarveControl
+                CarveTasks(nStarted).ToolDiameter = CurCFG.VCarveToolDiameter
+                CarveTasks(nStarted).StepLength = CurCFG.VCarveStepLength
+                CarveTasks(nStarted).ProfileData = ChainList(n).gFile
+                CarveTasks(nStarted).StartTask()
             End If
         Next
-        ' From here ChainCount is the number of tasks started, which is how ABC is indexed.
-        ChainCount = pADone
+        ' From here ChainCount is the number of tasks started, which is how CarveTasks is indexed.
+        ChainCount = nStarted
         ' Every task is polled in a tight loop. The form is refreshed at most every 100 ms, and
         ' progress is the average of the task values.
         Do
@@ -78,8 +78,8 @@ Module modGeometryVCarve
             DoneFlag = True ' Check for thread terminations
             fProgress = 0
             For n = 1 To ChainCount
-                If ABC(n).TaskIsRunning Then DoneFlag = False
-                fProgress += ABC(n).TaskProgress
+                If CarveTasks(n).TaskIsRunning Then DoneFlag = False
+                fProgress += CarveTasks(n).TaskProgress
             Next n
             fProgress /= ChainCount
         Loop Until DoneFlag = True
@@ -87,8 +87,8 @@ Module modGeometryVCarve
         ' After a cancel nothing is added to gFile.
         If Not CancelOperation Then
             For n = 1 To ChainCount
-                nADone = n
-                bnFile = CalculateVCarveDepths(ABC(n).ResultData, CurCFG.VCarveToolAngle)
+                nConverting = n
+                bnFile = CalculateVCarveDepths(CarveTasks(n).ResultData, CurCFG.VCarveToolAngle)
                 RemoveCoLinear(bnFile, 0.0002)
                 CopyGeometry(bnFile, gFile)
             Next
@@ -101,8 +101,8 @@ Module modGeometryVCarve
 ErrHandler:
         frmProgress.Close()
         If Not CancelOperation And DoneFlag Then
-            For n = nADone + 1 To ChainCount
-                bnFile = CalculateVCarveDepths(ABC(n).ResultData, CurCFG.VCarveToolAngle)
+            For n = nConverting + 1 To ChainCount
+                bnFile = CalculateVCarveDepths(CarveTasks(n).ResultData, CurCFG.VCarveToolAngle)
                 RemoveCoLinear(bnFile, 0.0002)
                 CopyGeometry(bnFile, gFile)
             Next
@@ -125,7 +125,7 @@ ErrHandler:
         ' Tangent of the half angle; the constant converts degrees to radians. For a 90° bit tan
         ' 45° = 1, so radius 0.5 gives depth -0.5. For 60°, tan 30° ≈ 0.577 and the same radius
         ' gives about -0.866.
-        Dim dHalfAngle As Double = Math.Tan(ToolAngle * 0.0174532925199433 * 0.5)
+        Dim dTanHalfAngle As Double = Math.Tan(ToolAngle * RadCnvt * 0.5)
         Dim bFirstObj As Boolean = True, gObj As GeometryEntity
         Dim dPrevPt As dPoint = New dPoint(0, 0, 0)
         Dim jFile(0) As GeometryEntity, nEnts As Integer = 0
@@ -143,7 +143,7 @@ ErrHandler:
                     ' Any tool type other than 0 or 1 leaves Z as Center's Z here, and dDepth at
                     ' its last value (0 at first).
                     If CurCFG.VCarveToolType = 0 Then 'V-Bit
-                        dPrevPt.Z = -(gObj.Radius / dHalfAngle)
+                        dPrevPt.Z = -(gObj.Radius / dTanHalfAngle)
                     ElseIf CurCFG.VCarveToolType = 1 Then 'Ball-nose
                         ' A sphere of radius R is r wide at depth R - sqrt(R² - r²). With R =
                         ' 0.125 and r = 0.1, sqrt(0.005625) = 0.075, so the depth is -0.05. When r
@@ -154,7 +154,7 @@ ErrHandler:
                     bFirstObj = False
                 Else 'Calculate cutter depth for this object end point
                     If CurCFG.VCarveToolType = 0 Then 'V-Bit
-                        dDepth = -(gObj.Radius() / dHalfAngle)
+                        dDepth = -(gObj.Radius() / dTanHalfAngle)
                     ElseIf CurCFG.VCarveToolType = 1 Then 'Ball-nose
                         dDepth = -(dRadius - Math.Sqrt(dRadius ^ 2 - gObj.Radius ^ 2))
                         If Double.IsNaN(dDepth) Then dDepth = -dRadius
@@ -414,13 +414,13 @@ ErrHandler:
         If Not IsGoodProfile(iFile) Then Return GiftWrapResult.FAIL
         For n = 1 To UBound(iFile)
             If n < UBound(iFile) Then
-                m = (GetAngle(iFile(n).EndPt, iFile(n + 1).EndPt) - GetAngle(iFile(n).EndPt, iFile(n).StartPt)) / 0.0174532925199433
+                m = (GetAngle(iFile(n).EndPt, iFile(n + 1).EndPt) - GetAngle(iFile(n).EndPt, iFile(n).StartPt)) / RadCnvt
                 If m < 0 Then m += 360
                 CCW_Ang += m
                 CW_Ang += (360 - m)
             Else
                 ' The last vertex joins to the end of entity 1, treating the chain as closed.
-                m = (GetAngle(iFile(n).EndPt, iFile(1).EndPt) - GetAngle(iFile(n).EndPt, iFile(n).StartPt)) / 0.0174532925199433
+                m = (GetAngle(iFile(n).EndPt, iFile(1).EndPt) - GetAngle(iFile(n).EndPt, iFile(n).StartPt)) / RadCnvt
                 If m < 0 Then m += 360
                 CCW_Ang += m
                 CW_Ang += (360 - m)
@@ -510,7 +510,7 @@ ErrHandler:
     ''' </summary>
     Public Sub ChainGeometry_Thread()
         Dim n As Integer, m As Integer, nDelta As Integer, bRevFlag As Boolean
-        Dim tpObj As GeometryEntity, [cObj] As GeometryEntity, fObj As GeometryEntity
+        Dim tpObj As GeometryEntity, candObj As GeometryEntity, fObj As GeometryEntity
         Dim spObj As GeometryEntity, bIndex As Integer, bFile() As GeometryEntity, dDist As Double
         Dim sDist As Double, sIndex As Integer, nObjs As Integer, tFile() As GeometryEntity
         Dim ddDist As Double, eDist As Double, eIndex As Integer
@@ -593,27 +593,27 @@ ErrHandler:
                 deDist = 1.0#
                 deIndex = -1
                 For m = myStartIndex To myEndIndex  'Search the object list for the matching object start/end point
-                    [cObj] = gFile(m)
-                    If Not [cObj].Selected Then
+                    candObj = gFile(m)
+                    If Not candObj.Selected Then
                         'Check for joining to the chain start
-                        dDist = GetDistance(spObj.StartPt, [cObj].StartPt)
+                        dDist = GetDistance(spObj.StartPt, candObj.StartPt)
                         If dDist < sDist Or sIndex < 0 Then
                             sDist = dDist
                             sIndex = m
                         End If
-                        dDist = GetDistance(spObj.StartPt, [cObj].EndPt)
+                        dDist = GetDistance(spObj.StartPt, candObj.EndPt)
                         If dDist < eDist Or eIndex < 0 Then
                             eDist = dDist
                             eIndex = m
                         End If
 
                         'Check for joining to the chain end
-                        dDist = GetDistance(tpObj.EndPt, [cObj].StartPt)
+                        dDist = GetDistance(tpObj.EndPt, candObj.StartPt)
                         If dDist < ddDist Or ddIndex < 0 Then
                             ddDist = dDist
                             ddIndex = m
                         End If
-                        dDist = GetDistance(tpObj.EndPt, [cObj].EndPt)
+                        dDist = GetDistance(tpObj.EndPt, candObj.EndPt)
                         If dDist < deDist Or deIndex < 0 Then
                             deDist = dDist
                             deIndex = m
@@ -933,7 +933,7 @@ ErrHandler:
         ' Step angle for chord height h is 2·acos((R - h)/R). For R = 1 and h = 0.01, acos(0.99) ≈
         ' 0.1415, giving steps of about 0.283 rad, about 22 per full turn.
         dAngleIncr = Math.Abs(2 * ArcCosine(((dRadius - dAngleIncr) / dRadius)))
-        If dAngleIncr = 0 Then dAngleIncr = 0.0174532925199433 '1 degree
+        If dAngleIncr = 0 Then dAngleIncr = RadCnvt '1 degree
         ' The first feed starts exactly at the arc start; the first computed point is one step in.
         gObj.EndPt = iObj.StartPt
         If gObj.Type = entType.CWArc Then
@@ -951,7 +951,7 @@ ErrHandler:
                     iFile(nObjIndex).Type = entType.Feed
                     dAngle -= dAngleIncr
                 Loop
-                dAngle += 6.28318530717959
+                dAngle += TwoPI
             End If
             Do While Not dAngle < dEndAngle
                 gObj.StartPt = gObj.EndPt
@@ -970,7 +970,7 @@ ErrHandler:
             ' Counter-clockwise mirror: a sweep passing 2π walks up to 2π, then carries on from 0.
             ' Equal angles again give a full circle.
             If dStartAngle >= dEndAngle Then
-                Do While Not dAngle > 6.28318530717959
+                Do While Not dAngle > TwoPI
                     gObj.StartPt = gObj.EndPt
                     gObj.EndPt.X = gObj.Center.X + Math.Cos(dAngle) * dRadius
                     gObj.EndPt.Y = gObj.Center.Y + Math.Sin(dAngle) * dRadius
@@ -982,7 +982,7 @@ ErrHandler:
                     iFile(nObjIndex).Type = entType.Feed
                     dAngle += dAngleIncr
                 Loop
-                dAngle -= 6.28318530717959
+                dAngle -= TwoPI
             End If
             Do While Not dAngle > dEndAngle
                 gObj.StartPt = gObj.EndPt
@@ -1077,7 +1077,7 @@ ErrHandler:
         ' Test if the specified point is inside the perimeter defined in iFile
         ' Looks like straight line test is successful as long as we have a fairly curvy
         ' profile.  Otherwise, the SweepAngle tests fail.
-        Dim n As Integer, gTestPtIndex As Double
+        Dim n As Integer, dInsideCount As Double
         Dim dA As Double
         Dim gTestLine As New GeometryEntity(entType.Feed, iPt, iPt)
 
@@ -1091,13 +1091,13 @@ ErrHandler:
         Randomize()
 
         For n = 1 To 3
-            dA = Rnd() * 6.28318530717959
+            dA = Rnd() * TwoPI
             gTestLine.EndPt.X = gTestLine.StartPt.X + Math.Cos(dA) * 999999
             gTestLine.EndPt.Y = gTestLine.StartPt.Y + Math.Sin(dA) * 999999
             ' And 1 tests the crossing count for odd.
-            If NumProfileIntersections(gTestLine, iFile) And 1 Then gTestPtIndex += 1
+            If NumProfileIntersections(gTestLine, iFile) And 1 Then dInsideCount += 1
         Next
-        If (gTestPtIndex / 3) >= 0.5 Then
+        If (dInsideCount / 3) >= 0.5 Then
             Return True
         Else
             Return False
@@ -1162,23 +1162,23 @@ ErrHandler:
     ''' with one (GetProfileIntersections treats 2 as a tangent touch). A candidate counts only if
     ''' it lies on both entities within tolerance.
     ''' </summary>
-    Public Function NumProfileIntersections(gObj As GeometryEntity, GFile() As GeometryEntity) As Integer
+    Public Function NumProfileIntersections(gObj As GeometryEntity, iFile() As GeometryEntity) As Integer
         'This function will return the number of intersections between the profile and object gObj
         Dim pPt2 As dPoint, pPt1 As dPoint
         Dim gLine1 As GeometryEntity, gLine2 As GeometryEntity
         Dim gArc1 As GeometryEntity, gArc2 As GeometryEntity
         Dim nSects As Integer = 0, n As Integer, nIntersects As Integer = 0
 
-        If UBound(GFile) < 1 Then Return 0
+        If UBound(iFile) < 1 Then Return 0
 
         Select Case gObj.Type
             Case entType.Feed, entType.Rapid
                 gLine1 = gObj
-                For n = 1 To UBound(GFile)
-                    Select Case GFile(n).Type
+                For n = 1 To UBound(iFile)
+                    Select Case iFile(n).Type
                         Case entType.Feed, entType.Rapid
                             'Test if line intersects the selected profile
-                            gLine2 = GFile(n)
+                            gLine2 = iFile(n)
                             ' Segments whose ends lie on one side of gLine1 are skipped before any
                             ' crossing is computed.
                             If Not (IsLeft(gLine1, gLine2.StartPt) = IsLeft(gLine1, gLine2.EndPt)) Then
@@ -1186,7 +1186,7 @@ ErrHandler:
                                 If PointOnLine(gLine1, pPt2, 0.0001) And PointOnLine(gLine2, pPt2, 0.0001) Then nIntersects += 1
                             End If
                         Case entType.CWArc, entType.CCWArc
-                            gArc1 = GFile(n)
+                            gArc1 = iFile(n)
                             nSects = GetLAIntersect(gLine1, gArc1, pPt2, pPt1)
                             If nSects = 1 Then
                                 If PointOnLine(gLine1, pPt2, 0.0002) And PointOnArc(gArc1, pPt2, 0.0002) Then nIntersects += 1
@@ -1200,11 +1200,11 @@ ErrHandler:
                 Next
             Case entType.CWArc, entType.CCWArc
                 gArc1 = gObj
-                For n = 1 To UBound(GFile)
-                    Select Case GFile(n).Type
+                For n = 1 To UBound(iFile)
+                    Select Case iFile(n).Type
                         ' With an arc as gObj, Rapid entities in the profile are not tested.
                         Case entType.Feed
-                            gLine1 = GFile(n)
+                            gLine1 = iFile(n)
                             nSects = GetLAIntersect(gLine1, gArc1, pPt2, pPt1)
                             If nSects = 1 Then
                                 If PointOnLine(gLine1, pPt2, 0.0002) And PointOnArc(gArc1, pPt2, 0.0002) Then nIntersects += 1
@@ -1215,7 +1215,7 @@ ErrHandler:
                                 End If
                             End If
                         Case entType.CWArc, entType.CCWArc
-                            gArc2 = GFile(n)
+                            gArc2 = iFile(n)
                             nSects = GetAAIntersect(gArc1, gArc2, pPt2, pPt1)
                             If nSects = 1 Then
                                 If PointOnArc(gArc1, pPt2, 0.0002) And PointOnArc(gArc2, pPt2, 0.0002) Then   'make sure Pt1 is on both arcs
@@ -1630,15 +1630,15 @@ ErrHandler:
     ''' </summary>
     Public Sub SplitProfiles(ByRef iFile() As GeometryEntity, ByRef jFile() As GeometryEntity)
         'For each object in iFile, split any other objects that fall within its bounds.
-        Dim n As Integer, m As Integer, nTemp As dPoint, jTemp As dPoint, nObj As GeometryEntity
-        Dim sGeoCount As Integer, jFilegCount As Integer
+        Dim n As Integer, m As Integer, pPt1 As dPoint, pPt2 As dPoint, nObj As GeometryEntity
+        Dim iStartCount As Integer, jStartCount As Integer
         Dim refDuration As Single = 100
         Dim SW As Stopwatch
         SW = Stopwatch.StartNew()
 
         If Not IsGoodProfile(iFile) Or Not IsGoodProfile(jFile) Then Exit Sub
-        sGeoCount = UBound(iFile)
-        jFilegCount = UBound(jFile)
+        iStartCount = UBound(iFile)
+        jStartCount = UBound(jFile)
         For n = 1 To UBound(iFile)
             iFile(n).Selected = False
         Next
@@ -1651,26 +1651,26 @@ ErrHandler:
         n = 1
         Do
             For m = 1 To UBound(jFile)
-                Select Case NumObjectIntersections(iFile(n), jFile(m), nTemp, jTemp)
+                Select Case NumObjectIntersections(iFile(n), jFile(m), pPt1, pPt2)
                     Case 1
-                        If GetDistance(iFile(n).StartPt, nTemp) > 0.0001 And GetDistance(iFile(n).EndPt, nTemp) > 0.0001 Then
+                        If GetDistance(iFile(n).StartPt, pPt1) > 0.0001 And GetDistance(iFile(n).EndPt, pPt1) > 0.0001 Then
                             SplitTwoObjects(iFile(n), jFile(m), nObj)
                             InsertObject(iFile, nObj, n)
                         End If
                     Case 2  'Two intersections between iFile(n) and jFile(m)
-                        If GetDistance(iFile(n).StartPt, nTemp) < 0.0001 Then
-                            If GetDistance(iFile(n).EndPt, nTemp) > 0.0001 And GetDistance(iFile(n).EndPt, jTemp) > 0.0001 Then
+                        If GetDistance(iFile(n).StartPt, pPt1) < 0.0001 Then
+                            If GetDistance(iFile(n).EndPt, pPt1) > 0.0001 And GetDistance(iFile(n).EndPt, pPt2) > 0.0001 Then
                                 SplitTwoObjects(iFile(n), jFile(m), nObj)
                                 InsertObject(iFile, nObj, n)
                             End If
-                        ElseIf GetDistance(iFile(n).StartPt, jTemp) < 0.0001 Then
-                            If GetDistance(iFile(n).EndPt, nTemp) > 0.0001 And GetDistance(iFile(n).EndPt, jTemp) > 0.0001 Then
+                        ElseIf GetDistance(iFile(n).StartPt, pPt2) < 0.0001 Then
+                            If GetDistance(iFile(n).EndPt, pPt1) > 0.0001 And GetDistance(iFile(n).EndPt, pPt2) > 0.0001 Then
                                 SplitTwoObjects(iFile(n), jFile(m), nObj)
                                 InsertObject(iFile, nObj, n)
                             End If
                         Else
-                            If GetDistance(iFile(n).StartPt, nTemp) > 0.0001 And GetDistance(iFile(n).StartPt, jTemp) > 0.0001 Then
-                                If GetDistance(iFile(n).EndPt, nTemp) > 0.0001 And GetDistance(iFile(n).EndPt, jTemp) > 0.0001 Then
+                            If GetDistance(iFile(n).StartPt, pPt1) > 0.0001 And GetDistance(iFile(n).StartPt, pPt2) > 0.0001 Then
+                                If GetDistance(iFile(n).EndPt, pPt1) > 0.0001 And GetDistance(iFile(n).EndPt, pPt2) > 0.0001 Then
                                     SplitTwoObjects(iFile(n), jFile(m), nObj)
                                     InsertObject(iFile, nObj, n)
                                 End If
@@ -1681,7 +1681,7 @@ ErrHandler:
             n += 1
             If n > UBound(iFile) Then Exit Do
             ' Passing five times the starting count stops the pass, bounding repeated splitting.
-            If UBound(iFile) > sGeoCount * 5 Then
+            If UBound(iFile) > iStartCount * 5 Then
                 Exit Do
             End If
             If SW.ElapsedMilliseconds > refDuration Then
@@ -1692,14 +1692,14 @@ ErrHandler:
         m = 1
         Do
             For n = 1 To UBound(iFile)
-                Select Case NumObjectIntersections(jFile(m), iFile(n), nTemp, jTemp)
+                Select Case NumObjectIntersections(jFile(m), iFile(n), pPt1, pPt2)
                     Case 1
-                        If GetDistance(jFile(m).EndPt, nTemp) > 0.0001 And GetDistance(jFile(m).StartPt, nTemp) > 0.0001 Then
+                        If GetDistance(jFile(m).EndPt, pPt1) > 0.0001 And GetDistance(jFile(m).StartPt, pPt1) > 0.0001 Then
                             SplitTwoObjects(jFile(m), iFile(n), nObj)
                             InsertObject(jFile, nObj, m)
                         End If
                     Case 2  'Two intersections between iFile(n) and jFile(m)
-                        If GetDistance(jFile(m).EndPt, nTemp) > 0.0001 And GetDistance(jFile(m).EndPt, jTemp) > 0.0001 Then
+                        If GetDistance(jFile(m).EndPt, pPt1) > 0.0001 And GetDistance(jFile(m).EndPt, pPt2) > 0.0001 Then
                             SplitTwoObjects(jFile(m), iFile(n), nObj)
                             InsertObject(jFile, nObj, m)
                         End If
@@ -1707,7 +1707,7 @@ ErrHandler:
             Next
             m += 1
             If m > UBound(jFile) Then Exit Do
-            If UBound(jFile) > jFilegCount * 5 Then
+            If UBound(jFile) > jStartCount * 5 Then
                 Exit Do
             End If
             If SW.ElapsedMilliseconds > refDuration Then

@@ -621,16 +621,15 @@ ExitDraw:
                 Y = (gObj.StartPt.Y + gObj.EndPt.Y) / 2                             'part of an arc or circle
             Case entType.CWArc, entType.CCWArc
                 If gObj.Type = entType.CWArc Then                                   'find angle of end point halfway around
-                    ' Radius receives an angle here: the start angle moved half the sweep in the
-                    ' arc's direction. vAngle below receives the distance from Center, and
-                    ' together they give the arc's midpoint.
-                    Radius = GetAngle(gObj.Center, gObj.StartPt) - GetSweepAngle(gObj) / 2   'return is from center to start point
+                    ' vAngle is the start angle moved half the sweep in the arc's direction.
+                    ' With Radius, the distance from Center below, it gives the arc's midpoint.
+                    vAngle = GetAngle(gObj.Center, gObj.StartPt) - GetSweepAngle(gObj) / 2   'return is from center to start point
                 Else
-                    Radius = GetAngle(gObj.Center, gObj.StartPt) + GetSweepAngle(gObj) / 2   'return is from center to start point
+                    vAngle = GetAngle(gObj.Center, gObj.StartPt) + GetSweepAngle(gObj) / 2   'return is from center to start point
                 End If
-                vAngle = GetDistance(gObj.Center, gObj.StartPt)                      'returns distance from center to start point
-                X = gObj.Center.X + Math.Cos(Radius) * vAngle                        'return to center point around angle
-                Y = gObj.Center.Y + Math.Sin(Radius) * vAngle
+                Radius = GetDistance(gObj.Center, gObj.StartPt)                      'returns distance from center to start point
+                X = gObj.Center.X + Math.Cos(vAngle) * Radius                        'return to center point around angle
+                Y = gObj.Center.Y + Math.Sin(vAngle) * Radius
                 ' rx1 and ry1 become a point one radius away along the tangent, behind the
                 ' direction of travel. The angle from this point to the midpoint is therefore the
                 ' travel direction.
@@ -1151,10 +1150,10 @@ ExitDraw:
         ' 2 as GrTranslate requires.
         VP.CP.X = CSng((gExtents.mP.X + gExtents.pP.X) / 2)                         'set viewport center from scaled extents
         VP.CP.Y = CSng((gExtents.mP.Y + gExtents.pP.Y) / 2)                         'set viewport center from scaled extents
-        VP.Left = CSng(VP.CP.X - VP.Width / 2)                                      'set viewport left and top coords
-        VP.Right = CSng(VP.Left + VP.Width)                                         'set viewport right edge coord
-        VP.Top = CSng(VP.CP.Y - VP.Height / 2)
-        VP.Bottom = CSng(VP.Top + VP.Height)
+        VP.Left = VP.CP.X - VP.Width / 2                                            'set viewport left and top coords
+        VP.Right = VP.Left + VP.Width                                               'set viewport right edge coord
+        VP.Top = VP.CP.Y - VP.Height / 2
+        VP.Bottom = VP.Top + VP.Height
         VP.Scale = CSng(tS)                                                         'set viewport scale
 
         ' Geometry units per pixel, the reciprocal of Scale.
