@@ -123,7 +123,7 @@ Public Class FrmTextSettings
     End Sub
 
     Public Sub EnableSettings()
-        Dim [cObj] As TextObject
+        Dim curText As TextObject
         'Enable and display the settings for the current object
 
         UpdateInhibit = True
@@ -134,34 +134,34 @@ Public Class FrmTextSettings
         frmMain.txtString.Enabled = True
 
         'Make it accessible
-        [cObj] = TObjects(cObject)
+        curText = TObjects(cObject)
 
         ' GetIndexFromFontName is 1-based and returns 0 when nothing matches, so an unknown or
         ' empty font name gives -1, which clears the combo selection.
-        cmbFonts.SelectedIndex = GetIndexFromFontName([cObj].FontName) - 1
+        cmbFonts.SelectedIndex = GetIndexFromFontName(curText.FontName) - 1
         ' Layer is used as the combo index directly, and any value past the end of the list falls
         ' back to the first layer.
-        If cmbLayer.Items.Count > [cObj].Layer Then
-            cmbLayer.SelectedIndex = [cObj].Layer
+        If cmbLayer.Items.Count > curText.Layer Then
+            cmbLayer.SelectedIndex = curText.Layer
         Else
             cmbLayer.SelectedIndex = 0
         End If
         frmMain.txtString.ReadOnly = False
-        frmMain.txtString.Text = [cObj].Text
+        frmMain.txtString.Text = curText.Text
 
-        txtHeight.Text = RegionalFormat([cObj].Height, vF)
+        txtHeight.Text = RegionalFormat(curText.Height, vF)
 
-        txtXLoc.Text = RegionalFormat(([cObj].Location.X), vF)
-        txtYloc.Text = RegionalFormat(([cObj].Location.Y), vF)
-        txtAngle.Text = RegionalFormat(([cObj].Angle), "##0.000")
-        chkTextOnArc.Checked = [cObj].OnArc
-        chkArcCCW.Checked = [cObj].CCWArc
+        txtXLoc.Text = RegionalFormat((curText.Location.X), vF)
+        txtYloc.Text = RegionalFormat((curText.Location.Y), vF)
+        txtAngle.Text = RegionalFormat((curText.Angle), "##0.000")
+        chkTextOnArc.Checked = curText.OnArc
+        chkArcCCW.Checked = curText.CCWArc
 
-        txtArcRadius.Text = RegionalFormat([cObj].Radius, vF)
+        txtArcRadius.Text = RegionalFormat(curText.Radius, vF)
 
         ' Stored alignment 1 to 9 maps to optAlign0 to optAlign8. Any other value leaves whichever
         ' button was checked before.
-        Select Case [cObj].Alignment
+        Select Case curText.Alignment
             Case 1 : optAlign0.Checked = True
             Case 2 : optAlign1.Checked = True
             Case 3 : optAlign2.Checked = True
@@ -175,19 +175,19 @@ Public Class FrmTextSettings
 
         ' A TrackBar throws if Value is outside Minimum..Maximum, so Spacing, Scaling and vSpacing
         ' must lie in 0 to 100 here.
-        Slider1.Value = [cObj].Spacing
-        lblSpacing.Text = "Character Spacing:  " & CStr([cObj].Spacing)
+        Slider1.Value = curText.Spacing
+        lblSpacing.Text = "Character Spacing:  " & CStr(curText.Spacing)
 
-        Slider2.Value = [cObj].Scaling
-        lblScaling.Text = "Width Scaling:  " & CStr([cObj].Scaling)
+        Slider2.Value = curText.Scaling
+        lblScaling.Text = "Width Scaling:  " & CStr(curText.Scaling)
 
-        Slider3.Value = [cObj].vSpacing
-        lblvSpacing.Text = "Line Spacing:  " & CStr([cObj].vSpacing)
+        Slider3.Value = curText.vSpacing
+        lblvSpacing.Text = "Line Spacing:  " & CStr(curText.vSpacing)
 
         ' Mirror codes are 1 for X and 2 for Y, and any other value shows as no mirror.
-        If [cObj].Mirror = 1 Then
+        If curText.Mirror = 1 Then
             optMirrorX.Checked = True
-        ElseIf [cObj].Mirror = 2 Then
+        ElseIf curText.Mirror = 2 Then
             optMirrorY.Checked = True
         Else
             optNoMirror.Checked = True
@@ -635,9 +635,9 @@ Public Class FrmTextSettings
 
     End Sub
     Public Sub ConvertString()
-        Dim [cObj] As TextObject
+        Dim curText As TextObject
         'This sub converts the specified char string into graphic objects
-        [cObj] = Nothing
+        curText = Nothing
 
         ' Nothing renders until start-up has finished.
         If StartupCompl = False Then Exit Sub
@@ -653,23 +653,23 @@ Public Class FrmTextSettings
 
         If UBound(TObjects) > 0 Then
             If cObject <= UBound(TObjects) Then
-                [cObj] = TObjects(cObject)
+                curText = TObjects(cObject)
             End If
         End If
         ' Every property of the current object is rewritten from the form controls. Any control
         ' that was not loaded from this object would overwrite its value.
         ' The font and layer are read from the text each box shows: under Mono a key pressed in
         ' the box (Enter after a pick with the arrow keys) clears SelectedIndex but not the text.
-        [cObj].FontName = cmbFonts.Text
-        [cObj].Layer = cmbLayer.FindStringExact(cmbLayer.Text)
-        [cObj].Text = Join(frmMain.txtString.Lines, vbNewLine)
-        [cObj].Height = Val(txtHeight.Text)
-        [cObj].Location.X = Val(txtXLoc.Text)
-        [cObj].Location.Y = Val(txtYloc.Text)
-        [cObj].OnArc = chkTextOnArc.Checked
-        [cObj].CCWArc = chkArcCCW.Checked
-        [cObj].Radius = Val(txtArcRadius.Text)
-        [cObj].Angle = Val(txtAngle.Text)
+        curText.FontName = cmbFonts.Text
+        curText.Layer = cmbLayer.FindStringExact(cmbLayer.Text)
+        curText.Text = Join(frmMain.txtString.Lines, vbNewLine)
+        curText.Height = Val(txtHeight.Text)
+        curText.Location.X = Val(txtXLoc.Text)
+        curText.Location.Y = Val(txtYloc.Text)
+        curText.OnArc = chkTextOnArc.Checked
+        curText.CCWArc = chkArcCCW.Checked
+        curText.Radius = Val(txtArcRadius.Text)
+        curText.Angle = Val(txtAngle.Text)
 
         ' This is the same column-by-column mapping as OptAlign_CheckedChanged. If no button is
         ' checked, the result is 9.
@@ -693,31 +693,31 @@ Public Class FrmTextSettings
             tAlign = 9
         End If
 
-        [cObj].Alignment = tAlign
+        curText.Alignment = tAlign
 
         If optMirrorX.Checked = True Then
-            [cObj].Mirror = 1
+            curText.Mirror = 1
         ElseIf optMirrorY.Checked = True Then
-            [cObj].Mirror = 2
+            curText.Mirror = 2
         Else
-            [cObj].Mirror = 0
+            curText.Mirror = 0
         End If
 
-        [cObj].Spacing = Slider1.Value
-        [cObj].Scaling = Slider2.Value
-        [cObj].vSpacing = Slider3.Value
+        curText.Spacing = Slider1.Value
+        curText.Scaling = Slider2.Value
+        curText.vSpacing = Slider3.Value
 
         'Render the string
         If frmMain.txtString.Text = "" Then
             ' With empty text, the geometry is cut to a single element, so nothing from the
             ' previous string is drawn.
-            ReDim [cObj].gFile(0)
+            ReDim curText.gFile(0)
         Else
-            TextObjectToGeometry([cObj])
+            TextObjectToGeometry(curText)
         End If
 
         ' The edited object is stored back into TObjects at cObject.
-        TObjects(cObject) = [cObj]
+        TObjects(cObject) = curText
 
         If Not CancelOperation Then DrawViewport(VP, frmMain.Pic1, Nothing)
 
