@@ -2941,15 +2941,15 @@ Module modGeometry
         Select Case gObj.Type
             Case entType.Rapid, entType.Feed
                 Dim lObj As GeometryEntity = gObj
-                Dim iPt2 As dPoint = modGeometry.PointPerp(lObj, iPt)
-                If modGeometry.PointOnLine(lObj, iPt2, 0.0002) Then
+                Dim iPt2 As dPoint = PointPerp(lObj, iPt)
+                If PointOnLine(lObj, iPt2, 0.0002) Then
                     gObj.EndPt = iPt2
                     newObj.StartPt = iPt2
                     Return True
                 End If
             Case entType.CWArc, entType.CCWArc
-                If modGeometry.CheckSweep(gObj, modGeometry.GetAngle(gObj.Center, iPt)) Then
-                    Dim iPt2 As dPoint = modGeometry.GetPointOnCircle(gObj, modGeometry.GetAngle(gObj.Center, iPt))
+                If CheckSweep(gObj, GetAngle(gObj.Center, iPt)) Then
+                    Dim iPt2 As dPoint = GetPointOnCircle(gObj, GetAngle(gObj.Center, iPt))
                     gObj.EndPt = iPt2
                     newObj.StartPt = iPt2
                     Return True

@@ -42,7 +42,7 @@ Private CharNextX As Double
         RemoveDuplicateStrings(FontFiles)
         SortStringArray(FontFiles)
     End Sub
-    Public Sub TextObjectToGeometry(ByRef tObject As modStickFont.TextObject)
+    Public Sub TextObjectToGeometry(ByRef tObject As TextObject)
         Dim ll As Long, LineText() As String, mLine As String, X As Double, Y As Double, r As Double
         Dim oExtents As dExtents, gPt As dPoint, mFile() As GeometryEntity, eFile(0) As GeometryEntity
         ' TextConverting blocks re-entry. Application.DoEvents in the loops below can run UI
