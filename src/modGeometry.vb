@@ -2586,8 +2586,8 @@ Module modGeometry
         Dim r1 As Double = iArc1.Radius
         Dim r2 As Double = iArc2.Radius
         Dim tot, dif As Double
-        Dim chordDist, p1, cLen As Double
-        Dim P2 As dPoint
+        Dim chordDist, halfChord, cLen As Double
+        Dim chordMid As dPoint
 
         tot = r1 + r2
         dif = Math.Abs(r1 - r2)
@@ -2601,27 +2601,27 @@ Module modGeometry
 
         ' chordDist is the distance from iArc1's center to the common chord along
         ' the line of centers, a = (r1² - r2² + d²) / 2d. Example: r1 = 5, r2 = 5, d = 6 gives a =
-        ' 3, and p1 = 4 is the half-chord.
+        ' 3, and halfChord is 4.
         chordDist = (r1 * r1 - r2 * r2 + cDist * cDist) / (2 * cDist)
-        ' When |a| reaches r1, as at external tangency, p1 stays 0 rather than taking Sqrt of a
+        ' When |a| reaches r1, as at external tangency, halfChord stays 0 rather than taking Sqrt of a
         ' negative.
         If Math.Abs(r1) > Math.Abs(chordDist) Then
-            p1 = Math.Sqrt(r1 * r1 - chordDist * chordDist)
+            halfChord = Math.Sqrt(r1 * r1 - chordDist * chordDist)
         End If
-        P2.X = iArc1.Center.X + (chordDist / cDist * (iArc2.Center.X - iArc1.Center.X))
-        P2.Y = iArc1.Center.Y + (chordDist / cDist * (iArc2.Center.Y - iArc1.Center.Y))
+        chordMid.X = iArc1.Center.X + (chordDist / cDist * (iArc2.Center.X - iArc1.Center.X))
+        chordMid.Y = iArc1.Center.Y + (chordDist / cDist * (iArc2.Center.Y - iArc1.Center.Y))
         If Math.Abs(cDist - (r1 + r2)) < 0.0001 Then
-            I1 = P2
+            I1 = chordMid
             Return 2
         End If
-        cLen = p1 / cDist
+        cLen = halfChord / cDist
         ' I1 lies to the right of the direction from iArc1's center to iArc2's center, and I2 to
         ' the left. Example: centers (0,0) and (6,0) with both radii 5 give I1 = (3,-4) and I2 =
         ' (3,4).
-        I1.X = P2.X + (cLen * (iArc2.Center.Y - iArc1.Center.Y))
-        I1.Y = P2.Y - (cLen * (iArc2.Center.X - iArc1.Center.X))
-        I2.X = P2.X - (cLen * (iArc2.Center.Y - iArc1.Center.Y))
-        I2.Y = P2.Y + (cLen * (iArc2.Center.X - iArc1.Center.X))
+        I1.X = chordMid.X + (cLen * (iArc2.Center.Y - iArc1.Center.Y))
+        I1.Y = chordMid.Y - (cLen * (iArc2.Center.X - iArc1.Center.X))
+        I2.X = chordMid.X - (cLen * (iArc2.Center.Y - iArc1.Center.Y))
+        I2.Y = chordMid.Y + (cLen * (iArc2.Center.X - iArc1.Center.X))
 
         Return 1
 
