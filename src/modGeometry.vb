@@ -2080,30 +2080,29 @@ Module modGeometry
         ReDim tObj(0)
         Dim I1, I2 As dPoint
         Dim iLine, iRing As GeometryEntity
-        ' p1 is the distance from the arc's center to the infinite line, and p2 is the arc radius.
         ' A line that misses the circle admits only circles outside it on the arc's side: the line
-        ' is offset toward the center and paired with a ring of radius p2 + dRadius. Otherwise
-        ' both sides and both p2 ± dRadius rings are tried, the inner ring only while p2 >
-        ' dRadius.
+        ' is offset toward the center and paired with a ring of radius arcRadius + dRadius.
+        ' Otherwise both sides and both arcRadius ± dRadius rings are tried, the inner ring only
+        ' while arcRadius > dRadius.
         Dim footPt As dPoint = PointPerp(gObj1, gObj2.Center)
-        Dim p1 As Double = GetDistance(gObj2.Center, footPt)
-        Dim p2 As Double = GetDistance(gObj2.Center, gObj2.StartPt)
-        If p1 > p2 Then
+        Dim lineDist As Double = GetDistance(gObj2.Center, footPt)
+        Dim arcRadius As Double = GetDistance(gObj2.Center, gObj2.StartPt)
+        If lineDist > arcRadius Then
             If IsLeft(gObj1.StartPt, gObj1.EndPt, gObj2.Center) Then
                 iLine = OffsetLine(gObj1, dRadius)
             Else
                 iLine = OffsetLine(gObj1, -dRadius)
             End If
-            iRing = CreateCircle(gObj2.Center, p2 + dRadius)
+            iRing = CreateCircle(gObj2.Center, arcRadius + dRadius)
             AddTangentCircles(tObj, iRing, iLine, I1, I2, dRadius)
         Else
-            iRing = CreateCircle(gObj2.Center, p2 + dRadius)
+            iRing = CreateCircle(gObj2.Center, arcRadius + dRadius)
             iLine = OffsetLine(gObj1, dRadius)
             AddTangentCircles(tObj, iRing, iLine, I1, I2, dRadius)
             iLine = OffsetLine(gObj1, -dRadius)
             AddTangentCircles(tObj, iRing, iLine, I1, I2, dRadius)
-            If p2 - dRadius > 0 Then
-                iRing = CreateCircle(gObj2.Center, p2 - dRadius)
+            If arcRadius - dRadius > 0 Then
+                iRing = CreateCircle(gObj2.Center, arcRadius - dRadius)
                 iLine = OffsetLine(gObj1, dRadius)
                 AddTangentCircles(tObj, iRing, iLine, I1, I2, dRadius)
                 iLine = OffsetLine(gObj1, -dRadius)
