@@ -2114,13 +2114,13 @@ Module modGeometry
     End Function
 
     ''' <summary>
-    ''' Adds a circle of dRadius at each point where oLine meets the ring oObj2: two for a crossing,
+    ''' Adds a circle of dRadius at each point where oLine meets the ring oRing: two for a crossing,
     ''' one for a tangent touch. iPt1 and iPt2 are scratch values, and the caller's copies do not
     ''' change.
     ''' </summary>
-    Private Sub AddTangentCircles(ByRef tObj() As GeometryEntity, ByVal oObj2 As GeometryEntity, ByVal oLine As GeometryEntity, ByVal iPt1 As dPoint, ByVal iPt2 As dPoint, ByVal dRadius As Double)
+    Private Sub AddTangentCircles(ByRef tObj() As GeometryEntity, ByVal oRing As GeometryEntity, ByVal oLine As GeometryEntity, ByVal iPt1 As dPoint, ByVal iPt2 As dPoint, ByVal dRadius As Double)
 
-        Dim rInt As Integer = GetLAIntersect(oLine, oObj2, iPt1, iPt2)
+        Dim rInt As Integer = GetLAIntersect(oLine, oRing, iPt1, iPt2)
         If rInt = 1 Then
             ReDim Preserve tObj(UBound(tObj) + 1)
             tObj(UBound(tObj)) = CreateCircle(iPt1, dRadius)
