@@ -91,18 +91,18 @@ Module modGeometryToGCode
     End Sub
 
     Public Function GeometryToGCode(iFile() As GeometryEntity) As String
-        Dim i As Integer, FeedRate As Single, StartPt As dPoint, ArcPt As dPoint, EndString As String, PtString As String
+        Dim i As Integer, FeedRate As Single, LastEndPt As dPoint, ArcPt As dPoint, EndString As String, PtString As String
         Dim aStr1 As String, ToolPt As dPoint, DecimalPathX As String, DecimalPathY As String, e As GeometryEntity
         Dim dRate = 100.0
         Dim sw = New Stopwatch
         sw.Start()
         On Error GoTo lError
         Dim CurrentGCode As Single = 0
-        ' The sentinel start point is far from any real geometry, so the first entity always gets
+        ' The sentinel LastEndPt is far from any real geometry, so the first entity always gets
         ' a positioning move.
-        StartPt.X = -999999
-        StartPt.Y = -999999
-        StartPt.Z = -999999
+        LastEndPt.X = -999999
+        LastEndPt.Y = -999999
+        LastEndPt.Z = -999999
         ToolPt = ToolPos
         DecimalPathY = ""
         DecimalPathX = ""
@@ -138,7 +138,7 @@ Module modGeometryToGCode
             AddBlockNum(PtString)
             ' A new positioning move is made only when this entity does not start where the last
             ' one ended, within 0.0001. Joined segments are cut without lifting the tool.
-            If GetDistance(StartPt, e.StartPt) > 0.0001 Then
+            If GetDistance(LastEndPt, e.StartPt) > 0.0001 Then
                 If PosT.ThreeAxisOutput = True Then
                     If PosT.IncrementalOutput = True Then
                         ' In incremental mode each delta is taken from the formatted text, and
@@ -249,7 +249,7 @@ Module modGeometryToGCode
                     AddBlockNum(PtString)
                 End If
             End If
-            ' Point entities produce only the positioning and plunge, with no XY move, and StartPt
+            ' Point entities produce only the positioning and plunge, with no XY move, and LastEndPt
             ' is left unchanged.
             If e.Type = entType.Point Then
             Else
@@ -289,7 +289,7 @@ Module modGeometryToGCode
                     FeedRate = GLayer.FeedR
                     PtString = PtString & "F" & RegionalFormat(FeedRate, vF)
                 End If
-                StartPt = e.EndPt
+                LastEndPt = e.EndPt
             End If
             PrintLine(fnum, PtString)
             PtString = ""
