@@ -469,8 +469,8 @@ lError:
                     If CurrentGCode <> 3 Then tString = tString & "G03"
                     CurrentGCode = 3
                 End If
-                ' Any type whose numeric value is above 1 takes the arc branches here.
-                If (CInt(e.Type) > 1) And PosT.CenterAsR = True Then
+                ' Any type above Feed takes the arc branches here, Point included.
+                If (e.Type > entType.Feed) And PosT.CenterAsR = True Then
                     If GetDistance(e.StartPt, e.EndPt) = 0 Then
                         c = GetPointOnCircle(e, GetAngle(e.Center, e.StartPt) + PI)
                         If PosT.IncrementalOutput = True Then
@@ -506,7 +506,7 @@ lError:
                     tString = tString & "X" & RegionalFormat(e.EndPt.X, vF)
                     tString = tString & "Y" & RegionalFormat(e.EndPt.Y, vF)
                 End If
-                If CInt(e.Type) > 1 Then
+                If e.Type > entType.Feed Then
                     If PosT.CenterAsR = True Then
                         If GetSweepAngle(e) > PI Then
                             tString = tString & "R-" & RegionalFormat(GetDistance(e.Center, e.StartPt), vF)
