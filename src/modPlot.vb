@@ -644,7 +644,7 @@ ExitDraw:
                 Exit Sub
         End Select
         ' The direction is in degrees, as RotatePoint is given degrees here.
-        vAngle = GetAngle(CSng(X - rx1), CSng(Y - ry1)) / RadCnvt                       'get angle in degrees
+        vAngle = GetAngle(X - rx1, Y - ry1) / RadCnvt                                   'get angle in degrees
         gPt.X = X
         gPt.Y = Y
         ' The arrowhead leg ends sit ePSize pixels back and to each side of the midpoint. They are
