@@ -75,7 +75,7 @@ Module modDXFExport
     ''' </summary>
     Public Function GeometryToDXF(ByVal iFile() As GeometryEntity, ByVal LayerName As String, Optional ByVal bSelectedOnly As Boolean = False) As String
         On Error GoTo eH
-        Dim tFile As GeometryEntity
+        Dim gObj As GeometryEntity
         Dim i As Integer
         ' Keeps at least one decimal place and at most twelve, e.g. 3 gives "3.0".
         Dim mFormat As String = "######0.0###########"
@@ -90,9 +90,9 @@ Module modDXFExport
         '* Geometry  *
         '*************
         For i = 1 To UBound(iFile)
-            tFile = iFile(i)
-            If bSelectedOnly = False Or tFile.Selected Then
-                Select Case tFile.Type
+            gObj = iFile(i)
+            If bSelectedOnly = False Or gObj.Selected Then
+                Select Case gObj.Type
                     Case entType.Point
                         PrintLine(fNum, " 0")
                         PrintLine(fNum, "POINT")
@@ -101,9 +101,9 @@ Module modDXFExport
                         PrintLine(fNum, " 5")
                         PrintLine(fNum, Hex(DXFHandle))
                         PrintLine(fNum, " 10")
-                        PrintLine(fNum, RegionalFormat(tFile.StartPt.X, mFormat))
+                        PrintLine(fNum, RegionalFormat(gObj.StartPt.X, mFormat))
                         PrintLine(fNum, " 20")
-                        PrintLine(fNum, RegionalFormat(tFile.StartPt.Y, mFormat))
+                        PrintLine(fNum, RegionalFormat(gObj.StartPt.Y, mFormat))
                         PrintLine(fNum, " 30")
                         PrintLine(fNum, "0.0")
                     ' Rapid and feed moves both become plain LINE entities, so the distinction is
@@ -116,21 +116,21 @@ Module modDXFExport
                         PrintLine(fNum, " 5")
                         PrintLine(fNum, Hex(DXFHandle))
                         PrintLine(fNum, " 10")
-                        PrintLine(fNum, RegionalFormat(tFile.StartPt.X, mFormat))
+                        PrintLine(fNum, RegionalFormat(gObj.StartPt.X, mFormat))
                         PrintLine(fNum, " 20")
-                        PrintLine(fNum, RegionalFormat(tFile.StartPt.Y, mFormat))
+                        PrintLine(fNum, RegionalFormat(gObj.StartPt.Y, mFormat))
                         PrintLine(fNum, " 30")
                         PrintLine(fNum, "0.0")
                         PrintLine(fNum, " 11")
-                        PrintLine(fNum, RegionalFormat(tFile.EndPt.X, mFormat))
+                        PrintLine(fNum, RegionalFormat(gObj.EndPt.X, mFormat))
                         PrintLine(fNum, " 21")
-                        PrintLine(fNum, RegionalFormat(tFile.EndPt.Y, mFormat))
+                        PrintLine(fNum, RegionalFormat(gObj.EndPt.Y, mFormat))
                         PrintLine(fNum, " 31")
                         PrintLine(fNum, "0.0")
                     Case entType.CWArc, entType.CCWArc
                         ' Only an exact match of start and end makes a full circle; its radius is
                         ' the center-to-start distance.
-                        If tFile.StartPt.X = tFile.EndPt.X And tFile.StartPt.Y = tFile.EndPt.Y Then
+                        If gObj.StartPt.X = gObj.EndPt.X And gObj.StartPt.Y = gObj.EndPt.Y Then
                             PrintLine(fNum, " 0")
                             PrintLine(fNum, "CIRCLE")
                             PrintLine(fNum, " 8")
@@ -138,13 +138,13 @@ Module modDXFExport
                             PrintLine(fNum, " 5")
                             PrintLine(fNum, Hex(DXFHandle))
                             PrintLine(fNum, " 10")
-                            PrintLine(fNum, RegionalFormat(tFile.Center.X, mFormat))
+                            PrintLine(fNum, RegionalFormat(gObj.Center.X, mFormat))
                             PrintLine(fNum, " 20")
-                            PrintLine(fNum, RegionalFormat(tFile.Center.Y, mFormat))
+                            PrintLine(fNum, RegionalFormat(gObj.Center.Y, mFormat))
                             PrintLine(fNum, " 30")
                             PrintLine(fNum, "0.0")
                             PrintLine(fNum, " 40")
-                            PrintLine(fNum, RegionalFormat(GetDistance(tFile.Center, tFile.StartPt), mFormat))
+                            PrintLine(fNum, RegionalFormat(GetDistance(gObj.Center, gObj.StartPt), mFormat))
                         Else
                             PrintLine(fNum, " 0")
                             PrintLine(fNum, "ARC")
@@ -154,20 +154,20 @@ Module modDXFExport
                             PrintLine(fNum, Hex(DXFHandle))
                             ' Dividing by pi/180 converts radians to the degrees DXF arcs use,
                             ' e.g. 1.5708 becomes 90.
-                            sa = GetAngle(tFile.Center, tFile.StartPt) / RadCnvt
-                            ea = GetAngle(tFile.Center, tFile.EndPt) / RadCnvt
+                            sa = GetAngle(gObj.Center, gObj.StartPt) / RadCnvt
+                            ea = GetAngle(gObj.Center, gObj.EndPt) / RadCnvt
                             PrintLine(fNum, " 10")
-                            PrintLine(fNum, RegionalFormat(tFile.Center.X, mFormat))
+                            PrintLine(fNum, RegionalFormat(gObj.Center.X, mFormat))
                             PrintLine(fNum, " 20")
-                            PrintLine(fNum, RegionalFormat(tFile.Center.Y, mFormat))
+                            PrintLine(fNum, RegionalFormat(gObj.Center.Y, mFormat))
                             PrintLine(fNum, " 30")
                             PrintLine(fNum, "0.0")
                             PrintLine(fNum, " 40")
-                            PrintLine(fNum, RegionalFormat(GetDistance(tFile.Center, tFile.StartPt), mFormat))
+                            PrintLine(fNum, RegionalFormat(GetDistance(gObj.Center, gObj.StartPt), mFormat))
                             ' DXF arcs always run counterclockwise from code 50 to code 51. A
                             ' clockwise arc from 90 to 0 is therefore written as 0 to 90, which
                             ' covers the same points.
-                            If tFile.Type = entType.CCWArc Then
+                            If gObj.Type = entType.CCWArc Then
                                 PrintLine(fNum, " 50")
                                 PrintLine(fNum, RegionalFormat(sa, mFormat))
                                 PrintLine(fNum, " 51")
