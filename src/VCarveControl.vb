@@ -675,9 +675,9 @@ Partial Public Class VCarveControl
         perpLine.StartPt = pP
         perpLine.EndPt.X = pP.X + (iLine.EndPt.Y - iLine.StartPt.Y)
         perpLine.EndPt.Y = pP.Y + (iLine.StartPt.X - iLine.EndPt.X)
-        Dim pLine As New dPoint
-        LineIntersect(iLine, perpLine, pLine)
-        Return pLine
+        Dim footPt As New dPoint
+        LineIntersect(iLine, perpLine, footPt)
+        Return footPt
     End Function
     Private Function MidPoint(sPt As dPoint, ePt As dPoint) As dPoint
         'return half way point between two supplied Pts
