@@ -103,8 +103,7 @@ Partial Public Class VCarveControl
             If pFile(i).gType = entType.Point Then
                 AddObject(rFile, New GeometryEntity(entType.Point, ZeroPt, Nothing, Nothing), c)
             Else
-                Dim tArc As GeometryEntity = FitCircleInsideProfile(iFile, pFile(i).Pt, pFile(i).dDir, CurCFG.VCarveWhichSide)
-                AddObject(rFile, tArc, c)
+                AddObject(rFile, FitCircleInsideProfile(iFile, pFile(i).Pt, pFile(i).dDir, CurCFG.VCarveWhichSide), c)
             End If
         Next
         'trim 'rFile' to actual number of used elements
