@@ -1164,7 +1164,7 @@ ErrHandler:
     ''' </summary>
     Public Function NumProfileIntersections(gObj As GeometryEntity, iFile() As GeometryEntity) As Integer
         'This function will return the number of intersections between the profile and object gObj
-        Dim pPt2 As dPoint, pPt1 As dPoint
+        Dim pPt1 As dPoint, pPt2 As dPoint
         Dim gLine1 As GeometryEntity, gLine2 As GeometryEntity
         Dim gArc1 As GeometryEntity, gArc2 As GeometryEntity
         Dim nSects As Integer = 0, n As Integer, nIntersects As Integer = 0
@@ -1182,17 +1182,17 @@ ErrHandler:
                             ' Segments whose ends lie on one side of gLine1 are skipped before any
                             ' crossing is computed.
                             If Not (IsLeft(gLine1, gLine2.StartPt) = IsLeft(gLine1, gLine2.EndPt)) Then
-                                LineIntersect(gLine1, gLine2, pPt2)
-                                If PointOnLine(gLine1, pPt2, 0.0001) And PointOnLine(gLine2, pPt2, 0.0001) Then nIntersects += 1
+                                LineIntersect(gLine1, gLine2, pPt1)
+                                If PointOnLine(gLine1, pPt1, 0.0001) And PointOnLine(gLine2, pPt1, 0.0001) Then nIntersects += 1
                             End If
                         Case entType.CWArc, entType.CCWArc
                             gArc1 = iFile(n)
-                            nSects = GetLAIntersect(gLine1, gArc1, pPt2, pPt1)
+                            nSects = GetLAIntersect(gLine1, gArc1, pPt1, pPt2)
                             If nSects = 1 Then
-                                If PointOnLine(gLine1, pPt2, 0.0002) And PointOnArc(gArc1, pPt2, 0.0002) Then nIntersects += 1
                                 If PointOnLine(gLine1, pPt1, 0.0002) And PointOnArc(gArc1, pPt1, 0.0002) Then nIntersects += 1
+                                If PointOnLine(gLine1, pPt2, 0.0002) And PointOnArc(gArc1, pPt2, 0.0002) Then nIntersects += 1
                             ElseIf nSects = 2 Then
-                                If PointOnLine(gLine1, pPt2, 0.0002) And PointOnArc(gArc1, pPt2, 0.0002) Then
+                                If PointOnLine(gLine1, pPt1, 0.0002) And PointOnArc(gArc1, pPt1, 0.0002) Then
                                     nIntersects += 1
                                 End If
                             End If
@@ -1205,27 +1205,27 @@ ErrHandler:
                         ' With an arc as gObj, Rapid entities in the profile are not tested.
                         Case entType.Feed
                             gLine1 = iFile(n)
-                            nSects = GetLAIntersect(gLine1, gArc1, pPt2, pPt1)
+                            nSects = GetLAIntersect(gLine1, gArc1, pPt1, pPt2)
                             If nSects = 1 Then
-                                If PointOnLine(gLine1, pPt2, 0.0002) And PointOnArc(gArc1, pPt2, 0.0002) Then nIntersects += 1
                                 If PointOnLine(gLine1, pPt1, 0.0002) And PointOnArc(gArc1, pPt1, 0.0002) Then nIntersects += 1
+                                If PointOnLine(gLine1, pPt2, 0.0002) And PointOnArc(gArc1, pPt2, 0.0002) Then nIntersects += 1
                             ElseIf nSects = 2 Then
-                                If PointOnLine(gLine1, pPt2, 0.0002) And PointOnArc(gArc1, pPt2, 0.0002) Then
+                                If PointOnLine(gLine1, pPt1, 0.0002) And PointOnArc(gArc1, pPt1, 0.0002) Then
                                     nIntersects += 1
                                 End If
                             End If
                         Case entType.CWArc, entType.CCWArc
                             gArc2 = iFile(n)
-                            nSects = GetAAIntersect(gArc1, gArc2, pPt2, pPt1)
+                            nSects = GetAAIntersect(gArc1, gArc2, pPt1, pPt2)
                             If nSects = 1 Then
-                                If PointOnArc(gArc1, pPt2, 0.0002) And PointOnArc(gArc2, pPt2, 0.0002) Then   'make sure Pt1 is on both arcs
+                                If PointOnArc(gArc1, pPt1, 0.0002) And PointOnArc(gArc2, pPt1, 0.0002) Then   'make sure Pt1 is on both arcs
                                     nIntersects += 1
                                 End If
-                                If PointOnArc(gArc1, pPt1, 0.0002) And PointOnArc(gArc2, pPt1, 0.0002) Then
+                                If PointOnArc(gArc1, pPt2, 0.0002) And PointOnArc(gArc2, pPt2, 0.0002) Then
                                     nIntersects += 1
                                 End If
                             ElseIf nSects = 2 Then
-                                If PointOnArc(gArc1, pPt2, 0.0002) And PointOnArc(gArc2, pPt2, 0.0002) Then 'make sure Pt1 is on both arcs
+                                If PointOnArc(gArc1, pPt1, 0.0002) And PointOnArc(gArc2, pPt1, 0.0002) Then 'make sure Pt1 is on both arcs
                                     nIntersects += 1
                                 End If
                             End If
@@ -1244,7 +1244,7 @@ ErrHandler:
     ''' </summary>
     Public Function GetProfileIntersections(iObj As GeometryEntity, iFile() As GeometryEntity, ByRef rPts() As dPoint, sDir As Boolean) As Integer
         'This function will return the number of intersections between the profile and object gObj
-        Dim Pt2 As dPoint, Pt1 As dPoint, gLine1 As GeometryEntity, gArc1 As GeometryEntity
+        Dim Pt1 As dPoint, Pt2 As dPoint, gLine1 As GeometryEntity, gArc1 As GeometryEntity
         Dim nSects As Integer, n As Integer, nIntersects As Integer = 0, pPts(0) As dPoint
 
         If UBound(iFile) < 1 Then Return 0
@@ -1255,32 +1255,32 @@ ErrHandler:
                     'Test if line intersects the selected profile
                     gLine1 = iFile(n)
                     If Not (IsLeft(iObj, gLine1.StartPt) = IsLeft(iObj, gLine1.EndPt)) Then
-                        LineIntersect(iObj, gLine1, Pt2)
-                        If PointOnLine(gLine1, Pt2, 0.0001) Then
+                        LineIntersect(iObj, gLine1, Pt1)
+                        If PointOnLine(gLine1, Pt1, 0.0001) Then
                             nIntersects += 1
                             ReDim Preserve pPts(nIntersects)
-                            pPts(nIntersects) = Pt2
+                            pPts(nIntersects) = Pt1
                         End If
                     End If
                 Case entType.CWArc, entType.CCWArc
                     gArc1 = iFile(n)
-                    nSects = GetLAIntersect(iObj, gArc1, Pt2, Pt1)
+                    nSects = GetLAIntersect(iObj, gArc1, Pt1, Pt2)
                     If nSects = 1 Then
-                        If PointOnArc(gArc1, Pt2, 0.0002) Then
+                        If PointOnArc(gArc1, Pt1, 0.0002) Then
                             ' An arc point within 0.0005 of the last stored point is taken as the
                             ' same crossing found on the neighbouring entity. Only the last stored
                             ' point is compared, and the first one found is always kept.
-                            If nIntersects = 0 OrElse GetDistance(Pt2, pPts(nIntersects)) > 0.0005 Then
-                                nIntersects += 1
-                                ReDim Preserve pPts(nIntersects)
-                                pPts(nIntersects) = Pt2
-                            End If
-                        End If
-                        If PointOnArc(gArc1, Pt1, 0.0002) Then
                             If nIntersects = 0 OrElse GetDistance(Pt1, pPts(nIntersects)) > 0.0005 Then
                                 nIntersects += 1
                                 ReDim Preserve pPts(nIntersects)
                                 pPts(nIntersects) = Pt1
+                            End If
+                        End If
+                        If PointOnArc(gArc1, Pt2, 0.0002) Then
+                            If nIntersects = 0 OrElse GetDistance(Pt2, pPts(nIntersects)) > 0.0005 Then
+                                nIntersects += 1
+                                ReDim Preserve pPts(nIntersects)
+                                pPts(nIntersects) = Pt2
                             End If
                         End If
                     ElseIf nSects = 2 Then
