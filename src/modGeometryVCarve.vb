@@ -1303,7 +1303,7 @@ ErrHandler:
     Public Function NumObjectIntersections(gObj1 As GeometryEntity, gObj2 As GeometryEntity, ByRef Pt1 As dPoint, ByRef Pt2 As dPoint) As Integer
         'This function will return the number of intersections between the two objects
 
-        Dim nIntersects As Integer, nSects As Integer, nTemp As dPoint, dChop As Double = 0.00005
+        Dim nIntersects As Integer, nSects As Integer, pTemp As dPoint, dChop As Double = 0.00005
 
         Select Case gObj1.Type
             Case entType.Feed, entType.Rapid
@@ -1320,19 +1320,19 @@ ErrHandler:
                             If PointOnLine(gObj1, Pt2, dChop) And PointOnArc(gObj2, Pt2, dChop) Then nIntersects += 1
                             If nIntersects = 1 Then
                                 If PointOnLine(gObj1, Pt2, dChop) And PointOnArc(gObj2, Pt2, dChop) Then
-                                    nTemp = Pt1
+                                    pTemp = Pt1
                                     Pt1 = Pt2
-                                    Pt2 = nTemp
+                                    Pt2 = pTemp
                                 End If
                             ElseIf nIntersects = 2 Then
                                 If GetDistance(gObj2.EndPt, Pt1) < dChop Then
-                                    nTemp = Pt1
+                                    pTemp = Pt1
                                     Pt1 = Pt2
-                                    Pt2 = nTemp
+                                    Pt2 = pTemp
                                 ElseIf GetSweepAngle2(gObj2, Pt2) < GetSweepAngle2(gObj2, Pt1) Then
-                                    nTemp = Pt1
+                                    pTemp = Pt1
                                     Pt1 = Pt2
-                                    Pt2 = nTemp
+                                    Pt2 = pTemp
                                 End If
                             End If
                         ElseIf nSects = 2 Then
@@ -1348,19 +1348,19 @@ ErrHandler:
                             If PointOnLine(gObj2, Pt2, dChop) And PointOnArc(gObj1, Pt2, dChop) Then nIntersects += 1
                             If nIntersects = 1 Then
                                 If PointOnLine(gObj2, Pt2, dChop) And PointOnArc(gObj1, Pt2, dChop) Then
-                                    nTemp = Pt1
+                                    pTemp = Pt1
                                     Pt1 = Pt2
-                                    Pt2 = nTemp
+                                    Pt2 = pTemp
                                 End If
                             ElseIf nIntersects = 2 Then
                                 If GetDistance(gObj1.EndPt, Pt1) < 0.0001 Then
-                                    nTemp = Pt1
+                                    pTemp = Pt1
                                     Pt1 = Pt2
-                                    Pt2 = nTemp
+                                    Pt2 = pTemp
                                 ElseIf GetSweepAngle2(gObj1, Pt2) < GetSweepAngle2(gObj1, Pt1) Then
-                                    nTemp = Pt1
+                                    pTemp = Pt1
                                     Pt1 = Pt2
-                                    Pt2 = nTemp
+                                    Pt2 = pTemp
                                 End If
                             End If
                         ElseIf nSects = 2 Then
@@ -1373,19 +1373,19 @@ ErrHandler:
                             If PointOnArc(gObj1, Pt2, dChop) And PointOnArc(gObj2, Pt2, dChop) Then nIntersects += 1
                             If nIntersects = 1 Then
                                 If PointOnArc(gObj1, Pt2, dChop) And PointOnArc(gObj2, Pt2, dChop) Then
-                                    nTemp = Pt1
+                                    pTemp = Pt1
                                     Pt1 = Pt2
-                                    Pt2 = nTemp
+                                    Pt2 = pTemp
                                 End If
                             ElseIf nIntersects = 2 Then
                                 If GetDistance(gObj1.EndPt, Pt1) < dChop Then
-                                    nTemp = Pt1
+                                    pTemp = Pt1
                                     Pt1 = Pt2
-                                    Pt2 = nTemp
+                                    Pt2 = pTemp
                                 ElseIf GetSweepAngle2(gObj1, Pt2) < GetSweepAngle2(gObj1, Pt1) Then
-                                    nTemp = Pt1
+                                    pTemp = Pt1
                                     Pt1 = Pt2
-                                    Pt2 = nTemp
+                                    Pt2 = pTemp
                                 End If
                             End If
                         ElseIf nSects = 2 Then
