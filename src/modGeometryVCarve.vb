@@ -509,7 +509,7 @@ ErrHandler:
     ''' reversing pieces as needed. It repeats until every entity is used.
     ''' </summary>
     Public Sub ChainGeometry_Thread()
-        Dim n As Integer, m As Integer, nDelta As Integer, bRevFlag As Boolean
+        Dim n As Integer, m As Integer, nDelta As Integer, bChainDone As Boolean
         Dim tpObj As GeometryEntity, candObj As GeometryEntity, fObj As GeometryEntity
         Dim spObj As GeometryEntity, bIndex As Integer, bFile() As GeometryEntity, dDist As Double
         Dim sDist As Double, sIndex As Integer, nObjs As Integer, tFile() As GeometryEntity
@@ -571,8 +571,8 @@ ErrHandler:
             If bIndex > UBound(bFile) Then
                 ReDim Preserve bFile(bIndex + 200)
             End If
-            bRevFlag = False
-            Do While Not bRevFlag   'Keep chaining til we cant chain any more
+            bChainDone = False
+            Do While Not bChainDone   'Keep chaining til we cant chain any more
                 ' A cancel leaves without writing tFile back, so the range in gFile keeps its old
                 ' order, with the Selected flags set so far.
                 If CancelOperation Then
@@ -580,7 +580,7 @@ ErrHandler:
                     Exit Sub
                 End If
                 tpObj = bFile(bIndex - 1)
-                bRevFlag = True
+                bChainDone = True
                 ' The 1.0 starting distances never limit the search, because the index < 0 test
                 ' takes the first unselected entity regardless. The gap limit is applied
                 ' afterwards against PREFS.MaxGapDistance.
@@ -631,7 +631,7 @@ ErrHandler:
                             If bIndex > UBound(bFile) Then
                                 ReDim Preserve bFile(bIndex + 200)
                             End If
-                            bRevFlag = False
+                            bChainDone = False
                         End If
                     End If
                 Else    'Join reversed to the end of the chain
@@ -643,7 +643,7 @@ ErrHandler:
                             If bIndex > UBound(bFile) Then
                                 ReDim Preserve bFile(bIndex + 200)
                             End If
-                            bRevFlag = False
+                            bChainDone = False
                         End If
                     End If
                 End If
@@ -670,7 +670,7 @@ ErrHandler:
                             If bIndex > UBound(bFile) Then
                                 ReDim Preserve bFile(bIndex + 200)
                             End If
-                            bRevFlag = False
+                            bChainDone = False
                         End If
                     End If
                 Else    'Join to the beginning of the chain
@@ -687,7 +687,7 @@ ErrHandler:
                             If bIndex > UBound(bFile) Then
                                 ReDim Preserve bFile(bIndex + 200)
                             End If
-                            bRevFlag = False
+                            bChainDone = False
                         End If
                     End If
                 End If
