@@ -1424,18 +1424,18 @@ ErrHandler:
         bOUTFlag = IsPointInsideProfile(iFile(1).EndPt, jFile)
         ' Modes 1 and 3 drop the parts of iFile lying inside jFile; mode 2 keeps only those parts.
         Select Case bJoin
-            Case 1, 3 'JoinMode.Join
+            Case 1, 3 'Join
                 iFile(1).Selected = bINFlag And bOUTFlag
-            Case 2 'JoinMode.Subtract
+            Case 2 'Subtract
                 iFile(1).Selected = Not (bINFlag And bOUTFlag)
         End Select
         For n = 2 To UBound(iFile)
             bINFlag = bOUTFlag
             bOUTFlag = IsPointInsideProfile(iFile(n).EndPt, jFile)
             Select Case bJoin
-                Case 1, 3 'JoinMode.Join
+                Case 1, 3 'Join
                     iFile(n).Selected = (bINFlag And bOUTFlag)
-                Case 2 'JoinMode.Subtract
+                Case 2 'Subtract
                     iFile(n).Selected = Not (bINFlag And bOUTFlag)
             End Select
         Next
@@ -1444,12 +1444,12 @@ ErrHandler:
         ' whichever side it lies on, and its midpoint decides instead.
         For n = 1 To UBound(iFile)
             Select Case bJoin
-                Case 1, 3     'JoinMode.Join
+                Case 1, 3     'Join
                     If IsPointOnVertex(iFile(n).StartPt, jFile) And IsPointOnVertex(iFile(n).EndPt, jFile) Then
                         pPt = iFile(n).MidPoint
                         iFile(n).Selected = IsPointInsideProfile(pPt, jFile)
                     End If
-                Case 2 'JoinMode.Subtract
+                Case 2 'Subtract
                     If IsPointOnVertex(iFile(n).StartPt, jFile) And IsPointOnVertex(iFile(n).EndPt, jFile) Then
                         pPt = iFile(n).MidPoint
                         iFile(n).Selected = Not IsPointInsideProfile(pPt, jFile)
@@ -1463,9 +1463,9 @@ ErrHandler:
         ' Overall, mode 1 keeps both outer outlines, mode 2 keeps the parts of each that lie
         ' within the other, and mode 3 keeps iFile outside jFile plus jFile inside iFile.
         Select Case bJoin
-            Case 1 'JoinMode.Join
+            Case 1 'Join
                 jFile(1).Selected = bINFlag And bOUTFlag
-            Case 2, 3 'JoinMode.Subtract
+            Case 2, 3 'Subtract
                 jFile(1).Selected = Not (bINFlag And bOUTFlag)
         End Select
 
@@ -1473,9 +1473,9 @@ ErrHandler:
             bINFlag = bOUTFlag
             bOUTFlag = IsPointInsideProfile(jFile(n).EndPt, iFile)
             Select Case bJoin
-                Case 1 'JoinMode.Join
+                Case 1 'Join
                     jFile(n).Selected = (bINFlag And bOUTFlag)
-                Case 2, 3 'JoinMode.Subtract
+                Case 2, 3 'Subtract
                     jFile(n).Selected = Not (bINFlag And bOUTFlag)
             End Select
         Next
@@ -1483,12 +1483,12 @@ ErrHandler:
         ' which side jFile's entity is on.
         For n = 1 To UBound(jFile)
             Select Case bJoin
-                Case 1 'JoinMode.Join
+                Case 1 'Join
                     If IsPointOnVertex(jFile(n).StartPt, iFile) And IsPointOnVertex(jFile(n).EndPt, iFile) Then
                         pPt = jFile(n).MidPoint
                         jFile(n).Selected = IsPointInsideProfile(pPt, iFile)
                     End If
-                Case 2, 3 'JoinMode.Subtract
+                Case 2, 3 'Subtract
                     If IsPointOnVertex(jFile(n).StartPt, iFile) And IsPointOnVertex(jFile(n).EndPt, iFile) Then
                         pPt = jFile(n).MidPoint
                         jFile(n).Selected = Not IsPointInsideProfile(pPt, iFile)
