@@ -103,8 +103,7 @@ Partial Public Class VCarveControl
             If pFile(i).gType = entType.Point Then
                 AddObject(rFile, New GeometryEntity(entType.Point, ZeroPt, Nothing, Nothing), c)
             Else
-                Dim tArc As GeometryEntity = FitCircleInsideProfile(iFile, pFile(i).Pt, pFile(i).dDir, CurCFG.VCarveWhichSide)
-                AddObject(rFile, tArc, c)
+                AddObject(rFile, FitCircleInsideProfile(iFile, pFile(i).Pt, pFile(i).dDir, CurCFG.VCarveWhichSide), c)
             End If
         Next
         'trim 'rFile' to actual number of used elements
@@ -675,9 +674,9 @@ Partial Public Class VCarveControl
         perpLine.StartPt = pP
         perpLine.EndPt.X = pP.X + (iLine.EndPt.Y - iLine.StartPt.Y)
         perpLine.EndPt.Y = pP.Y + (iLine.StartPt.X - iLine.EndPt.X)
-        Dim pLine As New dPoint
-        LineIntersect(iLine, perpLine, pLine)
-        Return pLine
+        Dim footPt As New dPoint
+        LineIntersect(iLine, perpLine, footPt)
+        Return footPt
     End Function
     Private Function MidPoint(sPt As dPoint, ePt As dPoint) As dPoint
         'return half way point between two supplied Pts

@@ -91,18 +91,18 @@ Module modGeometryToGCode
     End Sub
 
     Public Function GeometryToGCode(iFile() As GeometryEntity) As String
-        Dim i As Integer, FeedRate As Single, StartPt As dPoint, ArcPt As dPoint, EndString As String, PtString As String
+        Dim i As Integer, FeedRate As Single, LastEndPt As dPoint, ArcPt As dPoint, EndString As String, PtString As String
         Dim aStr1 As String, ToolPt As dPoint, DecimalPathX As String, DecimalPathY As String, e As GeometryEntity
         Dim dRate = 100.0
         Dim sw = New Stopwatch
         sw.Start()
         On Error GoTo lError
         Dim CurrentGCode As Single = 0
-        ' The sentinel start point is far from any real geometry, so the first entity always gets
+        ' The sentinel LastEndPt is far from any real geometry, so the first entity always gets
         ' a positioning move.
-        StartPt.X = -999999
-        StartPt.Y = -999999
-        StartPt.Z = -999999
+        LastEndPt.X = -999999
+        LastEndPt.Y = -999999
+        LastEndPt.Z = -999999
         ToolPt = ToolPos
         DecimalPathY = ""
         DecimalPathX = ""
@@ -138,7 +138,7 @@ Module modGeometryToGCode
             AddBlockNum(PtString)
             ' A new positioning move is made only when this entity does not start where the last
             ' one ended, within 0.0001. Joined segments are cut without lifting the tool.
-            If GetDistance(StartPt, e.StartPt) > 0.0001 Then
+            If GetDistance(LastEndPt, e.StartPt) > 0.0001 Then
                 If PosT.ThreeAxisOutput = True Then
                     If PosT.IncrementalOutput = True Then
                         ' In incremental mode each delta is taken from the formatted text, and
@@ -249,7 +249,7 @@ Module modGeometryToGCode
                     AddBlockNum(PtString)
                 End If
             End If
-            ' Point entities produce only the positioning and plunge, with no XY move, and StartPt
+            ' Point entities produce only the positioning and plunge, with no XY move, and LastEndPt
             ' is left unchanged.
             If e.Type = entType.Point Then
             Else
@@ -289,7 +289,7 @@ Module modGeometryToGCode
                     FeedRate = GLayer.FeedR
                     PtString = PtString & "F" & RegionalFormat(FeedRate, vF)
                 End If
-                StartPt = e.EndPt
+                LastEndPt = e.EndPt
             End If
             PrintLine(fnum, PtString)
             PtString = ""
@@ -469,8 +469,8 @@ lError:
                     If CurrentGCode <> 3 Then tString = tString & "G03"
                     CurrentGCode = 3
                 End If
-                ' Any type whose numeric value is above 1 takes the arc branches here.
-                If (CInt(e.Type) > 1) And PosT.CenterAsR = True Then
+                ' Any type above Feed takes the arc branches here, Point included.
+                If (e.Type > entType.Feed) And PosT.CenterAsR = True Then
                     If GetDistance(e.StartPt, e.EndPt) = 0 Then
                         c = GetPointOnCircle(e, GetAngle(e.Center, e.StartPt) + PI)
                         If PosT.IncrementalOutput = True Then
@@ -506,7 +506,7 @@ lError:
                     tString = tString & "X" & RegionalFormat(e.EndPt.X, vF)
                     tString = tString & "Y" & RegionalFormat(e.EndPt.Y, vF)
                 End If
-                If CInt(e.Type) > 1 Then
+                If e.Type > entType.Feed Then
                     If PosT.CenterAsR = True Then
                         If GetSweepAngle(e) > PI Then
                             tString = tString & "R-" & RegionalFormat(GetDistance(e.Center, e.StartPt), vF)

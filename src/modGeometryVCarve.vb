@@ -509,7 +509,7 @@ ErrHandler:
     ''' reversing pieces as needed. It repeats until every entity is used.
     ''' </summary>
     Public Sub ChainGeometry_Thread()
-        Dim n As Integer, m As Integer, nDelta As Integer, bRevFlag As Boolean
+        Dim n As Integer, m As Integer, nDelta As Integer, bChainDone As Boolean
         Dim tpObj As GeometryEntity, candObj As GeometryEntity, fObj As GeometryEntity
         Dim spObj As GeometryEntity, bIndex As Integer, bFile() As GeometryEntity, dDist As Double
         Dim sDist As Double, sIndex As Integer, nObjs As Integer, tFile() As GeometryEntity
@@ -571,8 +571,8 @@ ErrHandler:
             If bIndex > UBound(bFile) Then
                 ReDim Preserve bFile(bIndex + 200)
             End If
-            bRevFlag = False
-            Do While Not bRevFlag   'Keep chaining til we cant chain any more
+            bChainDone = False
+            Do While Not bChainDone   'Keep chaining til we cant chain any more
                 ' A cancel leaves without writing tFile back, so the range in gFile keeps its old
                 ' order, with the Selected flags set so far.
                 If CancelOperation Then
@@ -580,7 +580,7 @@ ErrHandler:
                     Exit Sub
                 End If
                 tpObj = bFile(bIndex - 1)
-                bRevFlag = True
+                bChainDone = True
                 ' The 1.0 starting distances never limit the search, because the index < 0 test
                 ' takes the first unselected entity regardless. The gap limit is applied
                 ' afterwards against PREFS.MaxGapDistance.
@@ -631,7 +631,7 @@ ErrHandler:
                             If bIndex > UBound(bFile) Then
                                 ReDim Preserve bFile(bIndex + 200)
                             End If
-                            bRevFlag = False
+                            bChainDone = False
                         End If
                     End If
                 Else    'Join reversed to the end of the chain
@@ -643,7 +643,7 @@ ErrHandler:
                             If bIndex > UBound(bFile) Then
                                 ReDim Preserve bFile(bIndex + 200)
                             End If
-                            bRevFlag = False
+                            bChainDone = False
                         End If
                     End If
                 End If
@@ -670,7 +670,7 @@ ErrHandler:
                             If bIndex > UBound(bFile) Then
                                 ReDim Preserve bFile(bIndex + 200)
                             End If
-                            bRevFlag = False
+                            bChainDone = False
                         End If
                     End If
                 Else    'Join to the beginning of the chain
@@ -687,7 +687,7 @@ ErrHandler:
                             If bIndex > UBound(bFile) Then
                                 ReDim Preserve bFile(bIndex + 200)
                             End If
-                            bRevFlag = False
+                            bChainDone = False
                         End If
                     End If
                 End If
@@ -1164,7 +1164,7 @@ ErrHandler:
     ''' </summary>
     Public Function NumProfileIntersections(gObj As GeometryEntity, iFile() As GeometryEntity) As Integer
         'This function will return the number of intersections between the profile and object gObj
-        Dim pPt2 As dPoint, pPt1 As dPoint
+        Dim pPt1 As dPoint, pPt2 As dPoint
         Dim gLine1 As GeometryEntity, gLine2 As GeometryEntity
         Dim gArc1 As GeometryEntity, gArc2 As GeometryEntity
         Dim nSects As Integer = 0, n As Integer, nIntersects As Integer = 0
@@ -1182,17 +1182,17 @@ ErrHandler:
                             ' Segments whose ends lie on one side of gLine1 are skipped before any
                             ' crossing is computed.
                             If Not (IsLeft(gLine1, gLine2.StartPt) = IsLeft(gLine1, gLine2.EndPt)) Then
-                                LineIntersect(gLine1, gLine2, pPt2)
-                                If PointOnLine(gLine1, pPt2, 0.0001) And PointOnLine(gLine2, pPt2, 0.0001) Then nIntersects += 1
+                                LineIntersect(gLine1, gLine2, pPt1)
+                                If PointOnLine(gLine1, pPt1, 0.0001) And PointOnLine(gLine2, pPt1, 0.0001) Then nIntersects += 1
                             End If
                         Case entType.CWArc, entType.CCWArc
                             gArc1 = iFile(n)
-                            nSects = GetLAIntersect(gLine1, gArc1, pPt2, pPt1)
+                            nSects = GetLAIntersect(gLine1, gArc1, pPt1, pPt2)
                             If nSects = 1 Then
-                                If PointOnLine(gLine1, pPt2, 0.0002) And PointOnArc(gArc1, pPt2, 0.0002) Then nIntersects += 1
                                 If PointOnLine(gLine1, pPt1, 0.0002) And PointOnArc(gArc1, pPt1, 0.0002) Then nIntersects += 1
+                                If PointOnLine(gLine1, pPt2, 0.0002) And PointOnArc(gArc1, pPt2, 0.0002) Then nIntersects += 1
                             ElseIf nSects = 2 Then
-                                If PointOnLine(gLine1, pPt2, 0.0002) And PointOnArc(gArc1, pPt2, 0.0002) Then
+                                If PointOnLine(gLine1, pPt1, 0.0002) And PointOnArc(gArc1, pPt1, 0.0002) Then
                                     nIntersects += 1
                                 End If
                             End If
@@ -1205,27 +1205,27 @@ ErrHandler:
                         ' With an arc as gObj, Rapid entities in the profile are not tested.
                         Case entType.Feed
                             gLine1 = iFile(n)
-                            nSects = GetLAIntersect(gLine1, gArc1, pPt2, pPt1)
+                            nSects = GetLAIntersect(gLine1, gArc1, pPt1, pPt2)
                             If nSects = 1 Then
-                                If PointOnLine(gLine1, pPt2, 0.0002) And PointOnArc(gArc1, pPt2, 0.0002) Then nIntersects += 1
                                 If PointOnLine(gLine1, pPt1, 0.0002) And PointOnArc(gArc1, pPt1, 0.0002) Then nIntersects += 1
+                                If PointOnLine(gLine1, pPt2, 0.0002) And PointOnArc(gArc1, pPt2, 0.0002) Then nIntersects += 1
                             ElseIf nSects = 2 Then
-                                If PointOnLine(gLine1, pPt2, 0.0002) And PointOnArc(gArc1, pPt2, 0.0002) Then
+                                If PointOnLine(gLine1, pPt1, 0.0002) And PointOnArc(gArc1, pPt1, 0.0002) Then
                                     nIntersects += 1
                                 End If
                             End If
                         Case entType.CWArc, entType.CCWArc
                             gArc2 = iFile(n)
-                            nSects = GetAAIntersect(gArc1, gArc2, pPt2, pPt1)
+                            nSects = GetAAIntersect(gArc1, gArc2, pPt1, pPt2)
                             If nSects = 1 Then
-                                If PointOnArc(gArc1, pPt2, 0.0002) And PointOnArc(gArc2, pPt2, 0.0002) Then   'make sure Pt1 is on both arcs
+                                If PointOnArc(gArc1, pPt1, 0.0002) And PointOnArc(gArc2, pPt1, 0.0002) Then   'make sure Pt1 is on both arcs
                                     nIntersects += 1
                                 End If
-                                If PointOnArc(gArc1, pPt1, 0.0002) And PointOnArc(gArc2, pPt1, 0.0002) Then
+                                If PointOnArc(gArc1, pPt2, 0.0002) And PointOnArc(gArc2, pPt2, 0.0002) Then
                                     nIntersects += 1
                                 End If
                             ElseIf nSects = 2 Then
-                                If PointOnArc(gArc1, pPt2, 0.0002) And PointOnArc(gArc2, pPt2, 0.0002) Then 'make sure Pt1 is on both arcs
+                                If PointOnArc(gArc1, pPt1, 0.0002) And PointOnArc(gArc2, pPt1, 0.0002) Then 'make sure Pt1 is on both arcs
                                     nIntersects += 1
                                 End If
                             End If
@@ -1244,7 +1244,7 @@ ErrHandler:
     ''' </summary>
     Public Function GetProfileIntersections(iObj As GeometryEntity, iFile() As GeometryEntity, ByRef rPts() As dPoint, sDir As Boolean) As Integer
         'This function will return the number of intersections between the profile and object gObj
-        Dim Pt2 As dPoint, Pt1 As dPoint, gLine1 As GeometryEntity, gArc1 As GeometryEntity
+        Dim Pt1 As dPoint, Pt2 As dPoint, gLine1 As GeometryEntity, gArc1 As GeometryEntity
         Dim nSects As Integer, n As Integer, nIntersects As Integer = 0, pPts(0) As dPoint
 
         If UBound(iFile) < 1 Then Return 0
@@ -1255,32 +1255,32 @@ ErrHandler:
                     'Test if line intersects the selected profile
                     gLine1 = iFile(n)
                     If Not (IsLeft(iObj, gLine1.StartPt) = IsLeft(iObj, gLine1.EndPt)) Then
-                        LineIntersect(iObj, gLine1, Pt2)
-                        If PointOnLine(gLine1, Pt2, 0.0001) Then
+                        LineIntersect(iObj, gLine1, Pt1)
+                        If PointOnLine(gLine1, Pt1, 0.0001) Then
                             nIntersects += 1
                             ReDim Preserve pPts(nIntersects)
-                            pPts(nIntersects) = Pt2
+                            pPts(nIntersects) = Pt1
                         End If
                     End If
                 Case entType.CWArc, entType.CCWArc
                     gArc1 = iFile(n)
-                    nSects = GetLAIntersect(iObj, gArc1, Pt2, Pt1)
+                    nSects = GetLAIntersect(iObj, gArc1, Pt1, Pt2)
                     If nSects = 1 Then
-                        If PointOnArc(gArc1, Pt2, 0.0002) Then
+                        If PointOnArc(gArc1, Pt1, 0.0002) Then
                             ' An arc point within 0.0005 of the last stored point is taken as the
                             ' same crossing found on the neighbouring entity. Only the last stored
                             ' point is compared, and the first one found is always kept.
-                            If nIntersects = 0 OrElse GetDistance(Pt2, pPts(nIntersects)) > 0.0005 Then
-                                nIntersects += 1
-                                ReDim Preserve pPts(nIntersects)
-                                pPts(nIntersects) = Pt2
-                            End If
-                        End If
-                        If PointOnArc(gArc1, Pt1, 0.0002) Then
                             If nIntersects = 0 OrElse GetDistance(Pt1, pPts(nIntersects)) > 0.0005 Then
                                 nIntersects += 1
                                 ReDim Preserve pPts(nIntersects)
                                 pPts(nIntersects) = Pt1
+                            End If
+                        End If
+                        If PointOnArc(gArc1, Pt2, 0.0002) Then
+                            If nIntersects = 0 OrElse GetDistance(Pt2, pPts(nIntersects)) > 0.0005 Then
+                                nIntersects += 1
+                                ReDim Preserve pPts(nIntersects)
+                                pPts(nIntersects) = Pt2
                             End If
                         End If
                     ElseIf nSects = 2 Then
@@ -1303,7 +1303,7 @@ ErrHandler:
     Public Function NumObjectIntersections(gObj1 As GeometryEntity, gObj2 As GeometryEntity, ByRef Pt1 As dPoint, ByRef Pt2 As dPoint) As Integer
         'This function will return the number of intersections between the two objects
 
-        Dim nIntersects As Integer, nSects As Integer, nTemp As dPoint, dChop As Double = 0.00005
+        Dim nIntersects As Integer, nSects As Integer, pTemp As dPoint, dChop As Double = 0.00005
 
         Select Case gObj1.Type
             Case entType.Feed, entType.Rapid
@@ -1320,19 +1320,19 @@ ErrHandler:
                             If PointOnLine(gObj1, Pt2, dChop) And PointOnArc(gObj2, Pt2, dChop) Then nIntersects += 1
                             If nIntersects = 1 Then
                                 If PointOnLine(gObj1, Pt2, dChop) And PointOnArc(gObj2, Pt2, dChop) Then
-                                    nTemp = Pt1
+                                    pTemp = Pt1
                                     Pt1 = Pt2
-                                    Pt2 = nTemp
+                                    Pt2 = pTemp
                                 End If
                             ElseIf nIntersects = 2 Then
                                 If GetDistance(gObj2.EndPt, Pt1) < dChop Then
-                                    nTemp = Pt1
+                                    pTemp = Pt1
                                     Pt1 = Pt2
-                                    Pt2 = nTemp
+                                    Pt2 = pTemp
                                 ElseIf GetSweepAngle2(gObj2, Pt2) < GetSweepAngle2(gObj2, Pt1) Then
-                                    nTemp = Pt1
+                                    pTemp = Pt1
                                     Pt1 = Pt2
-                                    Pt2 = nTemp
+                                    Pt2 = pTemp
                                 End If
                             End If
                         ElseIf nSects = 2 Then
@@ -1348,19 +1348,19 @@ ErrHandler:
                             If PointOnLine(gObj2, Pt2, dChop) And PointOnArc(gObj1, Pt2, dChop) Then nIntersects += 1
                             If nIntersects = 1 Then
                                 If PointOnLine(gObj2, Pt2, dChop) And PointOnArc(gObj1, Pt2, dChop) Then
-                                    nTemp = Pt1
+                                    pTemp = Pt1
                                     Pt1 = Pt2
-                                    Pt2 = nTemp
+                                    Pt2 = pTemp
                                 End If
                             ElseIf nIntersects = 2 Then
                                 If GetDistance(gObj1.EndPt, Pt1) < 0.0001 Then
-                                    nTemp = Pt1
+                                    pTemp = Pt1
                                     Pt1 = Pt2
-                                    Pt2 = nTemp
+                                    Pt2 = pTemp
                                 ElseIf GetSweepAngle2(gObj1, Pt2) < GetSweepAngle2(gObj1, Pt1) Then
-                                    nTemp = Pt1
+                                    pTemp = Pt1
                                     Pt1 = Pt2
-                                    Pt2 = nTemp
+                                    Pt2 = pTemp
                                 End If
                             End If
                         ElseIf nSects = 2 Then
@@ -1373,19 +1373,19 @@ ErrHandler:
                             If PointOnArc(gObj1, Pt2, dChop) And PointOnArc(gObj2, Pt2, dChop) Then nIntersects += 1
                             If nIntersects = 1 Then
                                 If PointOnArc(gObj1, Pt2, dChop) And PointOnArc(gObj2, Pt2, dChop) Then
-                                    nTemp = Pt1
+                                    pTemp = Pt1
                                     Pt1 = Pt2
-                                    Pt2 = nTemp
+                                    Pt2 = pTemp
                                 End If
                             ElseIf nIntersects = 2 Then
                                 If GetDistance(gObj1.EndPt, Pt1) < dChop Then
-                                    nTemp = Pt1
+                                    pTemp = Pt1
                                     Pt1 = Pt2
-                                    Pt2 = nTemp
+                                    Pt2 = pTemp
                                 ElseIf GetSweepAngle2(gObj1, Pt2) < GetSweepAngle2(gObj1, Pt1) Then
-                                    nTemp = Pt1
+                                    pTemp = Pt1
                                     Pt1 = Pt2
-                                    Pt2 = nTemp
+                                    Pt2 = pTemp
                                 End If
                             End If
                         ElseIf nSects = 2 Then
@@ -1424,18 +1424,18 @@ ErrHandler:
         bOUTFlag = IsPointInsideProfile(iFile(1).EndPt, jFile)
         ' Modes 1 and 3 drop the parts of iFile lying inside jFile; mode 2 keeps only those parts.
         Select Case bJoin
-            Case 1, 3 'JoinMode.Join
+            Case 1, 3 'Join
                 iFile(1).Selected = bINFlag And bOUTFlag
-            Case 2 'JoinMode.Subtract
+            Case 2 'Subtract
                 iFile(1).Selected = Not (bINFlag And bOUTFlag)
         End Select
         For n = 2 To UBound(iFile)
             bINFlag = bOUTFlag
             bOUTFlag = IsPointInsideProfile(iFile(n).EndPt, jFile)
             Select Case bJoin
-                Case 1, 3 'JoinMode.Join
+                Case 1, 3 'Join
                     iFile(n).Selected = (bINFlag And bOUTFlag)
-                Case 2 'JoinMode.Subtract
+                Case 2 'Subtract
                     iFile(n).Selected = Not (bINFlag And bOUTFlag)
             End Select
         Next
@@ -1444,12 +1444,12 @@ ErrHandler:
         ' whichever side it lies on, and its midpoint decides instead.
         For n = 1 To UBound(iFile)
             Select Case bJoin
-                Case 1, 3     'JoinMode.Join
+                Case 1, 3     'Join
                     If IsPointOnVertex(iFile(n).StartPt, jFile) And IsPointOnVertex(iFile(n).EndPt, jFile) Then
                         pPt = iFile(n).MidPoint
                         iFile(n).Selected = IsPointInsideProfile(pPt, jFile)
                     End If
-                Case 2 'JoinMode.Subtract
+                Case 2 'Subtract
                     If IsPointOnVertex(iFile(n).StartPt, jFile) And IsPointOnVertex(iFile(n).EndPt, jFile) Then
                         pPt = iFile(n).MidPoint
                         iFile(n).Selected = Not IsPointInsideProfile(pPt, jFile)
@@ -1463,9 +1463,9 @@ ErrHandler:
         ' Overall, mode 1 keeps both outer outlines, mode 2 keeps the parts of each that lie
         ' within the other, and mode 3 keeps iFile outside jFile plus jFile inside iFile.
         Select Case bJoin
-            Case 1 'JoinMode.Join
+            Case 1 'Join
                 jFile(1).Selected = bINFlag And bOUTFlag
-            Case 2, 3 'JoinMode.Subtract
+            Case 2, 3 'Subtract
                 jFile(1).Selected = Not (bINFlag And bOUTFlag)
         End Select
 
@@ -1473,9 +1473,9 @@ ErrHandler:
             bINFlag = bOUTFlag
             bOUTFlag = IsPointInsideProfile(jFile(n).EndPt, iFile)
             Select Case bJoin
-                Case 1 'JoinMode.Join
+                Case 1 'Join
                     jFile(n).Selected = (bINFlag And bOUTFlag)
-                Case 2, 3 'JoinMode.Subtract
+                Case 2, 3 'Subtract
                     jFile(n).Selected = Not (bINFlag And bOUTFlag)
             End Select
         Next
@@ -1483,12 +1483,12 @@ ErrHandler:
         ' which side jFile's entity is on.
         For n = 1 To UBound(jFile)
             Select Case bJoin
-                Case 1 'JoinMode.Join
+                Case 1 'Join
                     If IsPointOnVertex(jFile(n).StartPt, iFile) And IsPointOnVertex(jFile(n).EndPt, iFile) Then
                         pPt = jFile(n).MidPoint
                         jFile(n).Selected = IsPointInsideProfile(pPt, iFile)
                     End If
-                Case 2, 3 'JoinMode.Subtract
+                Case 2, 3 'Subtract
                     If IsPointOnVertex(jFile(n).StartPt, iFile) And IsPointOnVertex(jFile(n).EndPt, iFile) Then
                         pPt = jFile(n).MidPoint
                         jFile(n).Selected = Not IsPointInsideProfile(pPt, iFile)
