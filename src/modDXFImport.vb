@@ -78,7 +78,7 @@ DoneTestingDXF:
         ' 0, the default layer.
         For i = 1 To UBound(DXFLayers)
             If layName.ToUpper = DXFLayers(i).Name.ToUpper Then Return i
-            ' Must be .Name (and NOT .Text) because DXFLayers is NOT a frmGCodeText.txtcode.Item(n) !
+            ' Must be .Name (and NOT .Text) because DXFLayers is NOT a frmLayers.lvLayers.Items(n) !
         Next i
         Return 0
     End Function
@@ -612,7 +612,7 @@ Re_Fire:
                                 Case 72
                                     KnotNum = Val(GrData)
                                 Case 73
-                                    LWPolyCount = Val(GrData)       ' vCount
+                                    LWPolyCount = Val(GrData)       ' control point count
                                     LWVCount = 0
                                 Case 10
                                     ' Group 73 gives the control point count. The array grows one
