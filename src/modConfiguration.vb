@@ -19,7 +19,7 @@ Module modConfiguration
     End Structure
 
     ' Any Preferences the User can change are in this structure
-    ' Only changed with the Preferences_Menu - frmPreferences
+    ' Only changed with the mnuEditPreferences - frmPreferences
     Public PREFS As PREFS_TYPE
 
     ''' <summary>
@@ -51,7 +51,7 @@ Module modConfiguration
         Dim FanucATAN As Boolean
     End Structure
 
-    'CurCFG stores configuration for current instance of the program (Filename, LastDirectory, ...)
+    'CurCFG stores configuration for current instance of the program (GridON, SnapOn, FontFolders, ...)
     Public CurCFG As CFG_TYPE
     Structure CFG_TYPE
         Dim GridON As Boolean
