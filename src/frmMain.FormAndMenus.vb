@@ -25,8 +25,9 @@ Partial Public Class frmMain
 
 #Region " Main Form "
     ''' <summary>
-    ''' Flag used to prevent triggering UpdateLayer routine when the value of
-    ''' controls are changed programmatically instead of triggered by the user
+    ''' Flag used to prevent triggering ConvertString when the value of controls are changed
+    ''' programmatically instead of triggered by the user; UpdateInhibit sets it together with
+    ''' FrmTextSettings.UpdateInhibit, the flag ConvertString checks
     ''' </summary>
     ''' <remarks></remarks>
     Public myUpdateInhibit As Boolean = False
