@@ -867,18 +867,18 @@ Partial Public Class frmMain
     Private Sub SaveProjectAs(reqType As String)
 
         Dim sd As New SaveFileDialog       'File SaveAs dialog form
-        Dim fExt As String
+        Dim Filter As String
         Dim mExt As String
 
         ' Filter entries 1 to 4 must stay in this order to match the FilterIndex values set below.
         mExt = PosT.NCFileExtension.ToLower
-        fExt = "StickFont Project File (*.stk)|*.stk|"
-        fExt = fExt & "SketchNC Drawing File (*.snc)|*.snc|"
-        fExt = fExt & "DXF Drawing File (*.dxf)|*.dxf|"
-        fExt = fExt & "G-Code File (*." & mExt & ")|*." & mExt & "|"
-        fExt = fExt & "All Files (*.*)|*.*"
+        Filter = "StickFont Project File (*.stk)|*.stk|"
+        Filter = Filter & "SketchNC Drawing File (*.snc)|*.snc|"
+        Filter = Filter & "DXF Drawing File (*.dxf)|*.dxf|"
+        Filter = Filter & "G-Code File (*." & mExt & ")|*." & mExt & "|"
+        Filter = Filter & "All Files (*.*)|*.*"
 
-        sd.Filter = fExt
+        sd.Filter = Filter
         sd.Title = "Save File"
         sd.FileName = ""
 
