@@ -649,8 +649,8 @@ ErrHandler:
         Dim s As Integer
         Dim x As Single
         Dim y As Single
-        Dim dx As Single
-        Dim dy As Single
+        Dim x2 As Single
+        Dim y2 As Single
         Dim bL As Boolean
         Dim bM As Boolean
         Dim bR As Boolean
@@ -707,8 +707,8 @@ ErrHandler:
             ' ZoomCorner holds the MouseDown pixel position; both corners are converted to drawing
             ' coordinates before ZoomWindow.
             GetDrawingPos(ZoomCorner.X, ZoomCorner.Y, x, y)
-            GetDrawingPos(e.X, e.Y, dx, dy)
-            ZoomWindow(x, y, dx, dy)
+            GetDrawingPos(e.X, e.Y, x2, y2)
+            ZoomWindow(x, y, x2, y2)
         ElseIf PanActive Then
             PanActive = False
             Pic1.Cursor = Cursors.Default
