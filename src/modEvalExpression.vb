@@ -67,7 +67,7 @@ Module modEvalExpression
         Dim ExpFlag As Boolean, dblResult As Double
         Dim VarNum As Integer
         Dim Lp As Integer, ExpStart As Integer, NewValue As String, ExpText As String, FC As String
-        Dim CmdNum As Integer
+        Dim ErrNum As Integer
         On Error GoTo TheError
         Dim LastResult As String = ""
         Lp = 1 : ExpStart = 1 : ExpText = UCase(ExpCalc)
@@ -75,12 +75,12 @@ Module modEvalExpression
 MoreExps:
         ExpStart = Lp
         If Lp <= Len(ExpText) Then
-            CmdNum = ParseExp(ExpText, Lp)
-            If CmdNum = 0 Then dblResult = Evaluate(ExpFlag, CmdNum)
+            ErrNum = ParseExp(ExpText, Lp)
+            If ErrNum = 0 Then dblResult = Evaluate(ExpFlag, ErrNum)
         Else
             strResult = LastResult : Return 0
         End If
-        If CmdNum > 0 Then strResult = GetMsgString(CmdNum) : Return CmdNum
+        If ErrNum > 0 Then strResult = GetMsgString(ErrNum) : Return ErrNum
         If Lp = ExpStart Then strResult = "Invalid character in expression" : Return ExpErr.Invalid_Character_in_Expression
         If ExpFlag Then LastResult = "<empty>" Else LastResult = RegionalFormat(dblResult, lvf)
         If Lp > Len(ExpText) OrElse Mid(ExpText, Lp, 1) <> "=" Then GoTo MoreExps
@@ -93,16 +93,16 @@ MoreExps:
         FC = Mid(ExpText, Lp, 1)
         If InStr(1, "0123456789[#", FC) = 0 Then strResult = "Invalid variable number" : Return ExpErr.Invalid_Variable_Number
         ' Storing the Double in an Integer rounds halves to even: #[2.5]=1 writes #2.
-        CmdNum = ParseExp(ExpText, Lp) : If CmdNum = 0 Then VarNum = Evaluate(ExpFlag, CmdNum) Else strResult = GetMsgString(CmdNum) : Return CmdNum
+        ErrNum = ParseExp(ExpText, Lp) : If ErrNum = 0 Then VarNum = Evaluate(ExpFlag, ErrNum) Else strResult = GetMsgString(ErrNum) : Return ErrNum
         If ExpFlag Then strResult = "Cannot assign variable #0" : Return ExpErr.Cannot_Assign_Variable_0
         If Lp >= Len(ExpText) Then strResult = "Expected new variable value" : Return ExpErr.Expected_Expression
         Lp += 1
-        CmdNum = ParseExp(ExpText, Lp)
-        If CmdNum = 0 Then
-            NewValue = RegionalFormat(Evaluate(ExpFlag, CmdNum), lvf)
-            If CmdNum > 0 Then strResult = GetMsgString(CmdNum) : Return CmdNum
+        ErrNum = ParseExp(ExpText, Lp)
+        If ErrNum = 0 Then
+            NewValue = RegionalFormat(Evaluate(ExpFlag, ErrNum), lvf)
+            If ErrNum > 0 Then strResult = GetMsgString(ErrNum) : Return ErrNum
         Else
-            strResult = GetMsgString(CmdNum) : Return CmdNum
+            strResult = GetMsgString(ErrNum) : Return ErrNum
         End If
         ' A vacant value stores an empty string, so #1=#0 clears #1.
         If ExpFlag Then NewValue = ""
