@@ -246,10 +246,7 @@ Public Class FrmGCodeExport
     ''' Only typed characters are upper-cased. Pasted text keeps its case.
     ''' </summary>
     Private Sub RtHeader_KeyPress(sender As Object, e As KeyPressEventArgs) Handles RtHeader.KeyPress
-        Dim str As String
-
-        str = UCase(e.KeyChar)
-        e.KeyChar = CChar(str)
+        e.KeyChar = UCase(e.KeyChar)
 
     End Sub
 
@@ -273,10 +270,7 @@ Public Class FrmGCodeExport
     End Sub
 
     Private Sub RtFooter_KeyPress(sender As Object, e As KeyPressEventArgs) Handles RtFooter.KeyPress
-        Dim str As String
-
-        str = UCase(e.KeyChar)
-        e.KeyChar = CChar(str)
+        e.KeyChar = UCase(e.KeyChar)
 
     End Sub
 
@@ -347,11 +341,9 @@ Public Class FrmGCodeExport
 
     Private Sub TxtNCFileExtension_Validated(sender As Object, e As EventArgs) Handles txtNCFileExtension.Validated
 
-        Dim str As String
         Dim strExt As String
 
-        str = Me.txtNCFileExtension.Text
-        strExt = str.ToUpper
+        strExt = Me.txtNCFileExtension.Text.ToUpper
         ' STK, SNC and DXF are refused silently. The box keeps what was typed, but tempPost keeps
         ' its previous extension.
         Select Case strExt
