@@ -67,7 +67,7 @@ Module modEvalExpression
         Dim ExpFlag As Boolean, dblResult As Double
         Dim VarNum As Integer
         Dim Lp As Integer, ExpStart As Integer, NewValue As String, ExpText As String, FC As String
-        Dim CmdNum As Integer
+        Dim ErrNum As Integer
         On Error GoTo TheError
         Dim LastResult As String = ""
         Lp = 1 : ExpStart = 1 : ExpText = UCase(ExpCalc)
@@ -75,12 +75,12 @@ Module modEvalExpression
 MoreExps:
         ExpStart = Lp
         If Lp <= Len(ExpText) Then
-            CmdNum = ParseExp(ExpText, Lp)
-            If CmdNum = 0 Then dblResult = Evaluate(ExpFlag, CmdNum)
+            ErrNum = ParseExp(ExpText, Lp)
+            If ErrNum = 0 Then dblResult = Evaluate(ExpFlag, ErrNum)
         Else
             strResult = LastResult : Return 0
         End If
-        If CmdNum > 0 Then strResult = GetMsgString(CmdNum) : Return CmdNum
+        If ErrNum > 0 Then strResult = GetMsgString(ErrNum) : Return ErrNum
         If Lp = ExpStart Then strResult = "Invalid character in expression" : Return ExpErr.Invalid_Character_in_Expression
         If ExpFlag Then LastResult = "<empty>" Else LastResult = RegionalFormat(dblResult, lvf)
         If Lp > Len(ExpText) OrElse Mid(ExpText, Lp, 1) <> "=" Then GoTo MoreExps
@@ -93,16 +93,16 @@ MoreExps:
         FC = Mid(ExpText, Lp, 1)
         If InStr(1, "0123456789[#", FC) = 0 Then strResult = "Invalid variable number" : Return ExpErr.Invalid_Variable_Number
         ' Storing the Double in an Integer rounds halves to even: #[2.5]=1 writes #2.
-        CmdNum = ParseExp(ExpText, Lp) : If CmdNum = 0 Then VarNum = Evaluate(ExpFlag, CmdNum) Else strResult = GetMsgString(CmdNum) : Return CmdNum
+        ErrNum = ParseExp(ExpText, Lp) : If ErrNum = 0 Then VarNum = Evaluate(ExpFlag, ErrNum) Else strResult = GetMsgString(ErrNum) : Return ErrNum
         If ExpFlag Then strResult = "Cannot assign variable #0" : Return ExpErr.Cannot_Assign_Variable_0
         If Lp >= Len(ExpText) Then strResult = "Expected new variable value" : Return ExpErr.Expected_Expression
         Lp += 1
-        CmdNum = ParseExp(ExpText, Lp)
-        If CmdNum = 0 Then
-            NewValue = RegionalFormat(Evaluate(ExpFlag, CmdNum), lvf)
-            If CmdNum > 0 Then strResult = GetMsgString(CmdNum) : Return CmdNum
+        ErrNum = ParseExp(ExpText, Lp)
+        If ErrNum = 0 Then
+            NewValue = RegionalFormat(Evaluate(ExpFlag, ErrNum), lvf)
+            If ErrNum > 0 Then strResult = GetMsgString(ErrNum) : Return ErrNum
         Else
-            strResult = GetMsgString(CmdNum) : Return CmdNum
+            strResult = GetMsgString(ErrNum) : Return ErrNum
         End If
         ' A vacant value stores an empty string, so #1=#0 clears #1.
         If ExpFlag Then NewValue = ""
@@ -838,24 +838,24 @@ GoHome: If IsVariable Then
     ''' </summary>
     Public Function GetMsgString(ByVal MsgCode As Integer) As String
         Select Case MsgCode
-            Case 1 : GetMsgString = "Expression Syntax Error"
-            Case 2 : GetMsgString = "Grouping Mismatch"
-            Case 3 : GetMsgString = "Missing Operator"
-            Case 4 : GetMsgString = "Invalid Variable Number"
-            Case 5 : GetMsgString = "Sqr Operand Is Negative"
-            Case 6 : GetMsgString = "LN Operand Is Negative"
-            Case 7 : GetMsgString = "Division by Zero"
-            Case 8 : GetMsgString = "MOD Division by Zero"
-            Case 9 : GetMsgString = "Invalid Character"
-            Case 10 : GetMsgString = "Invalid Character in Expression"
-            Case 11 : GetMsgString = "Cannot Assign Variable #0"
-            Case 12 : GetMsgString = "Expected Variable Number"
-            Case 13 : GetMsgString = "Expected Expression"
+            Case ExpErr.Expression_Sytax_Error : GetMsgString = "Expression Syntax Error"
+            Case ExpErr.Grouping_Mismatch : GetMsgString = "Grouping Mismatch"
+            Case ExpErr.Missing_Operator : GetMsgString = "Missing Operator"
+            Case ExpErr.Invalid_Variable_Number : GetMsgString = "Invalid Variable Number"
+            Case ExpErr.Sqr_Operand_Is_Negative : GetMsgString = "Sqr Operand Is Negative"
+            Case ExpErr.LN_Operand_Is_Negative : GetMsgString = "LN Operand Is Negative"
+            Case ExpErr.Division_by_Zero : GetMsgString = "Division by Zero"
+            Case ExpErr.MOD_Division_by_Zero : GetMsgString = "MOD Division by Zero"
+            Case ExpErr.Invalid_Character : GetMsgString = "Invalid Character"
+            Case ExpErr.Invalid_Character_in_Expression : GetMsgString = "Invalid Character in Expression"
+            Case ExpErr.Cannot_Assign_Variable_0 : GetMsgString = "Cannot Assign Variable #0"
+            Case ExpErr.Expected_Variable_Number : GetMsgString = "Expected Variable Number"
+            Case ExpErr.Expected_Expression : GetMsgString = "Expected Expression"
             Case 14 : GetMsgString = "Cannot change active plane while G68 is active"
-            Case 15 : GetMsgString = "ATAN Format Error"
+            Case ExpErr.ATAN_Format_Error : GetMsgString = "ATAN Format Error"
             Case 16 : GetMsgString = "Expected offset number ""P"""
             Case 17 : GetMsgString = "Offset number out of range"
-            Case 18 : GetMsgString = "Operand Out Of Range"
+            Case ExpErr.Operand_Out_Of_Range : GetMsgString = "Operand Out Of Range"
             Case 102 : GetMsgString = "Expected GOTO or THEN"
             Case 103 : GetMsgString = "Block Number not Found"
             Case 104 : GetMsgString = "Expected DO"
