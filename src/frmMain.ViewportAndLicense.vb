@@ -14,8 +14,6 @@ Imports StickFont.modMain
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-    'Required by the Windows Form Designer
-
     Public Sub DrawCommandPreview(ByVal X As Single, ByVal Y As Single, ByVal Button As Integer, ByVal Shift As Integer)
 
         'Access and function:   Public

@@ -193,7 +193,7 @@ ErrOut:
     End Sub
     '--------------------------------------------------------------------------------------
 
-    Public DXFColors() As Long         ' not used
+    Public DXFColors() As Long
 
     Private gCount As Integer = 0
     Public Function LoadDXFLayer(ByVal fPath As String, ByVal reqLayer As String, Optional ByVal ClrGeometry As Boolean = False,
