@@ -340,7 +340,9 @@ Public Class MainTests
         psi.EnvironmentVariables("HOME") = Home
         Dim Watch As Stopwatch = Stopwatch.StartNew()
         Using p As Process = Process.Start(psi)
-            Assert.True(p.WaitForExit(90000))
+            Dim Converted As Boolean = p.WaitForExit(90000)
+            If Not Converted Then p.Kill()
+            Assert.True(Converted)
         End Using
         Dim GCode As String = IO.File.ReadAllText(Output)
         Assert.Contains("G01 Z0.0 F5.0", GCode)

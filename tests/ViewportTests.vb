@@ -110,7 +110,8 @@ Public Class ViewportTests
         ' Renaming "Default" to the other layer's name, in another case, leaves both names
         Dim tmrName As New Timer With {.Interval = 300}
         AddHandler tmrName.Tick, Sub()
-                                     Dim box As Form = Application.OpenForms.OfType(Of Form)().First(Function(x) x.Visible AndAlso x IsNot f)
+                                     Dim box As Form = Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(x) x.Visible AndAlso x IsNot f)
+                                     If box Is Nothing Then Exit Sub
                                      tmrName.Stop()
                                      box.Controls.OfType(Of TextBox)().First().Text = "engrave"
                                      box.AcceptButton.PerformClick()
