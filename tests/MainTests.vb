@@ -40,6 +40,8 @@ Friend Module TestSetup
     ' Once a modal dialog opened over the form of type T runs its message loop, this types fileName
     ' into its name box (a file dialog) and clicks its button of that text
     Public Function ClickLater(Of T As Form)(buttonText As String, Optional fileName As String = "") As Timer
+        ' Mono's file dialog opens in the Desktop folder and stops on a message box where that is missing
+        IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Desktop))
         Dim tmr As New Timer With {.Interval = 300}
         AddHandler tmr.Tick, Sub(s, e)
                                  For Each frm As Form In Application.OpenForms.OfType(Of Form)().ToList()
